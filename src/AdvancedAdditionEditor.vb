@@ -17,7 +17,7 @@ Public Class AdvancedAdditionEditor
     End Sub
 
     Private Sub MyEditor_Activated(ByVal sender As Object, _
-        ByVal e As EventArgs) Handles Me.Activated
+        ByVal e As System.EventArgs) Handles Me.Activated
 
         'Focus 1st edit field, select whole contents
         TextBox1.Focus()

@@ -15,7 +15,7 @@ Public Class AdvancedDivisionNoRemaindersEditor
         TextBoxArray = New TextBox() {TextBox1, TextBox2}
     End Sub
 
-    Private Sub MyEditor_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Activated
+    Private Sub MyEditor_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
         TextBox1.Focus()
         TextBox1.SelectionStart = 0
         TextBox1.SelectionLength = TextBox1.Text.Length

@@ -28,7 +28,7 @@ Public Class AdvancedDivisionRemaindersEditor
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub MyEditor_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Activated
+    Private Sub MyEditor_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         TextBox1.Focus()
         ' Selecting all the text lets typing replace the current value.
         TextBox1.SelectionStart = 0

@@ -285,11 +285,11 @@ Public Class AnalogClock
 
         ' Degrees run counterclockwise from 3 o'clock. Y is subtracted because screen Y grows
         ' downward, so 90 degrees points straight up.
-        Dim R As Double = Degrees * (Math.PI / 180)
+        Dim R As Double = Degrees * (System.Math.PI / 180)
 
         Dim result As New Point
-        result.X = CInt(Center.X + Math.Round(Radius * Math.Cos(R)))
-        result.Y = CInt(Center.Y - Math.Round(Radius * Math.Sin(R)))
+        result.X = CInt(Center.X + System.Math.Round(Radius * System.Math.Cos(R)))
+        result.Y = CInt(Center.Y - System.Math.Round(Radius * System.Math.Sin(R)))
 
         Return result
 

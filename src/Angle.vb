@@ -144,10 +144,10 @@ Public Class Angle
     End Sub
 
     Private Shared Function GetPoint(ByVal degrees As Double, ByVal radius As Double, ByVal center As Point) As Point
-        Dim _radians As Double = degrees * (Math.PI / 180)
+        Dim _radians As Double = degrees * (System.Math.PI / 180)
         ' Y is subtracted because screen Y grows downward. Example: 90 degrees, radius 80, center
         ' (100,100) gives (100,20).
-        Return New Point() With {.X = CType(center.X + (Math.Round((radius * Math.Cos(_radians)))), Integer), .Y = CType(center.Y - (Math.Round((radius * Math.Sin(_radians)))), Integer)}
+        Return New Point() With {.X = CType(center.X + (System.Math.Round((radius * System.Math.Cos(_radians)))), Integer), .Y = CType(center.Y - (System.Math.Round((radius * System.Math.Sin(_radians)))), Integer)}
     End Function
 
   Public Function Clone() As Object Implements ICloneable.Clone

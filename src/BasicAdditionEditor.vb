@@ -28,7 +28,7 @@ Public Class BasicAdditionEditor
     ''' Activated fires each time the dialog regains focus, so the first box is reselected every
     ''' time.
     ''' </summary>
-    Private Sub MyEditor_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Activated
+    Private Sub MyEditor_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         TextBox1.Focus()
         TextBox1.SelectionStart = 0
         TextBox1.SelectionLength = TextBox1.Text.Length

@@ -99,7 +99,7 @@ Public Class FormDesignGallery
 
         ' Custom objects live under the user's documents path, apart from the ready-made ones
         ' beside the program.
-        Dim folderPath As String = GlobalSettings.AcquireZallaLornologiesDocumentsPath & "\Design Objects"
+        Dim folderPath As String = GlobalSettings.AcquireValriTecDocumentsPath & "\Design Objects"
 
         If Not Directory.Exists(folderPath) Then
             Exit Sub

@@ -146,7 +146,7 @@ Public MustInherit Class LabelLineExercise
     ''' lines, number group and exercise number instead of the original references. The same target
     ''' object is returned.
     ''' </summary>
-    Public Function Clone(ByVal clonedExercise As LabelLineExercise) As LabelLineExercise
+    Public Overloads Function Clone(ByVal clonedExercise As LabelLineExercise) As LabelLineExercise
         If clonedExercise Is Nothing Then Throw New ArgumentNullException("clonedExercise")
 
         clonedExercise._labels = CType(_labels.Clone, XLabelCollection)

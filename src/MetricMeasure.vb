@@ -133,7 +133,7 @@ Public Class MetricMeasure
         End Set
     End Property
 
-    Public Overrides Sub GetProperties(ByVal propGrid As PropertyGrid)
+    Public Overrides Sub GetProperties(ByVal propGrid As VisualHint.SmartPropertyGrid.PropertyGrid)
         If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
 
         Dim enumerator As PropertyEnumerator = Nothing

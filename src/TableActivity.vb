@@ -202,7 +202,7 @@ Public MustInherit Class TableActivity
     ''' Fills the caller's instance with copies of the value tables and hints, then lets the base
     ''' class copy its own state.
     ''' </summary>
-    Public Function Clone(ByVal clonedExerciseSet As TableActivity) As TableActivity
+    Public Overloads Function Clone(ByVal clonedExerciseSet As TableActivity) As TableActivity
 
         If clonedExerciseSet Is Nothing Then Throw New ArgumentNullException("clonedExerciseSet")
 

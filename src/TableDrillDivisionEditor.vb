@@ -24,7 +24,7 @@ Partial Public Class TableDrillDivisionEditor
     Setup(valuesTable)
   End Sub
 
-  Private Sub MyEditor_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Activated
+  Private Sub MyEditor_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
     ' Controls are added row by row, so index 0 is the division sign and index 1 is the first
     ' dividend.
     Dim textBox As TableDrillTextBox = TryCast(tblLayout.Controls(1), TableDrillTextBox)
@@ -143,7 +143,7 @@ Partial Public Class TableDrillDivisionEditor
     End If
   End Sub
 
-  Private Sub MyTextBox_Leave(ByVal sender As Object, ByVal e As EventArgs)
+  Private Sub MyTextBox_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
     Dim currentTextBox As TableDrillTextBox = DirectCast(sender, TableDrillTextBox)
 
     If currentTextBox.Text.Trim() = My.Resources.NumericValue0 Then

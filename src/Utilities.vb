@@ -2,7 +2,9 @@ Imports System.IO
 Imports System.Reflection
 Imports System.Drawing.Imaging
 
-Module Utilities
+' Part of Math.Utilities (reached through the project-level import): as a root module of the same name it hid that one.
+Namespace Math
+Partial Module Utilities
 
     ''' <summary>
     ''' One never-shown TextBox supplies the Graphics that every measurement in this module
@@ -1435,7 +1437,7 @@ Module Utilities
             ' The scale factor keeps the aspect ratio and can also enlarge the image. A 300 x
             ' 200 bitmap gets ratio 0.5 and becomes 150 x 100, while a 50 x 25 bitmap gets
             ' ratio 3 and becomes 150 x 75.
-            Dim ratio As Double = Math.Min(widthMaximum / widthOriginal, heightMaximum / heightOrignal)
+            Dim ratio As Double = System.Math.Min(widthMaximum / widthOriginal, heightMaximum / heightOrignal)
             Dim widthNew As Integer = CInt(ratio * widthOriginal)
             Dim heightNew As Integer = CInt(ratio * heightOrignal)
             Try
@@ -1524,7 +1526,7 @@ Module Utilities
             Const heightMaximum As Integer = 150
             ' Example: an 816 x 1056 page gives ratio min(0.147, 0.142) = 0.142, so the
             ' thumbnail is 116 x 150. The code below then centres it at x = 2, y = 0.
-            Dim ratio As Double = Math.Min(widthMaximum / widthOriginal, heightMaximum / heightOrignal)
+            Dim ratio As Double = System.Math.Min(widthMaximum / widthOriginal, heightMaximum / heightOrignal)
             Dim widthNew As Integer = CInt(ratio * widthOriginal)
             Dim heightNew As Integer = CInt(ratio * heightOrignal)
             Try
@@ -1612,3 +1614,4 @@ Module Utilities
     End Function
 
 End Module
+End Namespace

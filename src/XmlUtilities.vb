@@ -7,7 +7,9 @@ Imports System.Xml.XPath
 Imports ZallaLor.MathResourceStudio.UI.Dialogs
 Imports ZallaLor.MathResourceStudio.UI.Logging
 
-Friend Module XmlUtilities
+' Part of Properties.XmlUtilities: as a root module of the same name it hid that one from every caller.
+Namespace Properties
+Partial Module XmlUtilities
 
     ''' <summary>
     ''' Returns the value of every text node in the file, in document order, ignoring element
@@ -95,3 +97,4 @@ Friend Module XmlUtilities
     End Function
 
 End Module
+End Namespace

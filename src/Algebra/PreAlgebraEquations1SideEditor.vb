@@ -29,7 +29,7 @@ Namespace Algebra
         ''' <summary>
         ''' Activated fires every time the form regains focus, so the text is reselected each time.
         ''' </summary>
-        Private Sub MyEditor_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Activated
+        Private Sub MyEditor_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
             Me.TextBox1.Focus()
             Me.TextBox1.SelectionStart = 0
             Me.TextBox1.SelectionLength = CInt(Me.TextBox1.Text.Length)

@@ -285,7 +285,7 @@ Namespace DocData
             End If
 
             ' Get a random custom quote from the file.
-            Dim customTextCollection As ArrayList = XmlUtilities.GetCustomTextCollection(customFile)
+            Dim customTextCollection As ArrayList = Properties.XmlUtilities.GetCustomTextCollection(customFile)
             If customTextCollection Is Nothing Then
                 Utilities.ShowInfoMessage("Custom text file not accessible")
                 Exit Sub

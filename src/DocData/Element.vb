@@ -325,7 +325,7 @@ Namespace DocData
         ''' <returns>The cloned <c>DocEntry</c> object.</returns>
         ''' <remarks>
         ''' </remarks>
-        Public Function Clone(ByVal clonedElement As Element) As Element
+        Public Overloads Function Clone(ByVal clonedElement As Element) As Element
 
             ' The caller must pass in the new instance because Element is MustInherit and cannot
             ' create one of its own kind. A missing target is rejected before any field is

@@ -125,7 +125,7 @@ Namespace DocData
         ''' this class. The method is called when the object is selected, and it adds the exposed
         ''' properties to the property grid.
         ''' </remarks>
-        Public Overrides Sub GetProperties(ByVal propGrid As PropertyGrid)
+        Public Overrides Sub GetProperties(ByVal propGrid As VisualHint.SmartPropertyGrid.PropertyGrid)
             If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
             'Create first pane
             Dim pane As PropertyEnumerator = propGrid.AppendRootCategory(1, "General")

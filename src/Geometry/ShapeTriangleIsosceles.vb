@@ -94,16 +94,16 @@ Namespace Geometry
                 ' In whole-number mode, base 3 and height 4 give sqrt(9 + 16) = 5. Base 6 and
                 ' height 5 give sqrt(61) ≈ 7.81, which is stored as 8.
                 Case PerimeterAreaFractionalEnumeration.None
-                    tmpNumber1 = Math.Pow(CType(calculatedWholeNumber1, Double), 2)
-                    tmpNumber2 = Math.Pow(CType(calculatedWholeNumber2, Double), 2)
+                    tmpNumber1 = System.Math.Pow(CType(calculatedWholeNumber1, Double), 2)
+                    tmpNumber2 = System.Math.Pow(CType(calculatedWholeNumber2, Double), 2)
 
                     ' Add both parts together to complete the calculation, 
                     ' then take the square root
-                    hypotenuse1 = Math.Sqrt(tmpNumber1 + tmpNumber2)
+                    hypotenuse1 = System.Math.Sqrt(tmpNumber1 + tmpNumber2)
 
                     baseValue = CType(calculatedWholeNumber1, Decimal)
                     heightValue = CType(calculatedWholeNumber2, Decimal)
-                    hypotenuseValue = CType(Math.Round(hypotenuse1, 0), Decimal)
+                    hypotenuseValue = CType(System.Math.Round(hypotenuse1, 0), Decimal)
 
                 Case PerimeterAreaFractionalEnumeration.Decimals
                     ' Decimals mode scales the whole numbers by one tenth, so 37 and 24 become 3.7
@@ -112,33 +112,33 @@ Namespace Geometry
                     dec2 = CType((calculatedWholeNumber2 * 0.1), Decimal)
                     ' Math.Pow takes Double, so the Decimal values widen here. The root is
                     ' computed in Double and only the rounded result goes back to Decimal.
-                    tmpNumber1 = Math.Pow(dec1, 2)
-                    tmpNumber2 = Math.Pow(dec2, 2)
+                    tmpNumber1 = System.Math.Pow(dec1, 2)
+                    tmpNumber2 = System.Math.Pow(dec2, 2)
 
                     ' Add both parts together to complete the calculation, 
                     ' then take the square root
-                    hypotenuse1 = Math.Sqrt(tmpNumber1 + tmpNumber2)
+                    hypotenuse1 = System.Math.Sqrt(tmpNumber1 + tmpNumber2)
 
                     ' Mark decimal values as appropriate
                     baseValue = dec1
                     heightValue = dec2
                     ' The values 3.7 and 2.4 give sqrt(13.69 + 5.76) = sqrt(19.45) ≈ 4.4102, which
                     ' is stored as 4.41.
-                    hypotenuseValue = CType(Math.Round(hypotenuse1, 2), Decimal)
+                    hypotenuseValue = CType(System.Math.Round(hypotenuse1, 2), Decimal)
 
                 ' This computes the same whole numbers as None. Any fractional part comes only
                 ' from the numerators and denominators passed to each label below.
                 Case PerimeterAreaFractionalEnumeration.Common
-                    tmpNumber1 = Math.Pow(CType(calculatedWholeNumber1, Double), 2)
-                    tmpNumber2 = Math.Pow(CType(calculatedWholeNumber2, Double), 2)
+                    tmpNumber1 = System.Math.Pow(CType(calculatedWholeNumber1, Double), 2)
+                    tmpNumber2 = System.Math.Pow(CType(calculatedWholeNumber2, Double), 2)
 
                     ' Add both parts together to complete the calculation, 
                     ' then take the square root
-                    hypotenuse1 = Math.Sqrt(tmpNumber1 + tmpNumber2)
+                    hypotenuse1 = System.Math.Sqrt(tmpNumber1 + tmpNumber2)
 
                     baseValue = CType(calculatedWholeNumber1, Decimal)
                     heightValue = CType(calculatedWholeNumber2, Decimal)
-                    hypotenuseValue = CType(Math.Round(hypotenuse1, 0), Decimal)
+                    hypotenuseValue = CType(System.Math.Round(hypotenuse1, 0), Decimal)
 
             End Select
 

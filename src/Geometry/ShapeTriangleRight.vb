@@ -94,16 +94,16 @@ Namespace Geometry
                 ' Base 3 and side 4 give sqrt(9 + 16) = 5. Base 6 and side 5 give sqrt(61) ≈ 7.81,
                 ' which is stored as 8.
                 Case PerimeterAreaFractionalEnumeration.None
-                    tmpNumber1 = Math.Pow(CType(calculatedWholeNumber1, Double), 2)
-                    tmpNumber2 = Math.Pow(CType(calculatedWholeNumber2, Double), 2)
+                    tmpNumber1 = System.Math.Pow(CType(calculatedWholeNumber1, Double), 2)
+                    tmpNumber2 = System.Math.Pow(CType(calculatedWholeNumber2, Double), 2)
 
                     ' Add both parts together to complete the calculation, 
                     ' then take the square root
-                    hypotenuse1 = Math.Sqrt(tmpNumber1 + tmpNumber2)
+                    hypotenuse1 = System.Math.Sqrt(tmpNumber1 + tmpNumber2)
 
                     baseValue = CType(calculatedWholeNumber1, Decimal)
                     sideValue = CType(calculatedWholeNumber2, Decimal)
-                    hypotenuseValue = CType(Math.Round(hypotenuse1, 0), Decimal)
+                    hypotenuseValue = CType(System.Math.Round(hypotenuse1, 0), Decimal)
 
                 Case PerimeterAreaFractionalEnumeration.Decimals
                     ' Decimals mode scales by one tenth, so 37 and 24 become 3.7 and 2.4.
@@ -111,32 +111,32 @@ Namespace Geometry
                     dec2 = CType((calculatedWholeNumber2 * 0.1), Decimal)
                     ' Math.Pow takes Double, so the Decimal values widen here before the root is
                     ' taken.
-                    tmpNumber1 = Math.Pow(dec1, 2)
-                    tmpNumber2 = Math.Pow(dec2, 2)
+                    tmpNumber1 = System.Math.Pow(dec1, 2)
+                    tmpNumber2 = System.Math.Pow(dec2, 2)
 
                     ' Add both parts together to complete the calculation, 
                     ' then take the square root
-                    hypotenuse1 = Math.Sqrt(tmpNumber1 + tmpNumber2)
+                    hypotenuse1 = System.Math.Sqrt(tmpNumber1 + tmpNumber2)
 
                     ' Mark decimal values as appropriate
                     baseValue = dec1
                     sideValue = dec2
                     ' The values 3.7 and 2.4 give sqrt(19.45) ≈ 4.4102, which is stored as 4.41.
-                    hypotenuseValue = CType(Math.Round(hypotenuse1, 2), Decimal)
+                    hypotenuseValue = CType(System.Math.Round(hypotenuse1, 2), Decimal)
 
                 ' This computes the same whole numbers as None, and any fraction comes from the
                 ' numerators and denominators below.
                 Case PerimeterAreaFractionalEnumeration.Common
-                    tmpNumber1 = Math.Pow(CType(calculatedWholeNumber1, Double), 2)
-                    tmpNumber2 = Math.Pow(CType(calculatedWholeNumber2, Double), 2)
+                    tmpNumber1 = System.Math.Pow(CType(calculatedWholeNumber1, Double), 2)
+                    tmpNumber2 = System.Math.Pow(CType(calculatedWholeNumber2, Double), 2)
 
                     ' Add both parts together to complete the calculation, 
                     ' then take the square root
-                    hypotenuse1 = Math.Sqrt(tmpNumber1 + tmpNumber2)
+                    hypotenuse1 = System.Math.Sqrt(tmpNumber1 + tmpNumber2)
 
                     baseValue = CType(calculatedWholeNumber1, Decimal)
                     sideValue = CType(calculatedWholeNumber2, Decimal)
-                    hypotenuseValue = CType(Math.Round(hypotenuse1, 0), Decimal)
+                    hypotenuseValue = CType(System.Math.Round(hypotenuse1, 0), Decimal)
 
             End Select
 

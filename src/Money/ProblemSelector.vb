@@ -29,7 +29,7 @@ Namespace Money
             Me.DataGridView.Columns(0).ReadOnly = False
         End Sub
 
-        Private Sub ButtonOk_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonOk.Click
+        Private Sub ButtonOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonOk.Click
             ' Nothing is written back when no box is ticked. The button still sets DialogResult to
             ' OK, so FormClosing then shows the warning and keeps the dialog open.
             If Not Me.IsAtLeastOneActive() Then
@@ -55,7 +55,7 @@ Namespace Money
             Next
         End Sub
 
-        Private Sub CheckBoxSelect_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CheckBoxSelect.CheckedChanged
+        Private Sub CheckBoxSelect_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxSelect.CheckedChanged
             Dim isActive As Boolean = Me.CheckBoxSelect.Checked
 
             For Each row As DataGridViewRow In Me.DataGridView.Rows

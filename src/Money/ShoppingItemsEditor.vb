@@ -97,23 +97,23 @@ Namespace Money
 			End If
 		End Sub
 
-		Private Sub btnNew_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnNew.Click
+		Private Sub btnNew_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnNew.Click
 			Me.NewCollection()
 		End Sub
 
-		Private Sub btnOpen_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOpen.Click
+		Private Sub btnOpen_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOpen.Click
 			Me.OpenCollectionDialog()
 		End Sub
 
-		Private Sub btnRemoveRows_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnRemoveRows.Click
+		Private Sub btnRemoveRows_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRemoveRows.Click
 			Me.DeleteSelectedRows()
 		End Sub
 
-		Private Sub btnSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSave.Click
+		Private Sub btnSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSave.Click
 			Me.SaveCollection()
 		End Sub
 
-		Private Sub btnSaveAs_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSaveAs.Click
+		Private Sub btnSaveAs_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSaveAs.Click
 			Me.SaveCollectionAs()
 		End Sub
 
@@ -166,7 +166,7 @@ Namespace Money
 		''' Sets column 0 on every row. Each change raises CellValueChanged, so the document is
 		''' marked changed.
 		''' </summary>
-		Private Sub CheckBoxSelect_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CheckBoxSelect.CheckedChanged
+		Private Sub CheckBoxSelect_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxSelect.CheckedChanged
 			Dim check As Boolean = Me.CheckBoxSelect.Checked
 
 			Dim row As DataGridViewRow
@@ -741,7 +741,7 @@ Namespace Money
 			Me.btnSave.Enabled = True
 		End Sub
 
-		Private Sub btnAdd_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnAdd.Click
+		Private Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAdd.Click
 			If Me.DataIsValid() = True Then
 				Me.AddDataToGrid()
 			End If

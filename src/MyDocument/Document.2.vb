@@ -212,13 +212,13 @@ Namespace MyDocument
                 xtw.WriteComment(My.Resources.TextCompanyEmail)
                 xtw.WriteComment(My.Resources.MessageXMLWarning)
 
-                xtw.WriteStartElement("Document", "http://www.zallalor.example")
+                xtw.WriteStartElement("Document", "http://www.zallalor.com")
 
                 'Write the information about this version of MRS.
                 xtw = WriteApplicationInfo(xtw)
 
                 'Write the document properties to XML.
-                xtw.WriteStartElement("Properties", "http://www.zallalor.example")
+                xtw.WriteStartElement("Properties", "http://www.zallalor.com")
                 DocumentData.Properties.WriteGeneralProperties(xtw)
                 DocumentData.Properties.WriteHeaderProperties(xtw)
                 DocumentData.Properties.WriteFooterProperties(xtw)
@@ -227,7 +227,7 @@ Namespace MyDocument
                 xtw.WriteEndElement() 'properties
 
                 'Write the data sections and their element children.
-                xtw.WriteStartElement("Sections", "http://www.zallalor.example")
+                xtw.WriteStartElement("Sections", "http://www.zallalor.com")
                 For Each section As Section In DocumentData.Sections
                     ' The progress bar advances by 2 per section, plus 2 before and 2 after the
                     ' body.
@@ -254,7 +254,7 @@ Namespace MyDocument
         End Function
 
         Private Shared Function WriteApplicationInfo(ByVal writer As XmlTextWriter) As XmlTextWriter
-            writer.WriteStartElement("Info", "http://www.zallalor.example")
+            writer.WriteStartElement("Info", "http://www.zallalor.com")
 
             Dim versionMajor As Integer = My.Application.Info.Version.Major
             Dim versionMinor As Integer = My.Application.Info.Version.Minor
@@ -279,7 +279,7 @@ Namespace MyDocument
             thumbnail = Utilities.GetDocumentThumbnail(page)
             ' The Thumbnail element is omitted when no thumbnail could be produced.
             If Not thumbnail Is Nothing Then
-                writer.WriteStartElement("Thumbnail", "http://www.zallalor.example")
+                writer.WriteStartElement("Thumbnail", "http://www.zallalor.com")
                 writer.WriteElementString("image", XmlUtilities.ImageToBase64String(thumbnail))
                 writer.WriteEndElement()
             End If

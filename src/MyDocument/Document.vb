@@ -256,7 +256,7 @@ Partial Public Class Document
         End If
 
         ' Check to see if file exists.
-        msgOpen = OpenFileStreamReadOnly(fs, msg)
+        msgOpen = Utilities.OpenFileStreamReadOnly(fs, msg)
         ' An empty message means the stream opened; any text is an error message.
         If Not msgOpen = String.Empty Then
             Return False
@@ -325,7 +325,7 @@ Partial Public Class Document
         End If
 
         ' Check to see if file exists.
-        msgOpen = OpenFileStreamReadOnly(fs, msg)
+        msgOpen = Utilities.OpenFileStreamReadOnly(fs, msg)
         If Not msgOpen = String.Empty Then
             Return False
         End If
@@ -394,7 +394,7 @@ Partial Public Class Document
         End If
 
         ' Check to see if file exists.
-        msgOpen = OpenFileStreamReadOnly(fs, msg)
+        msgOpen = Utilities.OpenFileStreamReadOnly(fs, msg)
         If Not msgOpen = String.Empty Then
             Return False
         End If
@@ -623,7 +623,7 @@ Partial Public Class Document
         ' If read-write opening fails, the file is tried again read-only. This lets read-only or
         ' shared files still open.
         If Not msg = String.Empty Then
-            msg = OpenFileStreamReadOnly(fs, filePath)
+            msg = Utilities.OpenFileStreamReadOnly(fs, filePath)
             If Not msg = String.Empty Then
                 ' Unable to read file.
                 ShowWarningMessage(My.Resources.MessageDocumentFileCannotBeOpened + " " + msg)

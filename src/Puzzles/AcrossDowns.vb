@@ -218,7 +218,7 @@ Public Class AcrossDowns
     ''' Sets up an object after the document has been opened.
     ''' </summary>
     ''' <param name="width">The width of the ExerciseSetView client rectangle.</param>
-    Public Overrides Sub SetupAfterOpen(Optional ByVal width As Integer = 0)
+    Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
 
         ' Create exercise definitions.
         CreateExercises()

@@ -65,7 +65,7 @@ Public Class EditorMoneyUnitsControl
     End Sub
 
     ' Closes the Control
-    Private Sub ButtonOk_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonOk.Click
+    Private Sub ButtonOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonOk.Click
         ' Close needs Setup to have built the checkbox array and needs EditorService to be set.
         Me.Close()
     End Sub
