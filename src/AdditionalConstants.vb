@@ -36,10 +36,10 @@ End Enum
 ''' And. Before Or Between gives 1 + 8 = 9, and 0 means none chosen.
 ''' </summary>
 <Flags()> Public Enum BeforeAfterBetweenActivityTypeEnumerations
-    Before = 2 ^ 0
-    After = 2 ^ 1
-    BeforeAfter = 2 ^ 2
-    Between = 2 ^ 3
+    Before = CInt(2 ^ 0)
+    After = CInt(2 ^ 1)
+    BeforeAfter = CInt(2 ^ 2)
+    Between = CInt(2 ^ 3)
 End Enum
 #End Region
 
@@ -63,10 +63,10 @@ End Enum
 ''' moving a value between them needs an explicit conversion.
 ''' </summary>
 <Flags()> Public Enum TellingTimeClockFaceEnumerations
-    Standard = 2 ^ 0
-    Minimal = 2 ^ 1
-    RomanNumeral = 2 ^ 2
-    NoMinutes = 2 ^ 3
+    Standard = CInt(2 ^ 0)
+    Minimal = CInt(2 ^ 1)
+    RomanNumeral = CInt(2 ^ 2)
+    NoMinutes = CInt(2 ^ 3)
 End Enum
 
 Public Enum TellingTimeConversionEnumeration
@@ -89,10 +89,10 @@ Public Enum TellingTimeIncrementEnumeration
 End Enum
 
 <Flags()> Public Enum TimePassagesClockFaceEnumerations
-    Standard = 2 ^ 0
-    Minimal = 2 ^ 1
-    RomanNumeral = 2 ^ 2
-    NoMinutes = 2 ^ 3
+    Standard = CInt(2 ^ 0)
+    Minimal = CInt(2 ^ 1)
+    RomanNumeral = CInt(2 ^ 2)
+    NoMinutes = CInt(2 ^ 3)
 End Enum
 
 Public Enum TimePassagesIncrementEnumeration
@@ -118,6 +118,17 @@ End Enum
 Public Enum TimeFormat24HourEnumeration
     Colon
     NoColon
+End Enum
+
+''' <summary>
+''' The face code of one clock, as SelectedClockFaceArray gives it: the bit number of the face in
+''' TellingTimeClockFaceEnumerations and TimePassagesClockFaceEnumerations.
+''' </summary>
+Public Enum ClockFaceEnumeration
+    Standard
+    Minimal
+    Roman
+    NoMinutes
 End Enum
 #End Region
 
@@ -193,11 +204,11 @@ End Enum
 ''' Bit values do not equal the root: Two is 1 and Six is 16.
 ''' </summary>
 <Flags()> Public Enum RootTypeEnumerations
-    Two = 2 ^ 0
-    Three = 2 ^ 1
-    Four = 2 ^ 2
-    Five = 2 ^ 3
-    Six = 2 ^ 4
+    Two = CInt(2 ^ 0)
+    Three = CInt(2 ^ 1)
+    Four = CInt(2 ^ 2)
+    Five = CInt(2 ^ 3)
+    Six = CInt(2 ^ 4)
 End Enum
 #End Region
 
@@ -235,10 +246,10 @@ End Enum
 ''' holds exactly one. Its values (0 to 3) do not line up with these bits (1, 2, 4, 8).
 ''' </summary>
 <Flags()> Public Enum QuickFactsOperationEnumerations
-    Addition = 2 ^ 0
-    Subtraction = 2 ^ 1
-    Multiplication = 2 ^ 2
-    Division = 2 ^ 3
+    Addition = CInt(2 ^ 0)
+    Subtraction = CInt(2 ^ 1)
+    Multiplication = CInt(2 ^ 2)
+    Division = CInt(2 ^ 3)
 End Enum
 
 Public Enum QuickFactsOperationEnumeration
@@ -270,17 +281,17 @@ End Enum
 ''' Bits grow as the multiplier shrinks: OneThousand is 1 and OneThousandth is 32.
 ''' </summary>
 <Flags()> Public Enum MultiplierEnumerations
-    OneThousand = 2 ^ 0
-    OneHundred = 2 ^ 1
-    Ten = 2 ^ 2
-    OneTenth = 2 ^ 3
-    OneHundredth = 2 ^ 4
-    OneThousandth = 2 ^ 5
+    OneThousand = CInt(2 ^ 0)
+    OneHundred = CInt(2 ^ 1)
+    Ten = CInt(2 ^ 2)
+    OneTenth = CInt(2 ^ 3)
+    OneHundredth = CInt(2 ^ 4)
+    OneThousandth = CInt(2 ^ 5)
 End Enum
 
 <Flags()> Public Enum ZerosEnumerations
-    Ones = 2 ^ 0
-    Tens = 2 ^ 1
-    Hundreds = 2 ^ 2
+    Ones = CInt(2 ^ 0)
+    Tens = CInt(2 ^ 1)
+    Hundreds = CInt(2 ^ 2)
 End Enum
 #End Region

@@ -155,7 +155,7 @@ Public Class AdvancedDivision
         ' Clearing first makes a new set replace the old one instead of appending to it. The
         ' loop creates empty placeholders that GenerateNumberPairs fills afterwards.
         Me.NumberSet.Groups.Clear()
-        For index = 0 To NumberOfExercises - 1
+        For index As Integer = 0 To NumberOfExercises - 1
 
             ' Every group holds exactly two numbers: index 0 is the dividend and index 1 is
             ' the divisor. Every other method in this class indexes them that way.
@@ -269,7 +269,7 @@ Public Class AdvancedDivision
 
         Me.Items.Clear()
 
-        For index = 0 To Me.NumberSet.Groups.Count - 1
+        For index As Integer = 0 To Me.NumberSet.Groups.Count - 1
 
             Dim exercise As New AdvancedDivisionExercise(Me.NumberSet.Groups(index))
 

@@ -25,7 +25,7 @@ Public Class BasicAdditionExercise
 #Region " CalculateSolution "
 
     Public Overrides Sub CalculateSolution()
-        Operation = ArithmeticOperationsEnumeration.Addition
+        Operation = OperationsEnumeration.Addition
         Dim number1 As Number = NumberGroup.Numbers(0)
         Dim number2 As Number = NumberGroup.Numbers(1)
 

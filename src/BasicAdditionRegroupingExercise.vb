@@ -16,7 +16,7 @@ Public Class BasicAdditionRegroupingExercise
     ''' its decimal places come from the sum rather than from the addends.
     ''' </summary>
     Public Overrides Sub CalculateSolution()
-        Operation = BasicOperation.Addition
+        Operation = OperationsEnumeration.Addition
         With NumberGroup
             Dim number1 As Number = .Numbers(0)
             Dim number2 As Number = .Numbers(1)

@@ -67,9 +67,9 @@ Public Class FractionsSubtractionNumberProperties
 
         ' The subcategory is added under the caller's category with the caller's name, so several
         ' instances can appear in one grid.
-        subcategoryEnum = propGrid.AppendSubCategory(categoryEnum, PropertyGroupType.Default, subcategoryName)
+        subcategoryEnum = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
 
-        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyType.Boolean, "Use Whole Numbers", Me, "UseWholeNumbers", "")
+        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.CheckBox, "Use Whole Numbers", Me, "UseWholeNumbers", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEnum.Property.Value.Look = New PropertyCheckboxLook()
         ' All three settings here carry ExerciseSetGenerate, the same tag the exercise settings
@@ -77,11 +77,11 @@ Public Class FractionsSubtractionNumberProperties
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         propEnum.Property.Comment = "Specifies whether whole numbers are used to generate mixed numbers."
 
-        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyType.Number, "Range High", Me, "RangeHigh", "")
+        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         propEnum.Property.Comment = "Sets the high end of the value range. Valid values: 1 to 99."
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyType.Number, "Range Low", Me, "RangeLow", "")
+        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         propEnum.Property.Comment = "Sets the low end of the value range. Valid values: 1 to 99."
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 

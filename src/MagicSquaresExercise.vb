@@ -104,7 +104,7 @@ Public Class MagicSquaresExercise
         If width < Me.MyFlexTable.Width Then width = Me.MyFlexTable.Width
 
         Me.InnerWidth = width
-        Me.OuterWidth = width + Exercise.ExerciseNumberingAreaWidth
+        Me.OuterWidth = width + Me.ExerciseNumberingAreaWidth
         Me.InnerHeight = Me.MyFlexTable.Height + 2 + Me.MagicNumberLabel.Height
     End Sub
 
@@ -114,10 +114,10 @@ Public Class MagicSquaresExercise
 
     Public Overrides Sub SetLocationLeft(ByVal left As Integer, ByVal columnWidth As Integer)
         MyBase.SetLocationLeft(left, columnWidth)
-        Me.MyFlexTable.SetLocationLeft(left + Exercise.ExerciseNumberingAreaWidth)
-        Me.MagicNumberLabel.Left = left + Exercise.ExerciseNumberingAreaWidth
+        Me.MyFlexTable.SetLocationLeft(left + Me.ExerciseNumberingAreaWidth)
+        Me.MagicNumberLabel.Left = left + Me.ExerciseNumberingAreaWidth
         ' The answer value sits right after the caption on the same line.
-        Me.AnswerLabel.Left = left + Exercise.ExerciseNumberingAreaWidth + Me.MagicNumberLabel.Width
+        Me.AnswerLabel.Left = left + Me.ExerciseNumberingAreaWidth + Me.MagicNumberLabel.Width
     End Sub
 
     Public Overrides Sub SetLocationTop(ByVal top As Integer)

@@ -164,23 +164,23 @@ Public Class MultiplicandProperties
     Dim propEnum As VisualHint.SmartPropertyGrid.PropertyEnumerator = Nothing
     Dim minMaxRangeString As String
 
-    subcategoryEnum = propGrid.AppendSubCategory(categoryEnum, PropertyPriorityEnumeration.High, subcategoryName)
+    subcategoryEnum = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
 
     ' In an en-US culture this reads "-9,999,999,999,999 to 9,999,999,999,999". Keep it in step
     ' with the validator attributes on RangeHigh and RangeLow.
     minMaxRangeString = (-9999999999999L).ToString("N0", CultureInfo.CurrentCulture) & " to " & 9999999999999L.ToString("N0", CultureInfo.CurrentCulture)
 
-    propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyPriorityEnumeration.High, "Range High", Me, "RangeHigh", "")
+    propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
     propEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & minMaxRangeString
     ' Range and distribution are tagged ExerciseSetGenerate, while decimals and round are tagged
     ' ExerciseSetUpdate, the same split the multiplier uses.
     propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-    propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyPriorityEnumeration.High, "Range Low", Me, "RangeLow", "")
+    propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
     propEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & minMaxRangeString
     propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-    propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyPriorityEnumeration.Low, "Distribution", Me, "Distribution", "")
+    propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
     propEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
     propEnum.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook
     ' One display row per choice, so the two radio buttons, Normal and Balanced, each get their
@@ -190,7 +190,7 @@ Public Class MultiplicandProperties
     propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
     'Decimals added. Selecting any amount will create a number followed by the selected decimals.
-    propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyPriorityEnumeration.Exception, "Decimals", Me, "Decimals", "")
+    propEnum = propGrid.AppendProperty(subcategoryEnum, 8001, "Decimals", Me, "Decimals", "")
     propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
     propEnum.Property.Comment = "Sets the number of decimal places in each number."
     ' For currency the decimal count is not user-set; Edit fixes currency numbers at two places.
@@ -198,7 +198,7 @@ Public Class MultiplicandProperties
       propGrid.EnableProperty(propEnum, False)
     End If
 
-    propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyPriorityEnumeration.Medium, "Round", Me, "Round", "")
+    propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.CheckBox, "Round", Me, "Round", "")
     propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
     propEnum.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
     propEnum.Property.Comment = "Determines whether numbers are rounded down to highest value. Example: 289 becomes 200."

@@ -120,7 +120,7 @@ Partial Public Class TableDrillDivisionEditor
       Return Me.ValuesTable
 
     Catch exception As IndexOutOfRangeException
-      Handle(exception)
+      Exceptions.Handle(exception)
       Return Nothing
     End Try
   End Function

@@ -95,7 +95,7 @@ Partial Public Class TellingTime
         InitialPE = GetInitialProperties(propGrid)
 
         '   Add the property
-        PE = propGrid.AppendProperty(InitialPE, PropertyGroupLook.GroupBox, "Conversion", Me, "Conversion", "")
+        PE = propGrid.AppendProperty(InitialPE, PropertyIdEnumeration.RadioButton, "Conversion", Me, "Conversion", "")
         With PE
             .Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
             .Property.Value.Look = New PropertyRadioButtonLook
@@ -107,7 +107,7 @@ Partial Public Class TellingTime
 
         ' Tagged Generate, not Update, because changing the step changes which times are valid, so
         ' new times must be drawn.
-        PE = propGrid.AppendProperty(InitialPE, PropertyGroupLook.GroupBox, "Increments", Me, "Increments", "")
+        PE = propGrid.AppendProperty(InitialPE, PropertyIdEnumeration.RadioButton, "Increments", Me, "Increments", "")
         With PE
             .Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
             .Property.Value.Look = New PropertyRadioButtonLook
@@ -119,7 +119,7 @@ Partial Public Class TellingTime
 
         ' The 24-hour clock draws hours 0 to 23 and the 12-hour clock draws 1 to 12, so this also
         ' forces new times.
-        PE = propGrid.AppendProperty(InitialPE, PropertyGroupLook.GroupBox, "Clock Type", Me, "ClockType", "")
+        PE = propGrid.AppendProperty(InitialPE, PropertyIdEnumeration.RadioButton, "Clock Type", Me, "ClockType", "")
         With PE
             .Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
             .Property.Value.Look = New PropertyRadioButtonLook
@@ -129,7 +129,7 @@ Partial Public Class TellingTime
         End With
 
         ' Only changes how existing times are shown, so Update is enough.
-        PE = propGrid.AppendProperty(InitialPE, PropertyGroupLook.GroupBox, "24 Hour Clock Format", Me, "Format24Hour", "")
+        PE = propGrid.AppendProperty(InitialPE, PropertyIdEnumeration.RadioButton, "24 Hour Clock Format", Me, "Format24Hour", "")
         With PE
             .Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
             .Property.Value.Look = New PropertyRadioButtonLook
@@ -138,7 +138,7 @@ Partial Public Class TellingTime
             .Property.Comment = "Sets the the format for 24 hour time."
         End With
 
-        PE = propGrid.AppendProperty(InitialPE, PropertyGroupLook.List, "Clock Face", Me, "ClockFace", "")
+        PE = propGrid.AppendProperty(InitialPE, PropertyIdEnumeration.CheckBox, "Clock Face", Me, "ClockFace", "")
         With PE
             .Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             .Property.Value.Look = New PropertyCheckboxLook
@@ -147,7 +147,7 @@ Partial Public Class TellingTime
             .Property.Comment = "Sets the style of clock face. NOTE: If no clock faces are selected, the activity will default to the standard clock face."
         End With
 
-        PE = propGrid.AppendProperty(InitialPE, PropertyGroupLook.EditBox, "Clock Diameter", Me, "ClockDiameter", "")
+        PE = propGrid.AppendProperty(InitialPE, PropertyIdEnumeration.UpDownButton5, "Clock Diameter", Me, "ClockDiameter", "")
         With PE
             .Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             ' Only size changes, so a refresh is enough. Times and faces are kept.

@@ -676,10 +676,10 @@ Partial Friend Class Workspace
 
     Private Sub SetDocumentNumbering()
         If ActiveDocument Is Nothing Then Return
-        'Toggles the radio button for the numbering type (None, Exercise Set, Document)
+        'Toggles the radio button for the numbering type (None, Exercise Set, Exercise Set Letter, Document)
         If TabDocuments.TabPages.Count <= 0 OrElse TabDocuments.SelectedTab.Title = "Start Page" Then Exit Sub
-        ' The three items act as a radio group, so exactly one is checked. A numbering value not
-        ' listed here leaves the checks as they were.
+        ' The four items act as a radio group, so exactly one is checked.
+        MenuFormatNumSysExerciseSetLetter.Checked = False
         Select Case ActiveDocument.DocumentData.Properties.Numbering
             Case NumberingSystemEnumeration.None
                 MenuFormatNumSysNone.Checked = True
@@ -691,6 +691,11 @@ Partial Friend Class Workspace
                 MenuFormatNumSysNone.Checked = False
             Case NumberingSystemEnumeration.ExerciseSet
                 MenuFormatNumSysExerciseSet.Checked = True
+                MenuFormatNumSysDocument.Checked = False
+                MenuFormatNumSysNone.Checked = False
+            Case NumberingSystemEnumeration.ExerciseSetLetterOnly
+                MenuFormatNumSysExerciseSetLetter.Checked = True
+                MenuFormatNumSysExerciseSet.Checked = False
                 MenuFormatNumSysDocument.Checked = False
                 MenuFormatNumSysNone.Checked = False
         End Select

@@ -48,12 +48,12 @@ Namespace Algebra
     ''' </summary>
     <Flags()> _
     Public Enum OperationEnumerations
-        Addition = 2 ^ 0
-        Subtraction = 2 ^ 1
-        Multiplication = 2 ^ 2
-        Division = 2 ^ 3
-        MultiplicationAddition = 2 ^ 4
-        MultiplicationSubtraction = 2 ^ 5
+        Addition = CInt(2 ^ 0)
+        Subtraction = CInt(2 ^ 1)
+        Multiplication = CInt(2 ^ 2)
+        Division = CInt(2 ^ 3)
+        MultiplicationAddition = CInt(2 ^ 4)
+        MultiplicationSubtraction = CInt(2 ^ 5)
     End Enum
 
     Public Enum PreAlgebraVariableSideEnumeration

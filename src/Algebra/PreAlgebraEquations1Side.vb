@@ -36,7 +36,7 @@ Namespace Algebra
         End Property
 
         '*****
-        Private _operations As OperationEnumerations = Enums.OperationEnumerations.Addition
+        Private _operations As OperationEnumerations = OperationEnumerations.Addition
         <Browsable(True), _
         PropertyValueDisplayedAs( _
           New String() {"Addition", "Subtraction", _
@@ -398,38 +398,38 @@ Namespace Algebra
         Private Function GetSelectedOperations() As ArrayList
             Dim operationList As New ArrayList
 
-            If (Me.Operations And Enums.OperationEnumerations.Addition) = _
-              Enums.OperationEnumerations.Addition _
+            If (Me.Operations And OperationEnumerations.Addition) = _
+              OperationEnumerations.Addition _
             Then
                 operationList.Add("addition")
             End If
 
-            If (Me.Operations And Enums.OperationEnumerations.Division) = _
-              Enums.OperationEnumerations.Division _
+            If (Me.Operations And OperationEnumerations.Division) = _
+              OperationEnumerations.Division _
             Then
                 operationList.Add("division")
             End If
 
-            If (Me.Operations And Enums.OperationEnumerations.Multiplication) = _
-              Enums.OperationEnumerations.Multiplication _
+            If (Me.Operations And OperationEnumerations.Multiplication) = _
+              OperationEnumerations.Multiplication _
             Then
                 operationList.Add("multiplication")
             End If
 
-            If (Me.Operations And Enums.OperationEnumerations.MultiplicationAddition) = _
-              Enums.OperationEnumerations.MultiplicationAddition _
+            If (Me.Operations And OperationEnumerations.MultiplicationAddition) = _
+              OperationEnumerations.MultiplicationAddition _
             Then
                 operationList.Add("multiplicationAddition")
             End If
 
-            If (Me.Operations And Enums.OperationEnumerations.MultiplicationSubtraction) = _
-              Enums.OperationEnumerations.MultiplicationSubtraction _
+            If (Me.Operations And OperationEnumerations.MultiplicationSubtraction) = _
+              OperationEnumerations.MultiplicationSubtraction _
             Then
                 operationList.Add("multiplicationSubtraction")
             End If
 
-            If (Me.Operations And Enums.OperationEnumerations.Subtraction) = _
-              Enums.OperationEnumerations.Subtraction _
+            If (Me.Operations And OperationEnumerations.Subtraction) = _
+              OperationEnumerations.Subtraction _
             Then
                 operationList.Add("subtraction")
             End If

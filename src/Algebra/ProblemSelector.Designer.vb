@@ -90,7 +90,7 @@ Partial Class ProblemSelector
         '
         'ImageListSmallIcons
         '
-        Me.ImageListSmallIcons.ImageStream = CType(resources.GetObject("ImageListSmallIcons.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        Me.ImageListSmallIcons.Images.AddStrip(New System.Drawing.Bitmap(160, 16)) 'ten blank 16x16 placeholders; an ImageListStreamer resource cannot be written under Mono
         Me.ImageListSmallIcons.TransparentColor = System.Drawing.Color.Fuchsia
         Me.ImageListSmallIcons.Images.SetKeyName(0, "")
         Me.ImageListSmallIcons.Images.SetKeyName(1, "")

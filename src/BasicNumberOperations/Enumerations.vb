@@ -19,10 +19,10 @@ Namespace BasicNumberOperations
     ''' </summary>
     <Flags()> _
     Public Enum OperationEnumerations
-        Addition = 2 ^ 0
-        Subtraction = 2 ^ 1
-        Multiplication = 2 ^ 2
-        Division = 2 ^ 3
+        Addition = CInt(2 ^ 0)
+        Subtraction = CInt(2 ^ 1)
+        Multiplication = CInt(2 ^ 2)
+        Division = CInt(2 ^ 3)
     End Enum
 
     Public Enum OperationEnumeration

@@ -266,7 +266,7 @@ Namespace CircleDrills
             For Each evs As CircleDrillValueSet In Me.ValueSets
                 ' The operation must be set before CalculateSolution, since the solution depends
                 ' on it.
-                evs.Operation = Enums.OperationEnumeration.Divide
+                evs.Operation = Enums.OperationsEnumeration.Division
                 evs.CalculateSolution()
             Next
         End Sub
@@ -275,7 +275,7 @@ Namespace CircleDrills
             Me.Items.Clear()
             For iExerciseCount As Integer = 0 To Me.ValueSets.Count - 1
                 ' Create the exercise and add it to the item collection.
-                Dim ex As New CircleDrillExercise(Me.ValueSets(iExerciseCount), Enums.OperationEnumeration.Divide)
+                Dim ex As New CircleDrillExercise(Me.ValueSets(iExerciseCount), Enums.OperationsEnumeration.Division)
                 ' ExerciseIndex equals the position in Items. EditItem passes it to the answer
                 ' bank to find this exercise's entry.
                 ex.ExerciseIndex = iExerciseCount

@@ -282,7 +282,7 @@ Public Class CircleDrillMultiplication
     Private Sub SetSolutions()
         'After generating all the value sets, loop through all the value sets and set defaults.
         For Each valueSet As CircleDrillValueSet In ValueSets
-            valueSet.Operation = OperationEnumeration.Multiplication
+            valueSet.Operation = OperationsEnumeration.Multiplication
             valueSet.CalculateSolution()
         Next
     End Sub
@@ -295,7 +295,7 @@ Public Class CircleDrillMultiplication
         For cnt As Integer = 0 To ValueSets.Count - 1
             ' Each exercise keeps the position of its value set. EditItem uses that index to
             ' update the answer bank.
-            Dim newExercise As New CircleDrillExercise(ValueSets(cnt), OperationEnumeration.Multiplication)
+            Dim newExercise As New CircleDrillExercise(ValueSets(cnt), OperationsEnumeration.Multiplication)
             newExercise.ExerciseIndex = cnt
             'Add it to the collection
             Items.Add(newExercise)

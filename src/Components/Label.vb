@@ -609,7 +609,7 @@ Public Class XLabelCollection
     ''' <summary>
     ''' Returns the first label with a matching key, and Nothing when none matches.
     ''' </summary>
-    Public Overloads ReadOnly Property Item(ByVal key As String) As XLabel
+    Default Public Overloads ReadOnly Property Item(ByVal key As String) As XLabel
         Get
             For Each label As XLabel In Me
                 If label.Key = key Then

@@ -213,6 +213,42 @@ Public Class XLine
         _Y2 += topAdjustment
     End Sub
 
+    ''' <summary>
+    ''' Coordinates are scaled by zoom first and the offset is subtracted afterwards, as in
+    ''' XLabel.Draw. Style "division" adds the bracket of a long division: from the left end the
+    ''' arm curves down ArmHeight, bulging ArmDepth to the right. A hidden line draws nothing.
+    ''' </summary>
+    Public Sub Draw(ByVal graphics As Graphics, ByVal offsetLeft As Integer, ByVal offsetTop As Integer, ByVal zoom As Single)
+
+        If graphics Is Nothing Then
+            Throw New ArgumentNullException("graphics")
+        End If
+
+        If _Visible = False Then Exit Sub
+
+        Dim x1 As Single = _X1 * zoom - offsetLeft
+        Dim x2 As Single = _X2 * zoom - offsetLeft
+        Dim y1 As Single = _Y1 * zoom - offsetTop
+        Dim y2 As Single = _Y2 * zoom - offsetTop
+
+        Dim pen As New Pen(_Color, _Width * zoom)
+        pen.DashStyle = _Dashstyle
+
+        graphics.DrawLine(pen, x1, y1, x2, y2)
+
+        If _Style = "division" Then
+            Dim armHeight As Single = _ArmHeight * zoom
+            Dim armDepth As Single = _ArmDepth * zoom
+            graphics.DrawBezier(pen, x1, y1, _
+                                x1 + armDepth, y1 + armHeight / 3, _
+                                x1 + armDepth, y1 + armHeight * 2 / 3, _
+                                x1, y1 + armHeight)
+        End If
+
+        pen.Dispose()
+
+    End Sub
+
 
     ''' <summary>
     ''' Every field is a value type or a string, so this shallow copy can be changed without
@@ -273,7 +309,7 @@ Public Class XLineCollection
     ''' <summary>
     ''' Returns the first line with a matching key, and Nothing when none matches.
     ''' </summary>
-    Public Overloads ReadOnly Property Item(ByVal key As String) As XLine
+    Default Public Overloads ReadOnly Property Item(ByVal key As String) As XLine
         Get
             For Each line As XLine In Me
                 If line.Key = key Then

@@ -67,7 +67,7 @@ Partial Class FormEditCustomText
         '
         'ImageListSmallIcons
         '
-        Me.ImageListSmallIcons.ImageStream = CType(resources.GetObject("ImageListSmallIcons.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        Me.ImageListSmallIcons.Images.AddStrip(New System.Drawing.Bitmap(112, 16)) 'seven blank 16x16 placeholders; an ImageListStreamer resource cannot be written under Mono
         Me.ImageListSmallIcons.TransparentColor = System.Drawing.Color.Fuchsia
         Me.ImageListSmallIcons.Images.SetKeyName(0, "New.bmp")
         Me.ImageListSmallIcons.Images.SetKeyName(1, "Open.bmp")

@@ -176,6 +176,17 @@ Namespace Enums
         ButtonEditElementExtra2
         ButtonEditPolygonItems
         ButtonEditMoneyImages
+        ExerciseSetOptionsNumberingFrequencyFieldsOnDocument
+        ExerciseSetOptionsNumberingFrequencyNumberOfFieldsInNumber
+        ExerciseSetOptionsNumberingIfOnDocumentStartGlobalNumberingAtEachSection
+        TableSpacingTable_Column_Spacing
+        ' The ids below name rows by what they hold and share the value of the kind of row
+        ' they are: a check box, a plain value, the element edit button or an up-down box.
+        AnswerLine = CheckBox
+        RangeHigh = General
+        SelectProblems = ButtonEditElement
+        TextWrapping = UpDownButton5
+        ColumnSpacing = UpDownButton5
     End Enum
 
     Public Enum PropertyNameEnumeration
@@ -266,6 +277,15 @@ Namespace Enums
         BorderBottomSpacing
         NumberLine
         ReferenceList
+    End Enum
+
+    ''' <summary>
+    ''' ApplicationSettings.VerticalDivisionFormat: 0 draws the bracket over the dividend, 1 the
+    ''' divisor beside the dividend with the answer below.
+    ''' </summary>
+    Public Enum VerticalDivisionFormatEnumeration
+        Standard
+        NonStandard
     End Enum
 
     Public Enum HiddenValueDisplayStyleEnumeration

@@ -146,4 +146,93 @@ Public Class PrinterChangeEventArgs
 End Class
 
 #End Region
+
+#Region "Location event args"
+
+''' <summary>
+''' Carries the point of a click on the page display, in display pixels.
+''' </summary>
+<CLSCompliant(True)> _
+Public Class LocationEventArgs
+    Inherits System.EventArgs
+
+    Private _left As Integer
+    Private _top As Integer
+
+    Public Property Left() As Integer
+        Get
+            Return _left
+        End Get
+        Set(ByVal Value As Integer)
+            _left = Value
+        End Set
+    End Property
+
+    Public Property Top() As Integer
+        Get
+            Return _top
+        End Get
+        Set(ByVal Value As Integer)
+            _top = Value
+        End Set
+    End Property
+
+    Public Sub New(ByVal left As Integer, ByVal top As Integer)
+        Me._left = left
+        Me._top = top
+    End Sub
+
+End Class
+
+#End Region
+
+#Region "Click event args"
+
+''' <summary>
+''' Carries the point of a double-click on the page display and whether shift was held.
+''' </summary>
+<CLSCompliant(True)> _
+Public Class ClickEventArgs
+    Inherits System.EventArgs
+
+    Private _left As Integer
+    Private _top As Integer
+    Private _shiftDown As Boolean
+
+    Public Property Left() As Integer
+        Get
+            Return _left
+        End Get
+        Set(ByVal Value As Integer)
+            _left = Value
+        End Set
+    End Property
+
+    Public Property Top() As Integer
+        Get
+            Return _top
+        End Get
+        Set(ByVal Value As Integer)
+            _top = Value
+        End Set
+    End Property
+
+    Public Property ShiftDown() As Boolean
+        Get
+            Return _shiftDown
+        End Get
+        Set(ByVal Value As Boolean)
+            _shiftDown = Value
+        End Set
+    End Property
+
+    Public Sub New(ByVal left As Integer, ByVal top As Integer, ByVal shiftDown As Boolean)
+        Me._left = left
+        Me._top = top
+        Me._shiftDown = shiftDown
+    End Sub
+
+End Class
+
+#End Region
 End Namespace

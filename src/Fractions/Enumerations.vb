@@ -11,25 +11,25 @@ Namespace Fractions
     ''' </summary>
     <Flags()> _
     Public Enum FractionFormatEnumerations
-        Proper = 2 ^ 0
-        Improper = 2 ^ 1
-        ImproperNoRemainder = 2 ^ 2
+        Proper = CInt(2 ^ 0)
+        Improper = CInt(2 ^ 1)
+        ImproperNoRemainder = CInt(2 ^ 2)
     End Enum
 
     <Flags()> _
     Public Enum IncludeEnumerations
-        Proper = 2 ^ 0
-        Improper = 2 ^ 1
-        Equivalent = 2 ^ 2
-        WholeNumber = 2 ^ 3
+        Proper = CInt(2 ^ 0)
+        Improper = CInt(2 ^ 1)
+        Equivalent = CInt(2 ^ 2)
+        WholeNumber = CInt(2 ^ 3)
     End Enum
 
     <Flags()> _
     Public Enum OperationEnumerations
-        Addition = 2 ^ 0
-        Subtraction = 2 ^ 1
-        Multiplication = 2 ^ 2
-        Division = 2 ^ 3
+        Addition = CInt(2 ^ 0)
+        Subtraction = CInt(2 ^ 1)
+        Multiplication = CInt(2 ^ 2)
+        Division = CInt(2 ^ 3)
     End Enum
 #End Region
 

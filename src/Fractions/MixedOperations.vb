@@ -98,7 +98,7 @@ Public Class MixedOperations
 
         subcategoryEnum = GetInitialProperties(propGrid)
 
-        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyType.Boolean, "Answer Lines", Me, "AnswerLine", "")
+        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEnum.Property.Value.Look = New PropertyCheckboxLook()
         ' Answer lines are applied in RefreshStructure, which Refresh calls, so this setting
@@ -107,7 +107,7 @@ Public Class MixedOperations
         propEnum.Property.Tag = PropertyTagEnumeration.DocumentRefresh
         propEnum.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
-        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyType.Boolean, "Operations", Me, "Operations", "")
+        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.CheckBox, "Operations", Me, "Operations", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEnum.Property.Value.Look = New PropertyCheckboxLook()
         ' The height is one row per displayed operation name, so each of the four checkboxes gets
@@ -116,21 +116,21 @@ Public Class MixedOperations
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         propEnum.Property.Comment = "Selects the operations for the activity. NOTE: If no operation is selected, the activity will default to addition."
 
-        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyType.Number, "Denominators", Me, "Denominators", "")
+        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.General, "Denominators", Me, "Denominators", "")
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         propEnum.Property.Comment = "Sets the possible denominator values."
 
-        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyType.Boolean, "Common Denominators", Me, "CommonDenominators", "")
+        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.CheckBox, "Common Denominators", Me, "CommonDenominators", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEnum.Property.Value.Look = New PropertyCheckboxLook()
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         propEnum.Property.Comment = "Specifies whether denominators are common in each exercise."
 
-        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyType.Number, "Whole Number High", Me, "RangeHigh", "")
+        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.General, "Whole Number High", Me, "RangeHigh", "")
         propEnum.Property.Comment = "Sets the high end of the value range. Valid values: 1 to 99."
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyType.Number, "Whole Number Low", Me, "RangeLow", "")
+        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.General, "Whole Number Low", Me, "RangeLow", "")
         propEnum.Property.Comment = "Sets the low end of the value range. Valid values: 1 to 99."
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 

@@ -15,9 +15,9 @@ Namespace Geometry
     ''' </summary>
     <Flags()> _
     Public Enum PerimeterAreaPolygonEnumerations
-        Rectangles = 2 ^ 0
-        Triangles = 2 ^ 1
-        LShapes = 2 ^ 2
+        Rectangles = CInt(2 ^ 0)
+        Triangles = CInt(2 ^ 1)
+        LShapes = CInt(2 ^ 2)
     End Enum
 
     Public Enum PerimeterAreaTaskEnumeration

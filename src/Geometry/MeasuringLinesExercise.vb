@@ -46,7 +46,7 @@ Public Class MeasuringLinesExercise
         'whenever we change the font of the worksheet.
 
 
-        If font Is Nothing Then font = Global.Utilities.GetSafeWorksheetFont("Arial", 12, FontStyle.Regular)
+        If font Is Nothing Then font = Global.ZallaLor.MathResourceStudio.Math.Utilities.GetSafeWorksheetFont("Arial", 12, FontStyle.Regular)
 
         SolutionDisplay.Update(font, reducedFont, keyColor, keyColor)
         SolutionDisplay.Unit.Text = Me.ValueSet.Unit

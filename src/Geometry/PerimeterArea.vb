@@ -386,13 +386,13 @@ Public Class PerimeterArea
     Select Case selectedPolygons
       ' Polygons values are explicit combinations, so each group lists every combination that
       ' includes it.
-      Case PerimeterAreaPolygonEnumerations.Rectangles, PerimeterAreaPolygonEnumerations.RectanglesTriangles, PerimeterAreaPolygonEnumerations.RectanglesLShapes, PerimeterAreaPolygonEnumerations.RectanglesTrianglesLShapes
+      Case PerimeterAreaPolygonEnumerations.Rectangles, PerimeterAreaPolygonEnumerations.Rectangles Or PerimeterAreaPolygonEnumerations.Triangles, PerimeterAreaPolygonEnumerations.Rectangles Or PerimeterAreaPolygonEnumerations.LShapes, PerimeterAreaPolygonEnumerations.Rectangles Or PerimeterAreaPolygonEnumerations.Triangles Or PerimeterAreaPolygonEnumerations.LShapes
         shapeList.Add("rectangle")
     End Select
 
     'Triangles.
     Select Case selectedPolygons
-      Case PerimeterAreaPolygonEnumerations.Triangles, PerimeterAreaPolygonEnumerations.RectanglesTriangles, PerimeterAreaPolygonEnumerations.TrianglesLShapes, PerimeterAreaPolygonEnumerations.RectanglesTrianglesLShapes
+      Case PerimeterAreaPolygonEnumerations.Triangles, PerimeterAreaPolygonEnumerations.Rectangles Or PerimeterAreaPolygonEnumerations.Triangles, PerimeterAreaPolygonEnumerations.Triangles Or PerimeterAreaPolygonEnumerations.LShapes, PerimeterAreaPolygonEnumerations.Rectangles Or PerimeterAreaPolygonEnumerations.Triangles Or PerimeterAreaPolygonEnumerations.LShapes
         ' Each variant is its own entry in the list. With all three groups chosen, triangles make
         ' up 3 of the 6 entries.
         shapeList.Add("triangleRight")
@@ -402,7 +402,7 @@ Public Class PerimeterArea
 
     'L-Shapes.
     Select Case selectedPolygons
-      Case PerimeterAreaPolygonEnumerations.LShapes, PerimeterAreaPolygonEnumerations.RectanglesLShapes, PerimeterAreaPolygonEnumerations.TrianglesLShapes, PerimeterAreaPolygonEnumerations.RectanglesTrianglesLShapes
+      Case PerimeterAreaPolygonEnumerations.LShapes, PerimeterAreaPolygonEnumerations.Rectangles Or PerimeterAreaPolygonEnumerations.LShapes, PerimeterAreaPolygonEnumerations.Triangles Or PerimeterAreaPolygonEnumerations.LShapes, PerimeterAreaPolygonEnumerations.Rectangles Or PerimeterAreaPolygonEnumerations.Triangles Or PerimeterAreaPolygonEnumerations.LShapes
         shapeList.Add("shapeLA")
         shapeList.Add("shapeLB")
     End Select

@@ -39,6 +39,14 @@ Namespace Money
         Mixed
     End Enum
 
+    ''' <summary>
+    ''' The side of one coin or note as MoneyUnit.UnitSide holds it: 0 draws the obverse.
+    ''' </summary>
+    Public Enum CoinImageSideEnumeration
+        Obverse
+        Reverse
+    End Enum
+
     Public Enum MoneyInWordsCurrencyEnumeration
         Dollar
         Pound

@@ -530,7 +530,7 @@ Partial Public Class Document
         Dim message As String = String.Empty
         Dim detail As String = String.Empty
         Dim activeExerciseSet As ExerciseSet
-        Dim eolMarker As String = Constants.vbCrLf
+        Dim eolMarker As String = vbCrLf
         message = My.Resources.MessageDuplicateExercises & eolMarker & eolMarker
         For i As Integer = 0 To DocumentData.Sections.Count - 1
             For Each element As Element In DocumentData.Sections(i).DataElements

@@ -136,7 +136,7 @@ Public Class AcrossDowns
 
         ' ExerciseSet properties.
         ' Operation.
-        property1 = propGrid.AppendProperty(propEnum, PropertyFeelEnumeration.RadioButton, "Operation", Me, "Operation", "")
+        property1 = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.RadioButton, "Operation", Me, "Operation", "")
         With property1.Property
             .Feel = propGrid.GetRegisteredFeel("radiobutton")
             .Value.Look = New PropertyRadioButtonLook()
@@ -152,17 +152,17 @@ Public Class AcrossDowns
             (999).ToString("N0", CultureInfo.CurrentCulture)
         ' The "-999 to 999" text must match the PropertyValidatorMinMax bounds on RangeHigh and
         ' RangeLow.
-        property1 = propGrid.AppendProperty(propEnum, PropertyFeelEnumeration.Integer, "Range High", Me, "RangeHigh", "")
+        property1 = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         property1.Property.Comment = "Sets the high end of the value range. Valid values: " & validValues
         property1.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         ' Range low.
-        property1 = propGrid.AppendProperty(propEnum, PropertyFeelEnumeration.Integer, "Range Low", Me, "RangeLow", "")
+        property1 = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         property1.Property.Comment = "Sets the low end of the value range. Valid values: " & validValues
         property1.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         ' Cell Size
-        property1 = propGrid.AppendProperty(propEnum, PropertyFeelEnumeration.EditUpDown, "Cell Size", Me, "CellSize", "")
+        property1 = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.UpDownButton5, "Cell Size", Me, "CellSize", "")
         With property1.Property
             .Feel = propGrid.GetRegisteredFeel("editupdown")
             .Comment = "Sets the cell size in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). " & _

@@ -624,7 +624,7 @@ Public Class RatioConversionsTable
 					Case 0
 						Me._rows(temp1 + 1).Cells(temp2).Text = ratioValues(temp1).IndexValue
 					Case 1
-						Me._rows(temp1 + 1).Cells(temp2).Text = ratioValues(temp1).Ratio
+						Me._rows(temp1 + 1).Cells(temp2).Text = ratioValues(temp1).RatioValue
 						Me._rows(temp1 + 1).Cells(temp2).Answer = ratioValues(temp1).RatioHidden
 					Case 2
 						Me._rows(temp1 + 1).Cells(temp2).Text = ratioValues(temp1).FractionValue

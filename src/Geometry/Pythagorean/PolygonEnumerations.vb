@@ -11,9 +11,9 @@ Namespace Geometry.Pythagorean
     ''' </summary>
     <Flags()> _
    Public Enum PolygonEnumerations
-        Rectangles = 2 ^ 0
-        Triangles = 2 ^ 1
-        LShapes = 2 ^ 2
+        Rectangles = CInt(2 ^ 0)
+        Triangles = CInt(2 ^ 1)
+        LShapes = CInt(2 ^ 2)
     End Enum
 #End Region
 

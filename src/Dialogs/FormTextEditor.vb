@@ -1,0 +1,20 @@
+Namespace Dialogs
+''' <summary>
+''' Edits the text of a title or a text block. MyText is the text in the box; the caller sets it
+''' before ShowDialog and reads it back after OK.
+''' </summary>
+Public Class FormTextEditor
+
+    Public Property MyText() As String
+        Get
+            Return TextBoxText.Text
+        End Get
+        Set(ByVal value As String)
+            TextBoxText.Text = value
+            ' The whole text starts selected, so typing replaces it.
+            TextBoxText.SelectAll()
+        End Set
+    End Property
+
+End Class
+End Namespace

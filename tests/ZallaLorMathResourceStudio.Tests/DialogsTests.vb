@@ -1,0 +1,170 @@
+Imports ZallaLor.MathResourceStudio
+Imports ZallaLor.MathResourceStudio.AdvancedOps
+Imports ZallaLor.MathResourceStudio.DocData
+Imports ZallaLor.MathResourceStudio.Dialogs
+Imports ZallaLor.MathResourceStudio.Enums
+Imports ZallaLor.MathResourceStudio.Properties.Common
+Imports ZallaLor.MathResourceStudio.PropertyForms
+
+''' <summary>
+''' The set-option dialogs, the spelling check and the patterns editor, shown modally as the
+''' program shows them, with the user's part played once they are on screen.
+''' </summary>
+Public Class DialogsTests
+
+    ''' <summary>
+    ''' Shows the dialog with ShowDialog and runs the user's edits once it is on screen.
+    ''' </summary>
+    Private Shared Function ShowAndEdit(ByVal dialog As Form, ByVal edit As Action) As DialogResult
+        AddHandler dialog.Shown, Sub() dialog.BeginInvoke(edit)
+        Return dialog.ShowDialog()
+    End Function
+
+    ''' <summary>
+    ''' While a modal loop runs, acts on each visible form of type T, and closes any other
+    ''' visible form (message boxes) after the dialog.
+    ''' </summary>
+    Private Shared Function StartUser(Of T As Form)(ByVal act As Action(Of T)) As System.Windows.Forms.Timer
+        Dim timer As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   For Each form As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).ToList()
+                                       If TypeOf form Is T Then act(DirectCast(form, T)) Else form.Close()
+                                   Next
+                               End Sub
+        timer.Start()
+        Return timer
+    End Function
+
+    <Fact>
+    Public Sub PropertyForms_ReturnThePropertiesTheyWereGiven_ChangedAsEdited()
+        Dim instructions As New SetInstructions With {.Text = "Find the sum."}
+        Dim instructionsForm As New FormEditInstructions()
+        instructionsForm.LoadProperties(instructions)
+        Assert.Equal(DialogResult.OK, ShowAndEdit(instructionsForm, Sub()
+                                                                        instructionsForm.TextBoxText.Text = "Find the difference."
+                                                                        instructionsForm.NumericUpDownSpacing.Value = 20
+                                                                        instructionsForm.ButtonOk.PerformClick()
+                                                                    End Sub))
+        Dim editedInstructions As SetInstructions = instructionsForm.UpdatedProperties()
+        Assert.Equal("Find the difference.", editedInstructions.Text)
+        Assert.Equal(20, editedInstructions.Spacing)
+        Assert.Same(instructions.MyFont, editedInstructions.MyFont)
+        Assert.Equal("Find the sum.", instructions.Text)
+
+        Dim numberingForm As New FormEditNumbering()
+        numberingForm.LoadProperties(New NumberingProperties())
+        ShowAndEdit(numberingForm, Sub()
+                                       numberingForm.RadioButtonByColumn.Checked = True
+                                       numberingForm.ComboBoxStyle.SelectedIndex = 2
+                                       numberingForm.ButtonOk.PerformClick()
+                                   End Sub)
+        Assert.Equal(NumberingDirectionEnumeration.ByColumn, numberingForm.UpdatedProperties().Direction)
+        Assert.Equal(NumberingStyle.Circle, numberingForm.UpdatedProperties().Style)
+
+        Dim answerBank As New AnswerBank()
+        Dim answerBankForm As New FormEditAnswerBank()
+        answerBankForm.LoadProperties(answerBank)
+        ShowAndEdit(answerBankForm, Sub()
+                                        answerBankForm.CheckBoxVisible.Checked = True
+                                        answerBankForm.ComboBoxColumns.SelectedItem = "3"
+                                        answerBankForm.ComboBoxNumbering.SelectedItem = "Numeric"
+                                        answerBankForm.NumericUpDownPaddingLeft.Value = 9
+                                        answerBankForm.ButtonOk.PerformClick()
+                                    End Sub)
+        Dim editedAnswerBank As AnswerBank = answerBankForm.UpdatedProperties()
+        Assert.True(editedAnswerBank.Visible)
+        Assert.Equal({"3", "Numeric"}, {editedAnswerBank.Columns, editedAnswerBank.Numbering})
+        Assert.Equal(9, editedAnswerBank.Padding.Left)
+        ' The bank on the page keeps its padding until the caller assigns the edited bank.
+        Assert.Equal(5, answerBank.Padding.Left)
+
+        Dim appearance As New AppearanceProperties()
+        Dim appearanceForm As New FormEditAppearance()
+        appearanceForm.LoadProperties(appearance, "Auto")
+        ShowAndEdit(appearanceForm, Sub()
+                                        appearanceForm.ComboBoxExercisesPerRow.SelectedItem = "4"
+                                        appearanceForm.NumericUpDownRowSpacing.Value = 40
+                                        appearanceForm.NumericUpDownPaddingTop.Value = 7
+                                        appearanceForm.ButtonOk.PerformClick()
+                                    End Sub)
+        Assert.Equal("4", appearanceForm.AcquireExercisesPerRow())
+        Assert.Equal(40, appearanceForm.UpdatedProperties().RowSpacing)
+        Assert.Equal(7, appearanceForm.UpdatedProperties().Padding.Top)
+        Assert.Equal(0, appearance.Padding.Top)
+
+        ' Cancel returns the border as it was given.
+        Dim borderForm As New FormEditBorder()
+        borderForm.LoadProperties(New BorderProperties With {.LineWidth = 1})
+        Assert.Equal(DialogResult.Cancel, ShowAndEdit(borderForm, Sub()
+                                                                      borderForm.NumericUpDownWidth.Value = 3
+                                                                      borderForm.ButtonCancel.PerformClick()
+                                                                  End Sub))
+        Assert.Equal(1, borderForm.UpdatedProperties().LineWidth)
+        Dim borderFormOk As New FormEditBorder()
+        borderFormOk.LoadProperties(New BorderProperties With {.LineWidth = 1})
+        ShowAndEdit(borderFormOk, Sub()
+                                      borderFormOk.CheckBoxLeft.Checked = False
+                                      borderFormOk.NumericUpDownWidth.Value = 3
+                                      borderFormOk.ButtonOk.PerformClick()
+                                  End Sub)
+        Assert.False(borderFormOk.UpdatedProperties().Left)
+        Assert.Equal(3, borderFormOk.UpdatedProperties().LineWidth)
+    End Sub
+
+    <Fact>
+    Public Sub SpellCheck_ChangesRecieveToReceive_ThenFindsNothing()
+        ApplicationSettings.Dictionary = "English (U.S.)"
+        Dim grid As New DataGridView()
+        grid.Columns.Add("Items", "Items")
+        grid.Rows.Add("What has keys but can't open locks?")
+        grid.Rows.Add("I recieve it every day.")
+        Dim spellCheck As New FSpellCheck()
+        spellCheck.SetupSpellchecker()
+
+        ' The user accepts the first suggestion for each word shown.
+        Dim wordsShown As New List(Of String)
+        Using user As System.Windows.Forms.Timer = StartUser(Of FSpellCheck)(Sub(dialog)
+                                                                                wordsShown.Add(dialog.TextBoxNotInDictionary.SelectedText)
+                                                                                dialog.ButtonChange.PerformClick()
+                                                                            End Sub)
+            Assert.Same(grid, spellCheck.SpellCheckGrid(grid))
+            Assert.Equal({"recieve"}, wordsShown)
+            Assert.Equal("I receive it every day.", grid.Rows(1).Cells(0).Value)
+
+            spellCheck.SpellCheckGrid(grid)
+            Assert.Equal(1, wordsShown.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PatternsEditor_AddedPatternIsUsedByTheNextGeneration()
+        Dim patternsFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "patterns-" & Guid.NewGuid().ToString("N") & ".xml")
+        ApplicationSettings.MultipleOpsPatternsFilePath = patternsFile
+        Try
+            Dim multipleOperations As New MultipleOperations With {.BlockMessages = True}
+            ' The user unticks every pattern, adds one and presses OK.
+            Using user As System.Windows.Forms.Timer = StartUser(Of PatternsEditor)(Sub(editor)
+                                                                                       For Each row As DataGridViewRow In editor.DataGridViewPatterns.Rows
+                                                                                           row.Cells(0).Value = False
+                                                                                       Next
+                                                                                       editor.TextBoxPattern.Text = "n * n * n * n"
+                                                                                       editor.ButtonAdd.PerformClick()
+                                                                                       editor.ButtonOk.PerformClick()
+                                                                                   End Sub)
+                Assert.True(multipleOperations.EditItem(PropertyIdEnumeration.ButtonEditElement))
+            End Using
+            Assert.NotEmpty(multipleOperations.Expressions)
+            Assert.All(multipleOperations.Expressions, Sub(expression) Assert.Equal("n * n * n * n", expression.Pattern))
+
+            ' The patterns file holds the new list, so a new set generates from it as well.
+            Dim nextSet As New MultipleOperations With {.BlockMessages = True}
+            nextSet.ExerciseSetGenerate()
+            Assert.NotEmpty(nextSet.Expressions)
+            Assert.All(nextSet.Expressions, Sub(expression) Assert.Equal("n * n * n * n", expression.Pattern))
+        Finally
+            ApplicationSettings.MultipleOpsPatternsFilePath = String.Empty
+            IO.File.Delete(patternsFile)
+        End Try
+    End Sub
+
+End Class

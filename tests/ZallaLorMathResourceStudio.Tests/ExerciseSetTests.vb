@@ -1,0 +1,101 @@
+Imports System.IO
+Imports System.Xml
+Imports System.Xml.XPath
+Imports ZallaLor.MathResourceStudio
+Imports ZallaLor.MathResourceStudio.DocData
+Imports ZallaLor.MathResourceStudio.Items
+Imports ZallaLor.MathResourceStudio.MyDocument
+
+Public Class ExerciseSetTests
+
+    ''' <summary>
+    ''' Adds a Basic Addition set the way the program does and returns it.
+    ''' </summary>
+    Private Shared Function AddBasicAddition() As BasicAddition
+        Dim document As New Document()
+        document.AddSetElement("Basic Addition", True)
+        Return CType(document.DocumentData.Sections(0).DataElements(0), BasicAddition)
+    End Function
+
+    Private Shared Function Pairs(ByVal exerciseSet As BasicAddition) As List(Of String)
+        Dim result As New List(Of String)
+        For Each exercise As BasicAdditionExercise In exerciseSet.Items
+            result.Add(exercise.NumberGroup.Numbers(0).GeneratedValue & "+" & exercise.NumberGroup.Numbers(1).GeneratedValue)
+        Next
+        Return result
+    End Function
+
+    Private Shared Function BankAnswers(ByVal exerciseSet As ExerciseSet) As List(Of String)
+        Return exerciseSet.AnswerBank.Items.Cast(Of AnswerBankItem)().Select(Function(entry) entry.FormattedValue).ToList()
+    End Function
+
+    <Fact>
+    Public Sub AddedBasicAdditionHasCorrectSumsAndAnAnswerBankOfThem()
+        Dim exerciseSet As BasicAddition = AddBasicAddition()
+
+        Assert.Equal(exerciseSet.NumberOfExercises, exerciseSet.Items.Count)
+        Dim answers As New List(Of String)
+        For Each exercise As BasicAdditionExercise In exerciseSet.Items
+            Dim numbers = exercise.NumberGroup.Numbers
+            Assert.Equal(CDec(numbers(0).GeneratedValue + numbers(1).GeneratedValue), exercise.NumberGroup.Solution.DecimalValue)
+            answers.Add(exercise.AcquireFormattedSolution())
+        Next
+
+        Dim bank As List(Of String) = BankAnswers(exerciseSet)
+        answers.Sort()
+        bank.Sort()
+        Assert.Equal(answers, bank)
+    End Sub
+
+    <Fact>
+    Public Sub WrittenSetReadsBackWithTheSameExercisesAndAnswerBank()
+        Dim original As BasicAddition = AddBasicAddition()
+        Dim text As New StringWriter()
+        Dim writer As New XmlTextWriter(text)
+        original.WriteElement(writer)
+        writer.Flush()
+
+        ' Read as Document.ReadElements does: an iterator over the children of the set's element.
+        Dim xml As New XmlDocument()
+        xml.LoadXml(text.ToString())
+        Dim elementIterator As XPathNodeIterator = xml.CreateNavigator().SelectDescendants("BasicAddition", "http://www.zallalor.com", False)
+        Assert.True(elementIterator.MoveNext())
+        Dim reloaded As New BasicAddition()
+        reloaded.ReadElement(elementIterator.Current.SelectChildren(XPathNodeType.Element))
+        reloaded.SetupAfterOpen(600)
+
+        Assert.Equal(Pairs(original), Pairs(reloaded))
+        Assert.Equal(BankAnswers(original), BankAnswers(reloaded))
+    End Sub
+
+    <Fact>
+    Public Sub ShuffleKeepsTheSameExercisesInAnotherOrder()
+        Dim exerciseSet As BasicAddition = AddBasicAddition()
+        Dim before As List(Of Item) = exerciseSet.Items.ToList()
+
+        exerciseSet.Shuffle()
+
+        Dim after As List(Of Item) = exerciseSet.Items.ToList()
+        Assert.Equal(before.Count, after.Count)
+        Assert.True(before.All(Function(exercise) after.Contains(exercise)))
+        Assert.False(before.SequenceEqual(after))
+    End Sub
+
+    <Fact>
+    Public Sub FixedExercisesPerRowLaysOutRowsOfThatManyBelowTheInstructions()
+        Dim exerciseSet As BasicAddition = AddBasicAddition()
+        exerciseSet.ExercisesPerRow = "4"
+        Dim column As New DisplayColumn()
+        column.Width = 700
+
+        exerciseSet.AddToDisplayColumn(column)
+
+        ' The answer bank is hidden by default, so only instructions and exercise rows remain.
+        Dim rows = column.Elements(0).Rows
+        Assert.Equal(4, exerciseSet.MyExercisesPerRow)
+        Assert.Equal(1 + (exerciseSet.Items.Count + 3) \ 4, rows.Count)
+        Assert.True(rows(0).MyItems.Cast(Of Item)().Any(Function(entry) entry.ItemType = Enums.ItemTypeEnumeration.Instructions))
+        Assert.Equal(4, rows(1).MyItems.Count)
+    End Sub
+
+End Class

@@ -1,0 +1,80 @@
+Imports System.Globalization
+Imports System.Reflection
+Imports ZallaLor.MathResourceStudio
+Imports ZallaLor.MathResourceStudio.DocData
+Imports ZallaLor.MathResourceStudio.Enums
+Imports ZallaLor.MathResourceStudio.MyDocument
+
+Public Class OwnTypesTests
+
+    ''' <summary>
+    ''' The place a round-to entry stands for: "Hundred (100)" gives 100.
+    ''' </summary>
+    Private Shared Function PlaceOf(ByVal roundTo As String) As Decimal
+        Dim inBrackets As String = roundTo.Substring(roundTo.IndexOf("("c) + 1).TrimEnd(")"c)
+        Return Decimal.Parse(inBrackets, CultureInfo.InvariantCulture)
+    End Function
+
+    <Fact>
+    Public Sub AddedRoundingNumbersSetHasTheRoundedValuesAsAnswers()
+        Dim document As New Document()
+        document.SetupNewDocument()
+        document.AddSetElement("Rounding Numbers", True)
+        Dim roundingSet As RoundingNumbers = DirectCast(document.AcquireActiveDataSection().AcquireActiveDataElement(), RoundingNumbers)
+
+        Assert.Equal(roundingSet.NumberOfExercises, roundingSet.Items.Count)
+        For i As Integer = 0 To roundingSet.ValueSets.Count - 1
+            Dim valueSet As RoundingNumbersValueSet = roundingSet.ValueSets(i)
+            Dim place As Decimal = PlaceOf(valueSet.RoundTo)
+            Dim rounded As Decimal = Decimal.Round(valueSet.DecimalValue / place, MidpointRounding.AwayFromZero) * place
+            Dim exercise As RoundingNumbersExercise = DirectCast(roundingSet.Items(i), RoundingNumbersExercise)
+            Assert.Equal(rounded.ToString("n0", CultureInfo.CurrentCulture), exercise.AcquireFormattedSolution())
+        Next
+    End Sub
+
+    <Theory>
+    <InlineData(RoundingMethodEnumeration.Common, 1300)>
+    <InlineData(RoundingMethodEnumeration.Unbiased, 1200)>
+    Public Sub MidpointIsRoundedByTheRoundingMethodAtTheUnderlinedDigit(ByVal method As RoundingMethodEnumeration, ByVal expected As Integer)
+        Dim roundingSet As New RoundingNumbers()
+        roundingSet.RangeLow = 1250
+        roundingSet.RangeHigh = 1250
+        roundingSet.NumberOfExercises = 1
+        roundingSet.RoundingMethod = method
+        For Each place As PatternItem In roundingSet.RoundToCollection
+            place.Active = (place.Value = "Hundred (100)")
+        Next
+
+        roundingSet.GenerateNewData()
+        roundingSet.CreateExercises()
+
+        Dim underlined As Digit = roundingSet.ValueSets(0).DigitizedNumber.Digits.Single(Function(digit) digit.Selected)
+        Assert.Equal("2", underlined.StringValue)
+        Dim exercise As RoundingNumbersExercise = DirectCast(roundingSet.Items(0), RoundingNumbersExercise)
+        Assert.Equal(expected.ToString("n0", CultureInfo.CurrentCulture), exercise.AcquireFormattedSolution())
+    End Sub
+
+    <Fact>
+    Public Sub ClickAtAnElementsPlaceMakesItTheActiveElement()
+        Dim document As New Document()
+        document.SetupNewDocument()
+        document.AddDesignElement("Title")
+        document.AddDesignElement("Text Block")
+        Dim section As Section = document.AcquireActiveDataSection()
+        Dim title As Element = section.DataElements(0)
+        Assert.Equal(1, section.ActiveDataElementIndex)
+
+        ' The middle of the title's place on the first page, in display pixels.
+        Dim segment As PageElementSegment = document.DocumentPages.Pages(0).SectionSegments(0).Columns(0).ElementSegments.First(Function(s) s.DataElementIndex = 0)
+        Dim x As Integer = CInt((segment.Left + segment.Width \ 2) * document.DocumentZoom)
+        Dim y As Integer = CInt((segment.Top + segment.Height \ 2) * document.DocumentZoom)
+
+        ' The click as the page's picture box reports it to the document window.
+        Dim onMouseClick As MethodInfo = GetType(Control).GetMethod("OnMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic)
+        onMouseClick.Invoke(document.DocInterface.PicBoxDisplay, New Object() {New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
+
+        Assert.Equal(0, section.ActiveDataElementIndex)
+        Assert.Same(title, document.DocumentData.SelectedObject)
+    End Sub
+
+End Class
