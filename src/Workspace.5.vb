@@ -46,13 +46,18 @@ Partial Friend Class Workspace
 
         ' From here on the resize handlers store the pane width and recalculate the zoom.
         m_blockOnLoad = False
+    End Sub
 
-        If Not ApplicationSettings.IntroductionShown Then
-            ' Set first, so the introduction is shown only once even if it is closed early.
-            ApplicationSettings.IntroductionShown = True
-            Dim introductionForm As New Introduction
-            introductionForm.ShowDialog()
-        End If
+    ''' <summary>
+    ''' The introduction opens once, at the first start, when the main window (and no longer the
+    ''' splash screen) is on the screen.
+    ''' </summary>
+    Private Sub Workspace_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+        If ApplicationSettings.IntroductionShown Then Return
+        ' Set first, so the introduction is shown only once even if it is closed early.
+        ApplicationSettings.IntroductionShown = True
+        Dim introductionForm As New Introduction
+        introductionForm.ShowDialog(Me)
     End Sub
 
     ''' <summary>

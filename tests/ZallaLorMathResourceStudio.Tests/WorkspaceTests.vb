@@ -40,13 +40,15 @@ Public Class WorkspaceTests
     End Sub
 
     ''' <summary>
-    ''' Closes the test's documents without the save question.
+    ''' Closes the program's window as File > Exit does, after marking the test's documents saved
+    ''' so that no question is asked. The next test gets a new window.
     ''' </summary>
-    Private Shared Sub CloseDocuments(ByVal form As Workspace)
+    Private Shared Sub CloseWorkspace(ByVal form As Workspace)
         For Each doc As Document In form.Documents
             doc.DocumentChanged = False
         Next
-        form.CloseAllToolStripMenuItem.PerformClick()
+        form.MenuFileExit.PerformClick()
+        form.Dispose()
     End Sub
 
     Private Shared Function Elements(ByVal doc As Document) As List(Of Element)
@@ -72,7 +74,7 @@ Public Class WorkspaceTests
             Assert.IsType(Of BasicAddition)(added)
             Assert.NotEmpty(added.Items)
         Finally
-            CloseDocuments(form)
+            CloseWorkspace(form)
         End Try
     End Sub
 
@@ -95,7 +97,7 @@ Public Class WorkspaceTests
             Assert.NotEmpty(exercises)
             Assert.Equal(exercises, Solutions(form.ActiveDocument))
         Finally
-            CloseDocuments(form)
+            CloseWorkspace(form)
             File.Delete(filePath)
         End Try
     End Sub
@@ -116,7 +118,7 @@ Public Class WorkspaceTests
             form.MenuEditUndo.PerformClick()
             Assert.IsType(Of BasicAddition)(Assert.Single(Elements(doc)))
         Finally
-            CloseDocuments(form)
+            CloseWorkspace(form)
         End Try
     End Sub
 
@@ -140,7 +142,7 @@ Public Class WorkspaceTests
             Assert.Equal("150%", form.ComboZoom.Text)
             Assert.Equal(1.5D, doc.DocumentZoom)
         Finally
-            CloseDocuments(form)
+            CloseWorkspace(form)
         End Try
     End Sub
 
@@ -177,7 +179,7 @@ Public Class WorkspaceTests
                 Assert.IsType(insertCommand.Item2, doc.AcquireActiveDataSection())
             Next
         Finally
-            CloseDocuments(form)
+            CloseWorkspace(form)
         End Try
     End Sub
 
@@ -194,7 +196,7 @@ Public Class WorkspaceTests
             Assert.True(form.MenuFormatNumSysExerciseSetLetter.Checked)
             Assert.False(form.MenuFormatNumSysDocument.Checked)
         Finally
-            CloseDocuments(form)
+            CloseWorkspace(form)
         End Try
     End Sub
 
@@ -222,7 +224,7 @@ Public Class WorkspaceTests
             Assert.True(header.Height > 0)
         Finally
             answer.Dispose()
-            CloseDocuments(form)
+            CloseWorkspace(form)
         End Try
     End Sub
 
