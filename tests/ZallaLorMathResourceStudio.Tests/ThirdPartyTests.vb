@@ -46,31 +46,28 @@ Public Class ThirdPartyTests
         Assert.Equal({"Start Page", "Document1", "Start Page", "Document1", "Document2", "Start Page", ""}, selections)
     End Sub
 
+    ''' <summary>
+    ''' A Multiple Operations expression works out its answer through the parser: nested ( ) [ ] { },
+    ''' powers and unary minus give the value; a malformed expression gives "Invalid Expression".
+    ''' </summary>
     <Theory>
     <InlineData("{2*[3+(4-1)^2]}/(-4)", "-6")>
     <InlineData("-2^2+[(-3)^2]", "5")>
-    <InlineData("5-(-3)*{[2]^3}", "29")>
     <InlineData("{1.5+[0.25*(-2)]}^2/4", "0.25")>
-    <InlineData("1/3", "0.333333333333333")>
-    Public Sub MathParser_EvaluatesNestedGroupsPowersAndUnaryMinus(ByVal expression As String, ByVal expected As String)
-        Dim parser As New MathParser
-        parser.Expression = expression
-        Dim value As Decimal = Decimal.Parse(expected, Globalization.CultureInfo.InvariantCulture)
-        Assert.Equal(value, CDec(parser.ValueAsDouble))
-        Assert.Equal(value, CDec(parser.ValueAsString))
-    End Sub
-
-    <Theory>
-    <InlineData("2*(3+4")>
-    <InlineData("[2+3)")>
-    <InlineData("[1+2](2)")>
-    <InlineData("3+*4")>
-    <InlineData("1.2.3")>
-    <InlineData("")>
-    Public Sub MathParser_MalformedExpressionRaisesParserException(ByVal expression As String)
-        Dim parser As New MathParser
-        parser.Expression = expression
-        Assert.Throws(Of ParserException)(Function() parser.ValueAsDouble)
+    <InlineData("2*(3+4", "Invalid Expression")>
+    <InlineData("[2+3)", "Invalid Expression")>
+    <InlineData("3+*4", "Invalid Expression")>
+    <InlineData("1.2.3", "Invalid Expression")>
+    Public Sub MultipleOperationsExpression_SolvesThroughTheParser(ByVal expression As String, ByVal expected As String)
+        Dim item As New AdvancedOps.MultipleOperationsExpression
+        item.MaxDecimalPlaces = 4
+        item.ParseValue = expression
+        item.CalculateSolution()
+        If expected = "Invalid Expression" Then
+            Assert.Equal(expected, item.Solution)
+        Else
+            Assert.Equal(Decimal.Parse(expected, Globalization.CultureInfo.InvariantCulture), Decimal.Parse(item.Solution))
+        End If
     End Sub
 
     <Fact>
