@@ -182,7 +182,7 @@ Public Class AnalogClock
         '-----------------------------
         If Me.Active = True Or drawKey = True Then
 
-            radius = CInt(Me.Diameter \ 2 * zoom)
+            radius = CInt((Me.Diameter \ 2) * zoom)
             ' The center is the middle of the face in zoomed page coordinates.
             center = New System.Drawing.Point(CInt(Me.Left * zoom + _
                                               radius - offsetLeft), _

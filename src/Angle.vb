@@ -110,7 +110,7 @@ Public Class Angle
 
         ' Integer halving happens before zoom. Example: Width 160, zoom 1.5 gives 80 * 1.5 = 120.
         ' Both the center and the ray length use Width only.
-        Dim _radius As Integer = CType(Me.Width \ 2 * zoom, Integer)
+        Dim _radius As Integer = CType((Me.Width \ 2) * zoom, Integer)
         Dim _canvasLeft As Integer = CType(Me.Left * zoom + _radius - offsetLeft, Integer)
         Dim _canvasTop As Integer = CType(Me.Top * zoom + _radius - offsetTop, Integer)
 

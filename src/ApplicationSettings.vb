@@ -550,6 +550,8 @@ Public Module ApplicationSettings
 						recentDocumentsNavigator = documentIterator.Current
 						recentDocumentsIterator = recentDocumentsNavigator.SelectChildren(XPathNodeType.Element)
 
+						' Read afresh, so a second load does not add the paths again.
+						RecentDocuments.Clear()
 						While recentDocumentsIterator.MoveNext()
 							recentDocumentNavigator = recentDocumentsIterator.Current
 							recentDocumentIterator = recentDocumentNavigator.SelectChildren(XPathNodeType.Element)
@@ -558,9 +560,9 @@ Public Module ApplicationSettings
 							' WriteRecentDocuments puts FilePath there.
 							recentDocumentIterator.MoveNext()
 							If recentDocumentIterator.Current.Value <> String.Empty Then
-								' Documents are added in file order, which is the order
-								' WriteRecentDocuments saved them.
-								AddToRecentDocuments(recentDocumentIterator.Current.Value)
+								' Appended in file order, the order WriteRecentDocuments saved them (most recent
+								' first); AddToRecentDocuments would put each at the top and reverse the list.
+								RecentDocuments.Add(New RecentDocument With {.FilePath = recentDocumentIterator.Current.Value, .FileName = IO.Path.GetFileName(recentDocumentIterator.Current.Value)})
 							End If
 						End While
 

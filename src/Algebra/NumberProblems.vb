@@ -381,11 +381,11 @@ Public Class NumberProblems
     End Sub
 
     ''' <summary>
-    ''' Solutions are recalculated from the loaded values before any exercise is built from them.
-    ''' The structure is then created and refreshed for display.
+    ''' The exercises are built from the problem texts and solutions read from the file; they are
+    ''' not recalculated, since some problems draw a new fraction or wording when calculated. The
+    ''' structure is then created and refreshed for display.
     ''' </summary>
     Public Overrides Sub SetupAfterOpen(ByVal width As Integer)
-        Me.SetSolutions()
         Me.CreateExercises()
         Me.CreateStructure()
         Me.RefreshStructure()

@@ -25,8 +25,8 @@ Namespace DocData
         Private Const NumberingSpacing As Integer = 5
 
         ''' <summary>
-        ''' Gap between two exercises of a row when "Auto" decides how many fit, as the answer bank
-        ''' leaves between its columns.
+        ''' Gap between two exercises of a row, left empty at the end of each cell; "Auto" counts
+        ''' it when it decides how many fit.
         ''' </summary>
         Private Const ColumnSpacing As Integer = 20
 
@@ -396,6 +396,23 @@ Namespace DocData
         End Sub
 
         ''' <summary>
+        ''' RefreshExerciseNumber measures the number label with the text of the previous build
+        ''' (none for a new set), and Document writes this build's text only after the layout. So
+        ''' the label is given the width and line height of the widest number, right-aligned, and
+        ''' SetLocationLeft puts it at the start of the numbering area. In the circle style (the
+        ''' widest number then ends in the three spaces Document adds for the circle) the circle
+        ''' is as wide as the area and the number stays centred in it.
+        ''' </summary>
+        Private Sub SizeExerciseNumber(ByVal exercise As Exercise)
+            Dim number As Components.XLabel = exercise.ExerciseNumber
+            number.Width = exercise.ExerciseNumberingWidth
+            number.Height = Utilities.GetSingleLineStringHeight(_maxExerciseNumber, Numbering.MyFont)
+            If Not _maxExerciseNumber.EndsWith("   ", StringComparison.Ordinal) Then
+                number.Alignment = StringAlignment.Far
+            End If
+        End Sub
+
+        ''' <summary>
         ''' Shows or hides the answer lines of the existing exercises; no refresh follows.
         ''' </summary>
         Public Sub ApplySetAnswerLines(ByVal visible As Boolean)
@@ -454,56 +471,63 @@ Namespace DocData
             ele.Border = border
             ele.OkToPrintForEvaluation = OkToPrintForEvaluation
 
-            ' Instructions, with the set letter when the document numbers by set.
+            ' The instructions and the reference list open the first row, and the first exercises
+            ' go below them in the same row: SetInstructions moves the row's CurrentTop down for
+            ' that, and the page layout checks only that an element's first row fits, so the
+            ' heading is never left alone at the foot of a page.
             row = New DisplayRow(rowWidth, rowLeft)
             row.SectionIndex = column.SectionIndex
             Instructions.AddToDisplayRow(row, Index, Numbering.MyFont, Numbering.MyColor)
-            If row.MyItems.Count > 0 Then
-                ele.Height += row.Height
-                ele.Rows.Add(row)
-            End If
 
-            ' Reference list
             If HasReferenceList AndAlso ReferenceList IsNot Nothing Then
-                row = New DisplayRow(rowWidth, rowLeft)
-                row.SectionIndex = column.SectionIndex
                 ReferenceList.ElementIndex = Index
                 ReferenceList.SectionIndex = column.SectionIndex
                 ReferenceList.Width = rowWidth
                 ReferenceList.SetLocationLeft(row.CurrentLeft, rowWidth)
                 ReferenceList.SetLocationTop(row.CurrentTop)
                 row.MyItems.Add(ReferenceList)
-                row.Height = ReferenceList.Height + Appearance.RowSpacing
-                ele.Height += row.Height
-                ele.Rows.Add(row)
+                row.CurrentTop += ReferenceList.Height + Appearance.RowSpacing
+                row.Height += ReferenceList.Height + Appearance.RowSpacing
             End If
 
-            ' Exercises, row by row, each in a cell of equal width.
+            ' Exercises, row by row, each in a cell of equal width. Exercises stretch their answer
+            ' lines to the column width they are given, so the end of each cell stays empty as the
+            ' gap before the next exercise's number.
             _myExercisesPerRow = AcquireExercisesPerRow(rowWidth)
             Dim cellWidth As Integer = rowWidth \ _myExercisesPerRow
+            Dim exerciseWidth As Integer = cellWidth - ColumnSpacing
             Dim position As Integer
             While position < Items.Count
-                row = New DisplayRow(rowWidth, rowLeft)
-                row.SectionIndex = column.SectionIndex
+                If row Is Nothing Then
+                    row = New DisplayRow(rowWidth, rowLeft)
+                    row.SectionIndex = column.SectionIndex
+                End If
                 Dim tallest As Integer = 0
                 For cell As Integer = 1 To _myExercisesPerRow
                     If position >= Items.Count Then Exit For
                     Dim exercise As Exercise = CType(Items(position), Exercise)
                     exercise.ElementIndex = Index
                     exercise.SectionIndex = column.SectionIndex
-                    exercise.Width = cellWidth
+                    exercise.Width = exerciseWidth
                     exercise.Height = exercise.InnerHeight
-                    exercise.SetLocationLeft(row.CurrentLeft, cellWidth)
+                    SizeExerciseNumber(exercise)
+                    exercise.SetLocationLeft(row.CurrentLeft, exerciseWidth)
                     exercise.SetLocationTop(row.CurrentTop)
                     row.CurrentLeft += cellWidth
                     row.MyItems.Add(exercise)
                     If exercise.Height > tallest Then tallest = exercise.Height
                     position += 1
                 Next
-                row.Height = tallest + Appearance.RowSpacing
+                row.Height += tallest + Appearance.RowSpacing
                 ele.Height += row.Height
                 ele.Rows.Add(row)
+                row = Nothing
             End While
+            ' A set without exercises keeps its instructions.
+            If row IsNot Nothing AndAlso row.MyItems.Count > 0 Then
+                ele.Height += row.Height
+                ele.Rows.Add(row)
+            End If
 
             ' Answer bank; it adds nothing while it is hidden.
             If HasAnswerBank Then

@@ -337,8 +337,8 @@ Public Class Fraction
 
 		' For 2 1/2 - 3/4 the operands become 5/2 and 3/4, denom is 8, and 20 - 6 gives 14/8 with
 		' whole 0. A smaller left operand leaves a negative numerator.
-		Dim LeftHand As Int32 = denom \ Number1.Denominator * Number1.Numerator
-		Dim RightHand As Int32 = denom \ Number2.Denominator * Number2.Numerator
+		Dim LeftHand As Int32 = (denom \ Number1.Denominator) * Number1.Numerator
+		Dim RightHand As Int32 = (denom \ Number2.Denominator) * Number2.Numerator
 
 		Dim diffr As New Fraction(LeftHand - RightHand, denom, 0)
 		Return diffr
@@ -356,8 +356,8 @@ Public Class Fraction
 
 		Dim denom As Int32 = Number1.Denominator * Number2.Denominator
 
-		Dim LeftNumerator As Int32 = denom \ Number1.Denominator * Number1.Numerator
-		Dim RightNumerator As Int32 = denom \ Number2.Denominator * Number2.Numerator
+		Dim LeftNumerator As Int32 = (denom \ Number1.Denominator) * Number1.Numerator
+		Dim RightNumerator As Int32 = (denom \ Number2.Denominator) * Number2.Numerator
 
 		Dim diffr As New Fraction(LeftNumerator - RightNumerator, denom, 0)
 		Return diffr
@@ -527,8 +527,8 @@ Public Class Fraction
 
 		If Number1.den <> Number2.den Then
 			den = Number1.den * Number2.den
-			num1 = den \ Number1.den * Number1.num
-			num2 = den \ Number2.den * Number2.num
+			num1 = (den \ Number1.den) * Number1.num
+			num2 = (den \ Number2.den) * Number2.num
 		Else
 			num1 = Number1.num
 			num2 = Number2.num
@@ -567,8 +567,8 @@ Public Class Fraction
 			den = Number1.den * Number2.den
 			' Both numerators are scaled to the product of the denominators. For 1/3 against 1/4,
 			' den is 12, num1 is 4 and num2 is 3, so the result is 1.
-			num1 = den \ Number1.den * Number1.num
-			num2 = den \ Number2.den * Number2.num
+			num1 = (den \ Number1.den) * Number1.num
+			num2 = (den \ Number2.den) * Number2.num
 		Else
 			' if the denominators are the same, 
 			' then numerators are easy to compare
@@ -614,8 +614,8 @@ Public Class Fraction
 
 		If Number1.den <> Number2.den Then
 			den = Number1.den * Number2.den
-			num1 = den \ Number1.den * Number1.num
-			num2 = den \ Number2.den * Number2.num
+			num1 = (den \ Number1.den) * Number1.num
+			num2 = (den \ Number2.den) * Number2.num
 		Else
 			num1 = Number1.num
 			num2 = Number2.num

@@ -73,8 +73,13 @@ Namespace VisualHint.SmartPropertyGrid
                 _dropDown = host
                 host.Show(grid.FindForm())
                 control.Focus()
+                Dim hadFocus As Boolean
                 Do While host.Visible
                     Application.DoEvents()
+                    ' Where Deactivate is not raised (Mono), focus leaving or a button held down
+                    ' outside closes it.
+                    If host.ContainsFocus Then hadFocus = True
+                    If (hadFocus AndAlso Not host.ContainsFocus) OrElse (Control.MouseButtons <> MouseButtons.None AndAlso Not host.Bounds.Contains(Control.MousePosition)) Then host.Hide()
                     Threading.Thread.Sleep(10)
                 Loop
                 _dropDown = Nothing

@@ -90,12 +90,33 @@ Public Class ExerciseSetTests
 
         exerciseSet.AddToDisplayColumn(column)
 
-        ' The answer bank is hidden by default, so only instructions and exercise rows remain.
+        ' The answer bank is hidden by default. The first exercises share the first row with the
+        ' instructions and sit below them.
         Dim rows = column.Elements(0).Rows
         Assert.Equal(4, exerciseSet.MyExercisesPerRow)
-        Assert.Equal(1 + (exerciseSet.Items.Count + 3) \ 4, rows.Count)
-        Assert.True(rows(0).MyItems.Cast(Of Item)().Any(Function(entry) entry.ItemType = Enums.ItemTypeEnumeration.Instructions))
+        Assert.Equal((exerciseSet.Items.Count + 3) \ 4, rows.Count)
+        Dim firstRow As List(Of Item) = rows(0).MyItems.Cast(Of Item)().ToList()
+        Dim instructionsBottom As Integer = firstRow.Where(Function(entry) entry.ItemType = Enums.ItemTypeEnumeration.Instructions).Max(Function(entry) entry.Top + entry.Height)
+        Dim firstExercises = firstRow.OfType(Of Exercise)().ToList()
+        Assert.Equal(4, firstExercises.Count)
+        Assert.True(firstExercises.All(Function(exercise) exercise.Top >= instructionsBottom AndAlso exercise.ExerciseNumber.Top >= instructionsBottom))
         Assert.Equal(4, rows(1).MyItems.Count)
+    End Sub
+
+    <Fact>
+    Public Sub NumbersOfANewSetGetRoomForTheirTextInTheFirstBuild()
+        ' The document writes the numbers only after the layout, so the layout must size them.
+        Dim document As New Document()
+        document.SetupNewDocument()
+        document.AddSetElement("Basic Addition", True)
+        Dim exerciseSet As ExerciseSet = CType(document.AcquireActiveDataSection().AcquireActiveDataElement(), ExerciseSet)
+
+        For Each exercise As Exercise In exerciseSet.Items
+            Dim number As Components.XLabel = exercise.ExerciseNumber
+            Dim measured As New Components.XLabel(number.Text, number.Font, number.Color)
+            Assert.NotEqual(String.Empty, number.Text)
+            Assert.True(number.Width >= measured.Width AndAlso number.Height >= measured.Height, number.Text)
+        Next
     End Sub
 
 End Class

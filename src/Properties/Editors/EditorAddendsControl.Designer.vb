@@ -39,11 +39,11 @@ Partial Class EditorAddendsControl
         'TableLayoutPanel
         '
         resources.ApplyResources(Me.TableLayoutPanel, "TableLayoutPanel")
-        Me.TableLayoutPanel.Controls.Add(Me.chk4, 0, 0)
-        Me.TableLayoutPanel.Controls.Add(Me.chk5, 0, 0)
-        Me.TableLayoutPanel.Controls.Add(Me.chk3, 0, 0)
+        Me.TableLayoutPanel.Controls.Add(Me.chk4, 3, 0)
+        Me.TableLayoutPanel.Controls.Add(Me.chk5, 4, 0)
+        Me.TableLayoutPanel.Controls.Add(Me.chk3, 2, 0)
         Me.TableLayoutPanel.Controls.Add(Me.chk1, 0, 0)
-        Me.TableLayoutPanel.Controls.Add(Me.chk2, 0, 0)
+        Me.TableLayoutPanel.Controls.Add(Me.chk2, 1, 0)
         Me.TableLayoutPanel.Name = "TableLayoutPanel"
         '
         'chk4

@@ -54,12 +54,12 @@ Namespace Properties.Editors
             'TableLayoutPanel
             '
             resources.ApplyResources(Me.TableLayoutPanel, "TableLayoutPanel")
-            Me.TableLayoutPanel.Controls.Add(Me.chk3, 0, 0)
-            Me.TableLayoutPanel.Controls.Add(Me.chk4, 0, 0)
-            Me.TableLayoutPanel.Controls.Add(Me.chk5, 0, 0)
+            Me.TableLayoutPanel.Controls.Add(Me.chk3, 0, 1)
+            Me.TableLayoutPanel.Controls.Add(Me.chk4, 1, 1)
+            Me.TableLayoutPanel.Controls.Add(Me.chk5, 2, 1)
             Me.TableLayoutPanel.Controls.Add(Me.chk0, 0, 0)
-            Me.TableLayoutPanel.Controls.Add(Me.chk1, 0, 0)
-            Me.TableLayoutPanel.Controls.Add(Me.chk2, 0, 0)
+            Me.TableLayoutPanel.Controls.Add(Me.chk1, 1, 0)
+            Me.TableLayoutPanel.Controls.Add(Me.chk2, 2, 0)
             Me.TableLayoutPanel.Name = "TableLayoutPanel"
             '
             'chk3
