@@ -362,7 +362,7 @@ Partial Public Class Document
 
         Dim designObjectForm As FormAddDesignObject = New FormAddDesignObject
 
-        designObjectForm.PictureBox.Image = Nothing
+        designObjectForm.PictureBox.Image = thumb
 
         Dim result As Windows.Forms.DialogResult = designObjectForm.ShowDialog()
 
