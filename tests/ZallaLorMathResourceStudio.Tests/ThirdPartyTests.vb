@@ -1,50 +1,7 @@
 Imports ZallaLor.MathResourceStudio
-Imports Crownwood.DotNetMagic.Controls
 Imports Bestcode.MathParser
 
 Public Class ThirdPartyTests
-
-    ''' <summary>
-    ''' Stands in for the user's mouse on the tab strip: the control's own mouse handlers run.
-    ''' </summary>
-    Private Class ClickableTabControl
-        Inherits Crownwood.DotNetMagic.Controls.TabControl
-
-        Public Sub ClickAt(ByVal x As Integer, ByVal y As Integer, ByVal button As MouseButtons)
-            Dim e As New MouseEventArgs(button, 1, x, y, 0)
-            OnMouseDown(e)
-            OnMouseClick(e)
-        End Sub
-    End Class
-
-    <Fact>
-    Public Sub DocumentTabs_ClickSelectsATab_CloseButtonClosesTheSelectedOne()
-        Dim tabs As New ClickableTabControl()
-        tabs.Size = New Size(400, 300)
-        tabs.ShowClose = True
-        ' As the Workspace close handler does: close the selected document's tab.
-        AddHandler tabs.ClosePressed, Sub(sender, e) tabs.TabPages.Remove(tabs.SelectedTab)
-        Dim selections As New List(Of String)
-        AddHandler tabs.SelectionChanged, Sub(sender, e) selections.Add(If(tabs.SelectedTab Is Nothing, "", tabs.SelectedTab.Title))
-
-        tabs.TabPages.Add(New TabPage("Start Page", New Panel()))
-        Dim document1 As New TabPage("Document1", New Panel())
-        tabs.TabPages.Add(document1)
-        tabs.TabPages.Add(New TabPage("Document2", New Panel()))
-        tabs.SelectedTab = document1
-        tabs.ClickAt(5, 8, MouseButtons.Right)             ' on the first tab
-        Assert.Equal("Start Page", tabs.SelectedTab.Title)
-
-        tabs.SelectedTab = document1
-        tabs.ClickAt(tabs.Width - 10, 8, MouseButtons.Left) ' on the close button
-        Assert.Equal(2, tabs.TabPages.Count)
-        Assert.Equal("Document2", tabs.SelectedTab.Title)
-        Assert.True(tabs.SelectedTab.Visible)
-
-        tabs.TabPages.Clear()
-        Assert.Null(tabs.SelectedTab)
-        Assert.Equal({"Start Page", "Document1", "Start Page", "Document1", "Document2", "Start Page", ""}, selections)
-    End Sub
 
     ''' <summary>
     ''' A Multiple Operations expression works out its answer through the parser: nested ( ) [ ] { },

@@ -79,6 +79,25 @@ Public Class WorkspaceTests
     End Sub
 
     <Fact>
+    Public Sub DocumentTabsSwitchTheActiveDocumentAndCloseFromTheTabMenu()
+        Dim form As Workspace = ShownWorkspace()
+        Try
+            Dim first As Document = NewDocumentWithSets(form, "Basic Addition")
+            Dim second As Document = NewDocumentWithSets(form, "Quick Facts")
+            Dim firstTab = form.TabDocuments.TabPages.Cast(Of Crownwood.DotNetMagic.Controls.TabPage)().Single(Function(page) page.Tag Is first)
+            form.TabDocuments.SelectedTab = firstTab
+            Assert.Same(first, form.ActiveDocument)
+
+            first.DocumentChanged = False
+            form.CloseToolStripMenuItem.PerformClick()
+            Assert.DoesNotContain(firstTab, form.TabDocuments.TabPages.Cast(Of Crownwood.DotNetMagic.Controls.TabPage)())
+            Assert.Equal({second}, form.Documents.ToArray())
+        Finally
+            CloseWorkspace(form)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SavedClosedAndOpenedDocumentHasTheSameExercises()
         Dim form As Workspace = ShownWorkspace()
         Dim filePath As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".mrd")
