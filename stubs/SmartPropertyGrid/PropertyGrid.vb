@@ -22,14 +22,14 @@ Namespace VisualHint.SmartPropertyGrid
         ''' <summary>
         ''' Row ids the program passes to AppendProperty. Their values are the program's own row ids
         ''' of that kind (PropertyIdEnumeration): radio 3, check box 2, plain 1, up-down 4, and the
-        ''' element's edit button 11, whose click opens the element's own editor.
+        ''' element's edit button 12, whose click opens the element's own editor.
         ''' </summary>
         Public Enum PropertyTypeEnumeration
             SingleValue = 3
             MultipleValues = 2
             Text = 1
             Numeric = 4
-            FileList = 11
+            FileList = 12
         End Enum
 
         ' Order of the child rows of a Font property, as FontConverter lists them.
