@@ -265,7 +265,7 @@ Public Class AnalogClock
 
         ' The text is centered under the clock's center. With Left 0, Diameter 160 and w 20, x is
         ' 70 at zoom 1.
-        x = CInt((Me.Left + Me.Diameter \ 2 - w \ 2) * zoom - offsetLeft)
+        x = CInt((Me.Left + Me.Diameter \ 2) * zoom - w \ 2 - offsetLeft)
 
         ' The text box's top sits 60% of the way down the face.
         y = CInt(((Me.Top + Me.Diameter * 0.6)) * zoom - offsetTop)

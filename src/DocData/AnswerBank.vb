@@ -291,9 +291,9 @@ Namespace DocData
             Dim answerBankLeftBorder As Integer = Padding.Left + Border.LineWidth
             Dim answerBankRightBorder As Integer = Padding.Right + Border.LineWidth
             rowLeft = displayElement.Padding.Left + answerBankLeftBorder
-            ' The usable width leaves out the element's padding, two border widths, and the bank's
-            ' own padding and border on both sides.
-            rowWidth = displayElement.Width - displayElement.Padding.Left - displayElement.Padding.Right - (Border.LineWidth * 2) - answerBankLeftBorder - answerBankRightBorder
+            ' The usable width leaves out the element's padding and border, and the bank's own
+            ' padding and border on both sides.
+            rowWidth = displayElement.Width - displayElement.Padding.Left - displayElement.Padding.Right - (displayElement.Border.LineWidth * 2) - answerBankLeftBorder - answerBankRightBorder
             displayElement.AnswerBankBackgroundColor = MyBackgroundColor
             displayElement.AnswerBankBorder = Border
             displayElement.AnswerBankPadding = Padding

@@ -104,6 +104,26 @@ Public Class ExerciseSetTests
     End Sub
 
     <Fact>
+    Public Sub AnswerBankColumnsShareTheWidthInsideTheSetAndTheBankBorders()
+        Dim exerciseSet As BasicAddition = AddBasicAddition()
+        exerciseSet.Appearance.Padding.Left = 0
+        exerciseSet.Appearance.Padding.Right = 0
+        exerciseSet.Appearance.Border.LineWidth = 2
+        exerciseSet.AnswerBank.Visible = True
+        exerciseSet.AnswerBank.Columns = "2"
+        exerciseSet.AnswerBank.Padding.Left = 5
+        exerciseSet.AnswerBank.Padding.Right = 5
+        exerciseSet.AnswerBank.Border.LineWidth = 4
+        Dim column As New DisplayColumn()
+        column.Width = 700
+
+        exerciseSet.AddToDisplayColumn(column)
+
+        ' 700 less the set's border twice and the bank's padding and border on each side is 678.
+        Assert.All(exerciseSet.AnswerBank.Items.Cast(Of Item)(), Sub(answer) Assert.Equal(339, answer.Width))
+    End Sub
+
+    <Fact>
     Public Sub NumbersOfANewSetGetRoomForTheirTextInTheFirstBuild()
         ' The document writes the numbers only after the layout, so the layout must size them.
         Dim document As New Document()
