@@ -60,6 +60,8 @@ Public Class DocumentUI
 
     Private Sub PicBoxDisplay_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PicBoxDisplay.MouseDoubleClick
         Dim shiftDown As Boolean = My.Computer.Keyboard.ShiftKeyDown
+        ' The editor it opens gets the button release, so the mouse is released here (Mono kept it).
+        PicBoxDisplay.Capture = False
         RaiseEvent OnDisplayMouseDoubleClick(Me, New EventArgs.ClickEventArgs(e.X, e.Y, shiftDown))
     End Sub
 

@@ -241,7 +241,7 @@ Namespace VisualHint.SmartPropertyGrid
 
         ''' <summary>
         ''' Sets the editor up for row: "list" is a drop-down list of the displayed values, "editlist"
-        ''' an editable one (installed font names for a font-name look), "editupdown" adds arrow
+        ''' an editable one (installed font names, sorted, for a font-name look), "editupdown" adds arrow
         ''' buttons, "editbutton" and "editor" a button; anything else is a text box.
         ''' </summary>
         Friend Sub Bind(ByVal row As [Property])
@@ -264,7 +264,7 @@ Namespace VisualHint.SmartPropertyGrid
                 _list.DropDownStyle = If(_feel = "list", ComboBoxStyle.DropDownList, ComboBoxStyle.DropDown)
                 _list.Items.Clear()
                 If _feel = "editlist" AndAlso TypeOf value.Look Is PropertyFontNameLook Then
-                    _list.Items.AddRange(FontFamily.Families.Select(Function(f) f.Name).ToArray())
+                    _list.Items.AddRange(FontFamily.Families.Select(Function(f) f.Name).OrderBy(Function(n) n).ToArray())
                 Else
                     _list.Items.AddRange(value.GetDisplayedValues())
                 End If

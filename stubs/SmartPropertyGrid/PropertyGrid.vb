@@ -450,6 +450,9 @@ Namespace VisualHint.SmartPropertyGrid
         Private Sub ShowInPlace()
             Dim row As [Property] = _selected
             If row Is Nothing OrElse row.IsCategory OrElse Not row.IsEnabled Then Return
+            ' Each row starts as a new in-place control would; OnInPlaceCtrlVisible may set it.
+            _checkbox.RealtimeChange = False
+            _radio.RealtimeChange = False
             Select Case row.Value.FeelName()
                 Case "checkbox"
                     _checkboxChoices.Bind(row)

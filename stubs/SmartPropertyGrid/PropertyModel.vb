@@ -366,10 +366,11 @@ Namespace VisualHint.SmartPropertyGrid
         End Function
 
         ''' <summary>
-        ''' Text can be typed when the property can be set and the text converts to its type.
+        ''' Text can be typed when the property can be set (a Font child through a new Font) and
+        ''' the text converts to its type.
         ''' </summary>
         Friend Function CanEditText() As Boolean
-            Return Not Descriptor.IsReadOnly AndAlso Descriptor.Converter.CanConvertFrom(Context, GetType(String))
+            Return (Not Descriptor.IsReadOnly OrElse _fontValue IsNot Nothing) AndAlso Descriptor.Converter.CanConvertFrom(Context, GetType(String))
         End Function
 
         ''' <summary>

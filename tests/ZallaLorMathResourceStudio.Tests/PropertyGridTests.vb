@@ -41,6 +41,7 @@ Public Class PropertyGridTests
         grid.SelectedPropertyEnumerator = FindRow(grid.FirstProperty, label)
         ' The text box of the grid's in-place editor.
         Dim box As TextBox = grid.Controls.Cast(Of Control)().SelectMany(Function(c) c.Controls.OfType(Of TextBox)()).Single()
+        Assert.False(box.ReadOnly)
         box.Text = text
         grid.SelectedPropertyEnumerator = Nothing
     End Sub
