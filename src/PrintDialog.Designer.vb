@@ -65,8 +65,8 @@ Partial Class PrintDialog
         'GroupBoxRange
         '
         Me.GroupBoxRange.Controls.Add(Me.RadioButtonAllPages)
-        Me.GroupBoxRange.Controls.Add(Me.RadioButtonPages)
         Me.GroupBoxRange.Controls.Add(Me.NumericUpDownFromPage)
+        Me.GroupBoxRange.Controls.Add(Me.RadioButtonPages)
         Me.GroupBoxRange.Controls.Add(Me.LabelToPage)
         Me.GroupBoxRange.Controls.Add(Me.NumericUpDownToPage)
         Me.GroupBoxRange.Controls.Add(Me.PanelOddEven)

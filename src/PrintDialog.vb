@@ -109,8 +109,8 @@ Public Class PrintDialog
     End Sub
 
     ''' <summary>
-    ''' Document.Print steps two pages at a time from FromPage for odd or even pages, so FromPage
-    ''' is moved to the first page of the chosen kind.
+    ''' Document.Print steps two pages at a time from FromPage for odd or even pages of a document
+    ''' of more than one page, so FromPage is moved to the first page of the chosen kind.
     ''' </summary>
     Private Sub ButtonOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonOk.Click
         Dim fromPage As Integer = 1
@@ -123,8 +123,13 @@ Public Class PrintDialog
                 Return
             End If
         End If
-        If OddPages AndAlso fromPage Mod 2 = 0 Then fromPage += 1
-        If EvenPages AndAlso fromPage Mod 2 = 1 Then fromPage += 1
+        If PagesCount > 1 AndAlso OddPages AndAlso fromPage Mod 2 = 0 Then fromPage += 1
+        If PagesCount > 1 AndAlso EvenPages AndAlso fromPage Mod 2 = 1 Then fromPage += 1
+        ' A range of one page of the other kind, e.g. page 3 with even pages, has nothing to print.
+        If fromPage > toPage Then
+            Utilities.ShowWarningMessage("There is no page of the chosen kind in this range.")
+            Return
+        End If
 
         If PrintDoc IsNot Nothing Then
             PrintDoc.PrinterSettings.FromPage = fromPage
