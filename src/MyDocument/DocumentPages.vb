@@ -252,7 +252,7 @@ Public Class DocumentPages
 
                 If elementSegment.SpaceRemaining < requiredElementHeight Then
                     Me.FinishElementSegment(elementSegment)
-                    elementSegment = Me.GetNewElementSegment(displayElement, displaySection, columnIndex)
+                    elementSegment = Me.GetNewElementSegment(displayElement, displaySection, columnIndex, displayRow)
                 End If
 
                 ' The page index is read after any new segment was opened, so it names the page
@@ -269,8 +269,12 @@ Public Class DocumentPages
 
     End Sub
 
+    ''' <summary>
+    ''' A segment that continues an element is given the row that did not fit, and that row, not
+    ''' the element's first row, must fit in what remains.
+    ''' </summary>
     Private Function GetNewElementSegment(ByVal displayElement As DisplayElement, _
-    ByVal displaySection As DisplaySection, ByVal columnIndex As Int32) As PageElementSegment
+    ByVal displaySection As DisplaySection, ByVal columnIndex As Int32, Optional ByVal displayRow As DisplayRow = Nothing) As PageElementSegment
 
         'First determine if the first row fits in the current available space. 
         'If not move the element to a new page. The element is to stay whole.
@@ -281,7 +285,9 @@ Public Class DocumentPages
         'Remark: Each row fit into what remains in the column restarts, thereby
         'allowing each height to be deposited in the same column.
         Dim availableContentAreaHeight As Int32
-        If displayElement.Rows.Count = 0 Then
+        If displayRow IsNot Nothing Then
+            availableContentAreaHeight = displayRow.Height
+        ElseIf displayElement.Rows.Count = 0 Then
             availableContentAreaHeight = 0
         Else
             availableContentAreaHeight = displayElement.Rows(0).Height

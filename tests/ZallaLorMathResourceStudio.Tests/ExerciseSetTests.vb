@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 Imports System.Xml
 Imports System.Xml.XPath
 Imports ZallaLor.MathResourceStudio
@@ -136,6 +137,48 @@ Public Class ExerciseSetTests
             Dim measured As New Components.XLabel(number.Text, number.Font, number.Color)
             Assert.NotEqual(String.Empty, number.Text)
             Assert.True(number.Width >= measured.Width AndAlso number.Height >= measured.Height, number.Text)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub RowsBelowALowerEditedFirstRowStayAboveTheFooter()
+        ' One 5 cm high rectangle a row; exercise 1 is then edited to 300 x 100 (8 x 3 cm), so the
+        ' first row is lower than the rows that follow it.
+        Dim document As New Document()
+        document.SetupNewDocument()
+        document.AddSetElement("Measuring Rectangles", True)
+        Dim rectangles As Geometry.MeasuringRectangles = CType(document.AcquireActiveDataSection().AcquireActiveDataElement(), Geometry.MeasuringRectangles)
+        rectangles.ExercisesPerRow = "1"
+        rectangles.MinHeight = 200
+        rectangles.MaxHeight = 200
+        document.GenerateSet()
+
+        ' The editor is answered once it is open; the double click on exercise 1 opens it.
+        Dim answer As New Timer With {.Interval = 50}
+        AddHandler answer.Tick,
+            Sub()
+                Dim editor As Geometry.MeasuringRectanglesEditor = Application.OpenForms.OfType(Of Geometry.MeasuringRectanglesEditor)().FirstOrDefault()
+                If editor Is Nothing OrElse Not editor.Visible Then Return
+                answer.Stop()
+                editor.TextBox1.Text = "300"
+                editor.TextBox2.Text = "100"
+                editor.ButtonOk.PerformClick()
+            End Sub
+        Dim first As Exercise = CType(rectangles.Items(0), Exercise)
+        Dim x As Integer = CInt((first.Left + first.Width \ 2) * document.DocumentZoom)
+        Dim y As Integer = CInt((first.Top + first.Height \ 2) * document.DocumentZoom)
+        Dim onMouseDoubleClick As MethodInfo = GetType(Control).GetMethod("OnMouseDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic)
+        answer.Start()
+        onMouseDoubleClick.Invoke(document.DocInterface.PicBoxDisplay, New Object() {New MouseEventArgs(MouseButtons.Left, 2, x, y, 0)})
+        answer.Dispose()
+
+        ' The edit took: exercise 1 is now lower than exercise 2.
+        Assert.True(first.Height < CType(rectangles.Items(1), Exercise).Height)
+        For Each page As Page In document.DocumentPages.Pages
+            Dim footerTop As Integer = page.InsideTop + page.InsideHeight - page.FooterHeight
+            For Each segment As PageElementSegment In page.SectionSegments.SelectMany(Function(section) section.Columns).SelectMany(Function(column) column.ElementSegments)
+                Assert.True(segment.Top + segment.Height <= footerTop, "page " & page.PageNumber & ": " & (segment.Top + segment.Height) & " > " & footerTop)
+            Next
         Next
     End Sub
 
