@@ -377,7 +377,7 @@ Public Class XLabel
             stringFormat.Alignment = Me.Alignment
             stringFormat.LineAlignment = Me.LineAlignment
 
-            graphics.DrawString(_Text, newFont, brush, newRect, stringFormat)
+            DrawZoomedText(graphics, newFont, brush, newRect, stringFormat, zoom)
 
             ' The brush and the scaled font are created for each call and disposed here.
             brush.Dispose()
@@ -430,7 +430,7 @@ Public Class XLabel
 
             stringFormat.Alignment = Me.Alignment
             stringFormat.LineAlignment = Me.LineAlignment
-            graphics.DrawString(_Text, newFont, brush, newRect, stringFormat)
+            DrawZoomedText(graphics, newFont, brush, newRect, stringFormat, zoom)
 
             brush.Dispose()
             pen.Dispose()
@@ -480,7 +480,7 @@ Public Class XLabel
         Else
             brush = New SolidBrush(Color.White)
         End If
-        graphics.DrawString(_Text, newFont, brush, newRect, stringFormat)
+        DrawZoomedText(graphics, newFont, brush, newRect, stringFormat, zoom)
 
         ' When HiddenValue is 2, the marker spans HiddenValueX1 to HiddenValueX2, which are
         ' unzoomed like Left, instead of the label's own box.
@@ -529,6 +529,23 @@ Public Class XLabel
         brush.Dispose()
         newFont.Dispose()
 
+    End Sub
+
+    ''' <summary>
+    ''' Glyph widths are rounded at each font size, so zoomed text is not exactly zoom times as
+    ''' wide, and a word that no longer fits would wrap to a line below the box, which is not
+    ''' drawn. Away from 100%, a box narrower than its text is widened by the text's own ratio and
+    ''' given one more line, both around the point its alignment keeps (Near 0, Center 1, Far 2 halves).
+    ''' </summary>
+    Private Sub DrawZoomedText(ByVal graphics As Graphics, ByVal font As Font, ByVal brush As Brush, ByVal rect As RectangleF, ByVal stringFormat As StringFormat, ByVal zoom As Single)
+        Dim textWidth As Single = graphics.MeasureString(_Text, font, New PointF(0, 0), stringFormat).Width
+        If zoom <> 1 AndAlso _Font IsNot Nothing AndAlso textWidth > rect.Width Then
+            Dim ratio As Single = textWidth / graphics.MeasureString(_Text, _Font, New PointF(0, 0), stringFormat).Width / zoom
+            Dim grownWidth As Single = If(ratio > 1, rect.Width * (ratio - 1), 0)
+            Dim grownHeight As Single = font.GetHeight(graphics)
+            rect = New RectangleF(rect.X - grownWidth * stringFormat.Alignment / 2, rect.Y - grownHeight * stringFormat.LineAlignment / 2, rect.Width + grownWidth, rect.Height + grownHeight)
+        End If
+        graphics.DrawString(_Text, font, brush, rect, stringFormat)
     End Sub
 
     ''' <summary>

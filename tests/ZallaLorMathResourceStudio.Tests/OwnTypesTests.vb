@@ -77,4 +77,21 @@ Public Class OwnTypesTests
         Assert.Same(title, document.DocumentData.SelectedObject)
     End Sub
 
+    <Fact>
+    Public Sub OneLineLabelDrawnAt66PercentShowsItsWholeText()
+        ' Measured at 100% as the sets measure their labels, and drawn with the page's StringFormat.
+        Dim label As New Components.XLabel("(-1, -2)", ZallaLor.MathResourceStudio.Math.Utilities.GetFullStyleSansSerifFont(12), Color.Black)
+        Dim format As StringFormat = StringFormat.GenericDefault
+        format.FormatFlags = StringFormatFlags.NoClip
+        Using bitmap As New Bitmap(200, 100)
+            Using graphics As Graphics = Graphics.FromImage(bitmap)
+                graphics.Clear(Color.White)
+                label.Draw(graphics, 0, 0, 0.66F, format)
+            End Using
+            Dim rightmostInk As Integer = Enumerable.Range(0, bitmap.Width).Last(Function(x) Enumerable.Range(0, bitmap.Height).Any(Function(y) bitmap.GetPixel(x, y).R < 128))
+            ' "(-1," without "-2)" ends near the middle of the zoomed width.
+            Assert.InRange(rightmostInk, CInt(label.Width * 0.66 * 0.8), bitmap.Width)
+        End Using
+    End Sub
+
 End Class
