@@ -13,6 +13,8 @@ Public Class CircleDrillValueSet
     ''' </summary>
     Private _values(10) As Decimal
     Private _solutions(10) As Decimal
+    ' Set once division has taken the values as its answers, so later calls keep those answers.
+    Private _answersTaken As Boolean
 
     Public Property Target() As Decimal
         Get
@@ -57,12 +59,16 @@ Public Class CircleDrillValueSet
                     Me._solutions(i) = Target * _values(i)
                 Next
 
-            ' For division, each entered value becomes the answer, and the shown value becomes
-            ' answer × Target. With Target 4 and value 3, the ring shows 12 and the answer is 3.
+            ' For division, each entered value becomes the answer on the first call, and the shown
+            ' value becomes answer × Target. With Target 4 and value 3, the ring shows 12 and the
+            ' answer is 3; after Target is edited to 5, the next call shows 15 and keeps 3.
             Case 3 ' Division
-                For i As Integer = 0 To _values.Length - 1
-                    Me._solutions(i) = _values(i)
-                Next
+                If Not _answersTaken Then
+                    For i As Integer = 0 To _values.Length - 1
+                        Me._solutions(i) = _values(i)
+                    Next
+                    _answersTaken = True
+                End If
 
                 For i As Integer = 0 To _values.Length - 1
                     Me._values(i) = Me._solutions(i) * Target

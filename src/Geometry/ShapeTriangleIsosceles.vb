@@ -91,10 +91,11 @@ Namespace Geometry
 
             ' Perform the calculation differently depending on fractional display preference
             Select Case Me.FractionalValues
-                ' In whole-number mode, base 3 and height 4 give sqrt(9 + 16) = 5. Base 6 and
-                ' height 5 give sqrt(61) ≈ 7.81, which is stored as 8.
+                ' Each equal side spans half the base and the height. In whole-number mode, base 6
+                ' and height 4 give sqrt(9 + 16) = 5. Base 7 and height 6 give sqrt(48.25) ≈ 6.95,
+                ' which is stored as 7.
                 Case PerimeterAreaFractionalEnumeration.None
-                    tmpNumber1 = System.Math.Pow(CType(calculatedWholeNumber1, Double), 2)
+                    tmpNumber1 = System.Math.Pow(CType(calculatedWholeNumber1, Double) / 2, 2)
                     tmpNumber2 = System.Math.Pow(CType(calculatedWholeNumber2, Double), 2)
 
                     ' Add both parts together to complete the calculation, 
@@ -112,7 +113,7 @@ Namespace Geometry
                     dec2 = CType((calculatedWholeNumber2 * 0.1), Decimal)
                     ' Math.Pow takes Double, so the Decimal values widen here. The root is
                     ' computed in Double and only the rounded result goes back to Decimal.
-                    tmpNumber1 = System.Math.Pow(dec1, 2)
+                    tmpNumber1 = System.Math.Pow(dec1 / 2, 2)
                     tmpNumber2 = System.Math.Pow(dec2, 2)
 
                     ' Add both parts together to complete the calculation, 
@@ -122,14 +123,14 @@ Namespace Geometry
                     ' Mark decimal values as appropriate
                     baseValue = dec1
                     heightValue = dec2
-                    ' The values 3.7 and 2.4 give sqrt(13.69 + 5.76) = sqrt(19.45) ≈ 4.4102, which
-                    ' is stored as 4.41.
+                    ' The values 3.7 and 2.4 give sqrt(1.85² + 2.4²) = sqrt(9.1825) ≈ 3.0303, which
+                    ' is stored as 3.03.
                     hypotenuseValue = CType(System.Math.Round(hypotenuse1, 2), Decimal)
 
                 ' This computes the same whole numbers as None. Any fractional part comes only
                 ' from the numerators and denominators passed to each label below.
                 Case PerimeterAreaFractionalEnumeration.Common
-                    tmpNumber1 = System.Math.Pow(CType(calculatedWholeNumber1, Double), 2)
+                    tmpNumber1 = System.Math.Pow(CType(calculatedWholeNumber1, Double) / 2, 2)
                     tmpNumber2 = System.Math.Pow(CType(calculatedWholeNumber2, Double), 2)
 
                     ' Add both parts together to complete the calculation, 

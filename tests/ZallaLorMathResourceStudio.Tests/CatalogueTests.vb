@@ -56,4 +56,56 @@ Public Class CatalogueTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub PerimeterAndArea_IsoscelesPerimeterIsBasePlusTwoSidesOverHalfTheBase()
+        Dim document As New Document()
+        document.SetupNewDocument()
+        document.AddSetElement("Perimeter and Area", True)
+        Dim perimeterArea As Geometry.PerimeterArea = Assert.IsType(Of Geometry.PerimeterArea)(document.AcquireActiveDataSection().AcquireActiveDataElement())
+        perimeterArea.Polygons = Geometry.PerimeterAreaPolygonEnumerations.Triangles
+        ' Whole numbers round the equal side to units; Decimals takes tenths and rounds it to hundredths.
+        For Each mode As Geometry.PerimeterAreaFractionalEnumeration In {Geometry.PerimeterAreaFractionalEnumeration.None, Geometry.PerimeterAreaFractionalEnumeration.Decimals}
+            perimeterArea.FractionalValues = mode
+            perimeterArea.ExerciseSetGenerate()
+            Dim scale As Decimal = If(mode = Geometry.PerimeterAreaFractionalEnumeration.None, 1D, 0.1D)
+            Dim isosceles As List(Of Integer) = Enumerable.Range(0, perimeterArea.ValueSets.Count).Where(Function(i) perimeterArea.ValueSets(i).ShapeType = "triangleIsosceles").ToList()
+            Assert.NotEmpty(isosceles)
+            For Each i As Integer In isosceles
+                Dim valueSet As Geometry.PerimeterAreaValueSet = perimeterArea.ValueSets(i)
+                Dim base As Decimal = Convert.ToInt32(valueSet.ShapeWidth * valueSet.ValuesAdjustment) * scale
+                Dim height As Decimal = Convert.ToInt32(valueSet.ShapeHeight * valueSet.ValuesAdjustment) * scale
+                Dim side As Decimal = CDec(System.Math.Round(System.Math.Sqrt(CDbl((base / 2) ^ 2 + height ^ 2)), If(scale = 1D, 0, 2)))
+                Dim solution As String = DirectCast(perimeterArea.Items(i), ExerciseItem).AcquireFormattedSolution()
+                Assert.Equal(base + 2 * side, Decimal.Parse(solution.Substring(2).Split(" "c)(0)))
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub CircleDrillDivision_EditedCentreShowsTheSameAnswersTimesTheNewCentre()
+        Dim document As New Document()
+        document.SetupNewDocument()
+        document.AddSetElement("Circle Drill Division", True)
+        Dim division As CircleDrills.CircleDrillDivision = Assert.IsType(Of CircleDrills.CircleDrillDivision)(document.AcquireActiveDataSection().AcquireActiveDataElement())
+        Dim exercise As CircleDrills.CircleDrillExercise = DirectCast(division.Items(0), CircleDrills.CircleDrillExercise)
+        Dim answers As List(Of Decimal) = Enumerable.Range(0, 10).Select(Function(i) exercise.ValueSet.AcquireSolution(i)).ToList()
+        ' The editor opens twice; each time the user types 5 as the centre and presses OK.
+        Dim okWithFive As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler okWithFive.Tick, Sub()
+                                        For Each editor As CircleDrills.CircleDrillEditor In Application.OpenForms.OfType(Of CircleDrills.CircleDrillEditor)().Where(Function(f) f.Visible).ToList()
+                                            editor.TextBox1.Text = "5"
+                                            editor.DialogResult = DialogResult.OK
+                                        Next
+                                    End Sub
+        okWithFive.Start()
+        Try
+            Assert.True(division.EditItem(exercise))
+            Assert.True(division.EditItem(exercise))
+        Finally
+            okWithFive.Stop()
+        End Try
+        Assert.Equal(answers.Select(Function(answer) answer * 5), Enumerable.Range(0, 10).Select(Function(i) exercise.ValueSet.AcquireValue(i)))
+        Assert.Equal(answers, Enumerable.Range(0, 10).Select(Function(i) exercise.ValueSet.AcquireSolution(i)))
+    End Sub
+
 End Class
