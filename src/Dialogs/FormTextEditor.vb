@@ -7,7 +7,8 @@ Public Class FormTextEditor
 
     Public Property MyText() As String
         Get
-            Return TextBoxText.Text
+            ' Lines are handed back with vbCrLf; under Mono the box gives bare line feeds.
+            Return TextBoxText.Text.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
         End Get
         Set(ByVal value As String)
             TextBoxText.Text = value

@@ -23,8 +23,6 @@ Partial Class FormEditNumbering
         Me.GroupBoxDirection = New System.Windows.Forms.GroupBox
         Me.RadioButtonByRow = New System.Windows.Forms.RadioButton
         Me.RadioButtonByColumn = New System.Windows.Forms.RadioButton
-        Me.LabelStyle = New System.Windows.Forms.Label
-        Me.ComboBoxStyle = New System.Windows.Forms.ComboBox
         Me.LabelFont = New System.Windows.Forms.Label
         Me.LabelFontSample = New System.Windows.Forms.Label
         Me.ButtonFont = New System.Windows.Forms.Button
@@ -65,41 +63,24 @@ Partial Class FormEditNumbering
         Me.RadioButtonByColumn.Text = "By column"
         Me.RadioButtonByColumn.UseVisualStyleBackColor = True
         '
-        'LabelStyle
-        '
-        Me.LabelStyle.AutoSize = True
-        Me.LabelStyle.Location = New System.Drawing.Point(12, 75)
-        Me.LabelStyle.Name = "LabelStyle"
-        Me.LabelStyle.TabIndex = 1
-        Me.LabelStyle.Text = "Style:"
-        '
-        'ComboBoxStyle
-        '
-        Me.ComboBoxStyle.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.ComboBoxStyle.Items.AddRange(New Object() {"Period", "Parenthesis", "Circle"})
-        Me.ComboBoxStyle.Location = New System.Drawing.Point(100, 72)
-        Me.ComboBoxStyle.Name = "ComboBoxStyle"
-        Me.ComboBoxStyle.Size = New System.Drawing.Size(121, 21)
-        Me.ComboBoxStyle.TabIndex = 2
-        '
         'LabelFont
         '
         Me.LabelFont.AutoSize = True
-        Me.LabelFont.Location = New System.Drawing.Point(12, 107)
+        Me.LabelFont.Location = New System.Drawing.Point(12, 75)
         Me.LabelFont.Name = "LabelFont"
         Me.LabelFont.TabIndex = 3
         Me.LabelFont.Text = "Font:"
         '
         'LabelFontSample
         '
-        Me.LabelFontSample.Location = New System.Drawing.Point(100, 107)
+        Me.LabelFontSample.Location = New System.Drawing.Point(100, 75)
         Me.LabelFontSample.Name = "LabelFontSample"
         Me.LabelFontSample.Size = New System.Drawing.Size(130, 16)
         Me.LabelFontSample.TabIndex = 4
         '
         'ButtonFont
         '
-        Me.ButtonFont.Location = New System.Drawing.Point(237, 102)
+        Me.ButtonFont.Location = New System.Drawing.Point(237, 70)
         Me.ButtonFont.Name = "ButtonFont"
         Me.ButtonFont.Size = New System.Drawing.Size(75, 23)
         Me.ButtonFont.TabIndex = 5
@@ -109,14 +90,14 @@ Partial Class FormEditNumbering
         'LabelColor
         '
         Me.LabelColor.AutoSize = True
-        Me.LabelColor.Location = New System.Drawing.Point(12, 139)
+        Me.LabelColor.Location = New System.Drawing.Point(12, 107)
         Me.LabelColor.Name = "LabelColor"
         Me.LabelColor.TabIndex = 6
         Me.LabelColor.Text = "Color:"
         '
         'ButtonColor
         '
-        Me.ButtonColor.Location = New System.Drawing.Point(100, 134)
+        Me.ButtonColor.Location = New System.Drawing.Point(100, 102)
         Me.ButtonColor.Name = "ButtonColor"
         Me.ButtonColor.Size = New System.Drawing.Size(60, 23)
         Me.ButtonColor.TabIndex = 7
@@ -125,7 +106,7 @@ Partial Class FormEditNumbering
         'ButtonOk
         '
         Me.ButtonOk.DialogResult = System.Windows.Forms.DialogResult.OK
-        Me.ButtonOk.Location = New System.Drawing.Point(156, 172)
+        Me.ButtonOk.Location = New System.Drawing.Point(156, 140)
         Me.ButtonOk.Name = "ButtonOk"
         Me.ButtonOk.Size = New System.Drawing.Size(75, 23)
         Me.ButtonOk.TabIndex = 8
@@ -135,7 +116,7 @@ Partial Class FormEditNumbering
         'ButtonCancel
         '
         Me.ButtonCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.ButtonCancel.Location = New System.Drawing.Point(237, 172)
+        Me.ButtonCancel.Location = New System.Drawing.Point(237, 140)
         Me.ButtonCancel.Name = "ButtonCancel"
         Me.ButtonCancel.Size = New System.Drawing.Size(75, 23)
         Me.ButtonCancel.TabIndex = 9
@@ -148,7 +129,7 @@ Partial Class FormEditNumbering
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.ButtonCancel
-        Me.ClientSize = New System.Drawing.Size(324, 207)
+        Me.ClientSize = New System.Drawing.Size(324, 175)
         Me.Controls.Add(Me.ButtonCancel)
         Me.Controls.Add(Me.ButtonOk)
         Me.Controls.Add(Me.ButtonColor)
@@ -156,8 +137,6 @@ Partial Class FormEditNumbering
         Me.Controls.Add(Me.ButtonFont)
         Me.Controls.Add(Me.LabelFontSample)
         Me.Controls.Add(Me.LabelFont)
-        Me.Controls.Add(Me.ComboBoxStyle)
-        Me.Controls.Add(Me.LabelStyle)
         Me.Controls.Add(Me.GroupBoxDirection)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
@@ -176,8 +155,6 @@ Partial Class FormEditNumbering
     Friend WithEvents GroupBoxDirection As System.Windows.Forms.GroupBox
     Friend WithEvents RadioButtonByRow As System.Windows.Forms.RadioButton
     Friend WithEvents RadioButtonByColumn As System.Windows.Forms.RadioButton
-    Friend WithEvents LabelStyle As System.Windows.Forms.Label
-    Friend WithEvents ComboBoxStyle As System.Windows.Forms.ComboBox
     Friend WithEvents LabelFont As System.Windows.Forms.Label
     Friend WithEvents LabelFontSample As System.Windows.Forms.Label
     Friend WithEvents ButtonFont As System.Windows.Forms.Button

@@ -21,8 +21,6 @@ Public Class FormEditNumbering
 
         RadioButtonByRow.Checked = (_properties.Direction = NumberingDirectionEnumeration.ByRow)
         RadioButtonByColumn.Checked = (_properties.Direction = NumberingDirectionEnumeration.ByColumn)
-        ' The list holds the NumberingStyle names in enumeration order, so the index is the value.
-        ComboBoxStyle.SelectedIndex = CInt(_properties.Style)
         m_font = _properties.MyFont
         LabelFontSample.Text = DescribeFont(m_font)
         ButtonColor.BackColor = _properties.MyColor
@@ -38,7 +36,6 @@ Public Class FormEditNumbering
         Else
             _properties.Direction = NumberingDirectionEnumeration.ByRow
         End If
-        _properties.Style = CType(ComboBoxStyle.SelectedIndex, NumberingStyle)
         _properties.MyFont = m_font
         _properties.MyColor = ButtonColor.BackColor
     End Sub

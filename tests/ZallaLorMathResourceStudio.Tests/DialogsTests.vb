@@ -3,6 +3,7 @@ Imports ZallaLor.MathResourceStudio.AdvancedOps
 Imports ZallaLor.MathResourceStudio.DocData
 Imports ZallaLor.MathResourceStudio.Dialogs
 Imports ZallaLor.MathResourceStudio.Enums
+Imports ZallaLor.MathResourceStudio.MyDocument
 Imports ZallaLor.MathResourceStudio.Properties.Common
 Imports ZallaLor.MathResourceStudio.PropertyForms
 
@@ -55,11 +56,9 @@ Public Class DialogsTests
         numberingForm.LoadProperties(New NumberingProperties())
         ShowAndEdit(numberingForm, Sub()
                                        numberingForm.RadioButtonByColumn.Checked = True
-                                       numberingForm.ComboBoxStyle.SelectedIndex = 2
                                        numberingForm.ButtonOk.PerformClick()
                                    End Sub)
         Assert.Equal(NumberingDirectionEnumeration.ByColumn, numberingForm.UpdatedProperties().Direction)
-        Assert.Equal(NumberingStyle.Circle, numberingForm.UpdatedProperties().Style)
 
         Dim answerBank As New AnswerBank()
         Dim answerBankForm As New FormEditAnswerBank()
@@ -165,6 +164,43 @@ Public Class DialogsTests
             ApplicationSettings.MultipleOpsPatternsFilePath = String.Empty
             IO.File.Delete(patternsFile)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub MultipleAddendsEditor_AcceptsAnUnchangedExercise()
+        Dim document As New Document()
+        document.AddSetElement("Multiple Addends", True)
+        Dim exerciseSet As MultipleAddends = CType(document.DocumentData.Sections(0).DataElements(0), MultipleAddends)
+        Dim exercise As MultipleAddendsExercise = CType(exerciseSet.Items(0), MultipleAddendsExercise)
+        Dim sum As Decimal = exercise.NumberGroup.Solution.DecimalValue
+        ' The user presses OK at once, outside the timer's tick so a message box can show; were
+        ' the editor still open after that, Cancel closes it.
+        Dim okPressed As Boolean
+        Using user As System.Windows.Forms.Timer = StartUser(Of MultipleAddendsEditor)(Sub(editor)
+                                                                                          If okPressed Then editor.ButtonCancel.PerformClick() Else editor.BeginInvoke(New MethodInvoker(AddressOf editor.ButtonOk.PerformClick))
+                                                                                          okPressed = True
+                                                                                      End Sub)
+            Assert.True(exerciseSet.EditItem(exercise))
+        End Using
+        Assert.Equal(sum, exercise.NumberGroup.Solution.DecimalValue)
+    End Sub
+
+    <Fact>
+    Public Sub TextBlock_GivenTwoLinesInTheTextEditor_ShowsBothLines()
+        Dim document As New Document()
+        document.AddDesignElement("Text Block")
+        Dim textBlock As TextElement = CType(document.DocumentData.Sections(0).DataElements(0), TextElement)
+        ' Mono's text box ends each line with a bare line feed.
+        Using user As System.Windows.Forms.Timer = StartUser(Of FormTextEditor)(Sub(editor)
+                                                                                   editor.TextBoxText.Text = "Show your working." & vbLf & "Each correct answer scores 2 points."
+                                                                                   editor.ButtonOk.PerformClick()
+                                                                               End Sub)
+            Assert.True(textBlock.EditItem(PropertyIdEnumeration.ButtonEditElement))
+        End Using
+        Dim column As New DisplayColumn With {.Width = 750}
+        textBlock.AddToDisplayColumn(column)
+        Dim lines As List(Of String) = column.Elements(0).Rows.Cast(Of DisplayRow)().Select(Function(row) CType(row.MyItems(0), Items.TextLineItem).Text).ToList()
+        Assert.Equal({"Show your working.", "Each correct answer scores 2 points."}, lines)
     End Sub
 
 End Class
