@@ -38,7 +38,7 @@ Partial Class FormAddDesignObject
         '
         'ButtonOk
         '
-        Me.ButtonOk.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.ButtonOk.DialogResult = System.Windows.Forms.DialogResult.None
         resources.ApplyResources(Me.ButtonOk, "ButtonOk")
         Me.ButtonOk.Name = "ButtonOk"
         Me.ButtonOk.UseVisualStyleBackColor = True

@@ -44,7 +44,7 @@ Partial Class FormAddQuickDocument
         '
         'ButtonOk
         '
-        Me.ButtonOk.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.ButtonOk.DialogResult = System.Windows.Forms.DialogResult.None
         resources.ApplyResources(Me.ButtonOk, "ButtonOk")
         Me.ButtonOk.Name = "ButtonOk"
         Me.ButtonOk.UseVisualStyleBackColor = True

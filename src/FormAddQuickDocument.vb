@@ -75,8 +75,7 @@ Public Class FormAddQuickDocument
 
                 Else
 
-                    ' ButtonOk has DialogResult OK, so without None here the dialog would close
-                    ' anyway; the name is then selected for retyping.
+                    ' The dialog stays open; the name is then selected for retyping.
                     Me.DialogResult = System.Windows.Forms.DialogResult.None
                     TextBoxName.SelectionLength = TextBoxName.Text.Length()
                     TextBoxName.SelectionStart = 0

@@ -132,6 +132,7 @@ Partial Public Class Document
         DocumentData.SelectedObject = newSection
         activeSection = AcquireActiveDataSection()
 
+        DocInterface.LoadElementPropertyGrid(activeSection)
         ' Index + 1 is evaluated before the & joins, so a zero-based index 0 shows as "1".
         Me.DocInterface.LabelOptions.Text = My.Resources.LabelOptionsSection & " " & activeSection.Index + 1 & " " & activeSection.ColumnType
         DocInterface.CheckBoxSaveOptions.Enabled = True

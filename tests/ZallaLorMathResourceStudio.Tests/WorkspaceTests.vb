@@ -247,4 +247,95 @@ Public Class WorkspaceTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub SectionInsertedFromTheDesignGalleryIsLoadedInTheOptionsPane()
+        Dim form As Workspace = ShownWorkspace()
+        Dim objectName As String = Guid.NewGuid().ToString("N")
+        ' Names the section in Insert > Add Selection, then picks it in Insert > Design Gallery.
+        Dim naming As New Timer With {.Interval = 50}
+        AddHandler naming.Tick,
+            Sub()
+                Dim dialog As FormAddDesignObject = Application.OpenForms.OfType(Of FormAddDesignObject)().FirstOrDefault()
+                If dialog Is Nothing OrElse Not dialog.Visible Then Return
+                naming.Stop()
+                dialog.TextBoxName.Text = objectName
+                dialog.ButtonOk.PerformClick()
+            End Sub
+        Dim picking As New Timer With {.Interval = 50}
+        AddHandler picking.Tick,
+            Sub()
+                Dim gallery As FormDesignGallery = Application.OpenForms.OfType(Of FormDesignGallery)().FirstOrDefault()
+                If gallery Is Nothing OrElse Not gallery.Visible Then Return
+                picking.Stop()
+                gallery.TabControl1.SelectedTab = gallery.TabPage2
+                gallery.ListView2.Items.Cast(Of ListViewItem)().Single(Function(item) item.Text = objectName).Selected = True
+                gallery.ButtonInsert2.PerformClick()
+            End Sub
+        Try
+            Dim doc As Document = NewDocumentWithSets(form, "Basic Addition")
+            naming.Start()
+            form.MenuInsertAddSelection.PerformClick()
+            picking.Start()
+            form.MenuInsertDesignGallery.PerformClick()
+
+            Assert.Equal(2, doc.DocumentData.Sections.Count)
+            Assert.Same(doc.AcquireActiveDataSection(), doc.DocInterface.ElementPropertyGrid.CurrentObject)
+        Finally
+            naming.Dispose()
+            picking.Dispose()
+            CloseWorkspace(form)
+            File.Delete(GlobalSettings.AcquireValriTecDocumentsPath() & "\Design Objects\" & objectName & ".dsg")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EnterADifferentNameKeepsTheNamingDialogOpenAndSavesNothing()
+        Dim form As Workspace = ShownWorkspace()
+        Dim objectName As String = Guid.NewGuid().ToString("N")
+        Dim folderPath As String = GlobalSettings.AcquireValriTecDocumentsPath() & "\Design Objects"
+        Dim existingPath As String = folderPath & "\" & objectName & ".dsg"
+        Dim stillOpen As Boolean = False
+        ' Gives a name that exists, then cancels the naming dialog if it is still open. A timer does
+        ' not tick inside its own tick, so a second one answers the question with its default,
+        ' "Enter a different name".
+        Dim naming As New Timer With {.Interval = 50}
+        AddHandler naming.Tick,
+            Sub()
+                Dim dialog As FormAddDesignObject = Application.OpenForms.OfType(Of FormAddDesignObject)().FirstOrDefault()
+                If dialog Is Nothing OrElse Not dialog.Visible Then Return
+                If dialog.TextBoxName.Text = objectName Then
+                    naming.Stop()
+                    stillOpen = True
+                    dialog.ButtonCancel.PerformClick()
+                Else
+                    dialog.TextBoxName.Text = objectName
+                    dialog.ButtonOk.PerformClick()
+                End If
+            End Sub
+        Dim answer As New Timer With {.Interval = 50}
+        AddHandler answer.Tick,
+            Sub()
+                Dim exists As FormObjectExists = Application.OpenForms.OfType(Of FormObjectExists)().FirstOrDefault()
+                If exists Is Nothing OrElse Not exists.Visible Then Return
+                answer.Stop()
+                exists.ButtonOk.PerformClick()
+            End Sub
+        Try
+            NewDocumentWithSets(form, "Basic Addition")
+            Directory.CreateDirectory(folderPath)
+            File.WriteAllText(existingPath, "kept")
+            naming.Start()
+            answer.Start()
+            form.MenuInsertAddSelection.PerformClick()
+
+            Assert.True(stillOpen)
+            Assert.Equal("kept", File.ReadAllText(existingPath))
+        Finally
+            naming.Dispose()
+            answer.Dispose()
+            CloseWorkspace(form)
+            File.Delete(existingPath)
+        End Try
+    End Sub
+
 End Class
