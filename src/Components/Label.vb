@@ -538,8 +538,9 @@ Public Class XLabel
     ''' given one more line, both around the point its alignment keeps (Near 0, Center 1, Far 2 halves).
     ''' </summary>
     Private Sub DrawZoomedText(ByVal graphics As Graphics, ByVal font As Font, ByVal brush As Brush, ByVal rect As RectangleF, ByVal stringFormat As StringFormat, ByVal zoom As Single)
-        Dim textWidth As Single = graphics.MeasureString(_Text, font, New PointF(0, 0), stringFormat).Width
-        If zoom <> 1 AndAlso _Font IsNot Nothing AndAlso textWidth > rect.Width Then
+        Dim textWidth As Single = 0
+        If zoom <> 1 AndAlso _Font IsNot Nothing Then textWidth = graphics.MeasureString(_Text, font, New PointF(0, 0), stringFormat).Width
+        If textWidth > 0 AndAlso textWidth > rect.Width Then
             Dim ratio As Single = textWidth / graphics.MeasureString(_Text, _Font, New PointF(0, 0), stringFormat).Width / zoom
             Dim grownWidth As Single = If(ratio > 1, rect.Width * (ratio - 1), 0)
             Dim grownHeight As Single = font.GetHeight(graphics)
