@@ -486,10 +486,8 @@ Public Class AdvancedDivisionExercise : Inherits LabelLineExercise
             i = 0
             For Each number In NumberGroup.Numbers
 
-                If Not frm.TextBoxArray(i).Text = String.Empty Then
-                    ' The implicit String to Decimal conversion throws on text that is not a
-                    ' number.
-                    value = frm.TextBoxArray(i).Text
+                If Decimal.TryParse(frm.TextBoxArray(i).Text, System.Globalization.NumberStyles.Any, _
+                  System.Globalization.CultureInfo.CurrentCulture, value) Then
 
                     number.DecimalPlaces = Math.Utilities.GetNumberOfDecimalPlaces(value)
                     ' Currency values are stored as whole cents with two places. A one-place entry
@@ -502,7 +500,7 @@ Public Class AdvancedDivisionExercise : Inherits LabelLineExercise
 
                     number.GeneratedValue = Math.Utilities.RemoveDecimals(value)
                 Else
-                    ' A blank box stores 0. As the divisor, this makes CalculateSolution give 0.
+                    ' A blank or non-numeric box stores 0. As the divisor, this makes CalculateSolution give 0.
                     number.GeneratedValue = 0
                 End If
 
