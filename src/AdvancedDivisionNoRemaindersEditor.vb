@@ -52,7 +52,7 @@ Public Class AdvancedDivisionNoRemaindersEditor
             End If
         Next
 
-        If TextBox2.Text = CStr(0) Then
+        If Decimal.Parse(TextBox2.Text) = 0D Then
             MsgBox("Divisor cannot be 0.", MsgBoxStyle.Exclamation, _
                    Application.ProductName)
             TextBox2.SelectionStart = 0
