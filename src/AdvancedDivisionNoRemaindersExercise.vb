@@ -529,7 +529,7 @@ Public Class AdvancedDivisionNoRemaindersExercise
         Dim myCounter As Integer
         Dim i As Decimal
 
-        Dim myEditor As New AdvancedDivisionEditor()
+        Using myEditor As New AdvancedDivisionEditor()
         myEditor.GroupBox1.Text = Me.ExerciseNumber.Text
 
         For Each number As Number In NumberGroup.Numbers
@@ -577,6 +577,7 @@ Public Class AdvancedDivisionNoRemaindersExercise
             Return True
 
         End If
+        End Using
 
         ' Nothing converts to False for a Boolean, so a cancelled dialog reports no change.
         Return Nothing
