@@ -80,7 +80,7 @@ Public Class AdvancedDivisionRemaindersEditor
         Next
 
         ' Divisor cannot be 0
-        If TextBox2.Text = CStr(0) Then
+        If Decimal.Parse(TextBox2.Text) = 0D Then
             MsgBox("Divisor cannot be 0.", MsgBoxStyle.Exclamation, Application.ProductName)
             TextBox2.SelectionStart = 0
             TextBox2.SelectionLength = 20
