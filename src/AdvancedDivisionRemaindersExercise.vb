@@ -453,7 +453,7 @@ Public Class AdvancedDivisionRemaindersExercise
 	''' <returns>True if a change has been made.</returns>
 	Public Overrides Function Edit() As Boolean
 		Dim i As Integer
-		Dim editor As New AdvancedDivisionEditor()
+		Using editor As New AdvancedDivisionEditor()
 		editor.GroupBox1.Text = Me.ExerciseNumber.Text
 
 		Dim n As Number
@@ -510,6 +510,7 @@ Public Class AdvancedDivisionRemaindersExercise
 			Me.CalculateSolution()
 			Return True
 		End If
+		End Using
 	End Function
 
 	''' <summary>Uses MemberwiseClone() then makes the copy a deep clone.</summary>
