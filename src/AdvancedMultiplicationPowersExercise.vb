@@ -482,7 +482,7 @@ Public Class AdvancedMultiplicationPowersExercise
         Dim numberCounter As Integer = 0
         Dim textboxValue As Decimal
 
-        Dim editor As New AdvancedMultiplicationEditor
+        Using editor As New AdvancedMultiplicationEditor
         editor.GroupBox1.Text = ExerciseNumber.Text
 
         Dim number As Number
@@ -534,6 +534,7 @@ Public Class AdvancedMultiplicationPowersExercise
             ' changesAccepted is never set, so a cancelled dialog returns False.
             Return changesAccepted
         End If
+        End Using
 
     End Function
 
