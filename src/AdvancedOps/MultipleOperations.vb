@@ -699,7 +699,7 @@ Namespace AdvancedOps
 
         Public Overrides Function EditItem(ByVal propertyId As PropertyIdEnumeration) As Boolean
             ' The property id is not used; this overload always opens the patterns editor.
-            Dim editor As PatternsEditor = New PatternsEditor(Me.Patterns)
+            Using editor As PatternsEditor = New PatternsEditor(Me.Patterns)
             Dim result As DialogResult = editor.ShowDialog()
             If result = DialogResult.OK Then
                 _patterns = editor.Patterns
@@ -709,6 +709,7 @@ Namespace AdvancedOps
             Else
                 Exit Function
             End If
+            End Using
         End Function
 
         Public Overrides Function Clone() As Object
