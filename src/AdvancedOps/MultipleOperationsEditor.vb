@@ -120,11 +120,13 @@ Public Class MultipleOperationsEditor
     Dim previousCharWasCloseParenthesis As Boolean
     Dim previousCharWasCloseBracket As Boolean
     Dim previousCharWasCloseBrace As Boolean
+    Dim previousCharWasExponent As Boolean
 
     Dim compiledString As String = String.Empty
     For Each parseComp As ParseComponent In tempCollection
       Select Case parseComp.ParseType
-        ' An exponent clears every flag, so 2^3(4) compiles without a * before the parenthesis.
+        ' An exponent clears every flag; previousCharWasExponent, set after the Select, lets 2^3(4)
+        ' compile to 2^3*(4).
         Case AdvancedOpsComponentTypeEnumeration.Exponent
           compiledString &= "^"
           compiledString &= parseComp.Value
@@ -149,10 +151,10 @@ Public Class MultipleOperationsEditor
           previousCharWasCloseBracket = False
           compiledString &= parseComp.Value
 
-        ' An opening delimiter only gets an implied * after a number or its own kind of closing
-        ' delimiter: 2(3) becomes 2*(3) and (1)(2) becomes (1)*(2), but ](2) gets none.
+        ' An opening delimiter only gets an implied * after a number, a power or its own kind of
+        ' closing delimiter: 2(3) becomes 2*(3) and (1)(2) becomes (1)*(2), but ](2) gets none.
         Case AdvancedOpsComponentTypeEnumeration.LeftParenthesis
-          If previousCharWasCloseParenthesis Or previousCharWasExponentOrNumber Then
+          If previousCharWasCloseParenthesis Or previousCharWasExponentOrNumber Or previousCharWasExponent Then
             compiledString &= "*"
             compiledString &= parseComp.Value
           Else
@@ -163,7 +165,7 @@ Public Class MultipleOperationsEditor
           previousCharWasCloseBracket = False
           previousCharWasCloseBrace = False
         Case AdvancedOpsComponentTypeEnumeration.LeftBracket
-          If previousCharWasCloseBracket Or previousCharWasExponentOrNumber Then
+          If previousCharWasCloseBracket Or previousCharWasExponentOrNumber Or previousCharWasExponent Then
             compiledString &= "*"
             compiledString &= parseComp.Value
           Else
@@ -174,7 +176,7 @@ Public Class MultipleOperationsEditor
           previousCharWasCloseBracket = False
           previousCharWasCloseBrace = False
         Case AdvancedOpsComponentTypeEnumeration.LeftCurlyBrace
-          If previousCharWasCloseBrace Or previousCharWasExponentOrNumber Then
+          If previousCharWasCloseBrace Or previousCharWasExponentOrNumber Or previousCharWasExponent Then
             compiledString &= "*"
             compiledString &= parseComp.Value
           Else
@@ -185,15 +187,15 @@ Public Class MultipleOperationsEditor
           previousCharWasCloseBracket = False
           previousCharWasCloseBrace = False
 
-        ' A number that received a leading * leaves the flag False, so (1+2)3(4) compiles to
-        ' (1+2)*3(4) with no * before the second parenthesis.
+        ' A number that received a leading * still sets the flag, so (1+2)3(4) compiles to
+        ' (1+2)*3*(4).
         Case AdvancedOpsComponentTypeEnumeration.NumberInteger, _
             AdvancedOpsComponentTypeEnumeration.NumberDecimal
           If previousCharWasExponentOrNumber Or previousCharWasCloseParenthesis Or _
                 previousCharWasCloseBracket Or previousCharWasCloseBrace Then
             compiledString &= "*"
             compiledString &= parseComp.Value
-            previousCharWasExponentOrNumber = False
+            previousCharWasExponentOrNumber = True
           Else
             compiledString &= parseComp.Value
             previousCharWasExponentOrNumber = True
@@ -210,6 +212,7 @@ Public Class MultipleOperationsEditor
           previousCharWasCloseBrace = False
 
       End Select
+      previousCharWasExponent = (parseComp.ParseType = AdvancedOpsComponentTypeEnumeration.Exponent)
     Next
 
     Dim parser As New MathParser

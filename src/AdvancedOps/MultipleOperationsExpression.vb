@@ -82,10 +82,11 @@ Namespace AdvancedOps
             Dim rightBracketFlag As Boolean
             Dim rightCurlyBraceFlag As Boolean
             Dim numberFlag As Boolean
+            Dim exponentFlag As Boolean
             For Each pc As ParseComponent In ParseComponents
                 Select Case pc.ParseType
-                    ' The flags are cleared here, so a bracket or number right after an exponent
-                    ' gets no implied "*".
+                    ' The flags are cleared here, so a number right after an exponent gets no
+                    ' implied "*"; exponentFlag, set after the Select, gives 2^3(4) "2^3*(4)".
                     Case Is = AdvancedOpsComponentTypeEnumeration.Exponent
                         ParseValue = ParseValue & "^"
                         ParseValue = ParseValue & pc.Value
@@ -110,7 +111,7 @@ Namespace AdvancedOps
                         ParseValue = ParseValue & pc.Value
                     Case Is = AdvancedOpsComponentTypeEnumeration.LeftParenthesis
                         If rightParenthesisFlag = True _
-                        Or numberFlag = True Then
+                        Or numberFlag = True Or exponentFlag Then
                             ParseValue = ParseValue & "*"
                             ParseValue = ParseValue & pc.Value
                         Else
@@ -122,7 +123,7 @@ Namespace AdvancedOps
                         rightCurlyBraceFlag = False
                     Case Is = AdvancedOpsComponentTypeEnumeration.LeftBracket
                         If rightBracketFlag = True _
-                        Or numberFlag = True Then
+                        Or numberFlag = True Or exponentFlag Then
                             ParseValue = ParseValue & "*"
                             ParseValue = ParseValue & pc.Value
                         Else
@@ -134,7 +135,7 @@ Namespace AdvancedOps
                         rightCurlyBraceFlag = False
                     Case Is = AdvancedOpsComponentTypeEnumeration.LeftCurlyBrace
                         If rightCurlyBraceFlag = True _
-                        Or numberFlag = True Then
+                        Or numberFlag = True Or exponentFlag Then
                             ParseValue = ParseValue & "*"
                             ParseValue = ParseValue & pc.Value
                         Else
@@ -152,8 +153,6 @@ Namespace AdvancedOps
                         Or rightParenthesisFlag = True _
                         Or rightBracketFlag = True _
                         Or rightCurlyBraceFlag = True Then
-                            ' numberFlag is cleared after an implied "*", so a third number in a
-                            ' row gets no "*" in front.
                             ParseValue = ParseValue & "*"
                             ' If the parse component is less than zero, place it in parenthesis
                             If CDec(pc.Value) < 0 Then
@@ -162,7 +161,7 @@ Namespace AdvancedOps
                                 ParseValue = ParseValue & pc.Value
                             End If
 
-                            numberFlag = False
+                            numberFlag = True
                         Else
                             ' If the parse component is less than zero, place it in parenthesis
                             If CDec(pc.Value) < 0 Then
@@ -184,6 +183,7 @@ Namespace AdvancedOps
                         rightBracketFlag = False
                         rightCurlyBraceFlag = False
                 End Select
+                exponentFlag = (pc.ParseType = AdvancedOpsComponentTypeEnumeration.Exponent)
             Next
         End Sub
         ''' <summary>
