@@ -129,7 +129,7 @@ Namespace AdvancedOps
             Return _expression.Solution
         End Function
         Public Overrides Function Edit() As Boolean
-            Dim editor As New MultipleOperationsEditor
+            Using editor As New MultipleOperationsEditor
             editor.GroupBox1.Text = ExerciseNumber.Text
             Dim component As ParseComponent
 
@@ -161,6 +161,7 @@ Namespace AdvancedOps
             Else
                 Return False
             End If
+            End Using
         End Function
         Public Overrides Function Clone() As Object
             ' MemberwiseClone shares reference fields, so the expression, lines and number label
