@@ -67,8 +67,9 @@ Namespace AdvancedOps
                 returnXmlDoc.Load(xmlStream)
             Catch x As XmlException
                 Return Nothing
+            Finally
+                xmlStream.Close()
             End Try
-            xmlStream.Close()
 
             Return returnXmlDoc
         End Function
