@@ -25,9 +25,8 @@ Public Class AdvancedSubtractionEditor
 	''' <summary>
 	''' Positions the cursor in the first text box when the form is shown.
 	''' </summary>
-	Private Sub MyEditor_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
-		' Activated fires every time the dialog regains focus, so the first box is reselected each
-		' time.
+	Private Sub MyEditor_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+		' Shown fires only once, when the dialog is first displayed, so later focus changes are kept.
 		TextBox1.Focus()
 		TextBox1.SelectionStart = 0
 		TextBox1.SelectionLength = TextBox1.Text.Length
