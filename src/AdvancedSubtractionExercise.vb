@@ -467,6 +467,8 @@ Public Class AdvancedSubtractionExercise
 
       End If
 
+      editor.Dispose()
+
       Return returnStatus
 
    End Function
