@@ -527,7 +527,7 @@ Public Class EquationsDefinedVariable
                                         If decimalNumber <> 0 Then Exit For
                                     Next
                                 Else
-                                    decimalNumber = myRandom.Next(minimum, maximum)
+                                    decimalNumber = myRandom.Next(minimum, maximum + 1)
                                 End If
                                 ' Decimal places and exponents are both picked from their lists
                                 ' through GetDecimalCounter.
@@ -949,7 +949,7 @@ Public Class EquationsDefinedVariable
     ''' </summary>
     Public Overrides Function EditItem(ByVal propertyId As PropertyIdEnumeration) As Boolean
         ' propertyId is not checked; any call opens the patterns editor.
-        Dim patternsEditor As New EquationsDefinedVariablePatternsEditor(Me.Patterns)
+        Using patternsEditor As New EquationsDefinedVariablePatternsEditor(Me.Patterns)
         Dim result As Windows.Forms.DialogResult
 
         result = patternsEditor.ShowDialog
@@ -962,6 +962,7 @@ Public Class EquationsDefinedVariable
             Me.ExerciseSetGenerate()
             Return True
         End If
+        End Using
 
     End Function
 
