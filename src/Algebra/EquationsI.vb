@@ -643,7 +643,7 @@ Public Class EquationsI
                         Dim trunc As Decimal = Decimal.Truncate(parseExpression.SolutionValue)
                         ' Example: a solution of 2.5 truncates to 2 and leaves 0.5, so it is
                         ' rejected; 3.0 leaves 0 and is kept.
-                        If parseExpression.SolutionValue - trunc > 0 Then
+                        If parseExpression.SolutionValue - trunc <> 0 Then
                             Continue For
                         End If
                     End If
@@ -1104,14 +1104,15 @@ Public Class EquationsI
     ''' </summary>
     Public Overrides Function EditItem(ByVal propertyId As Enums.PropertyIdEnumeration) As Boolean
 
-        Dim patternsEditor As New EquationsIPatternsEditor(Me.Patterns)
-        Dim dr As DialogResult = patternsEditor.ShowDialog
+        Using patternsEditor As New EquationsIPatternsEditor(Me.Patterns)
+            Dim dr As DialogResult = patternsEditor.ShowDialog
 
-        If dr = Windows.Forms.DialogResult.OK Then
-            Me._patterns = patternsEditor.Patterns
-            Me.ExerciseSetGenerate()
-            Return True
-        End If
+            If dr = Windows.Forms.DialogResult.OK Then
+                Me._patterns = patternsEditor.Patterns
+                Me.ExerciseSetGenerate()
+                Return True
+            End If
+        End Using
     End Function
 
     ''' <summary>
