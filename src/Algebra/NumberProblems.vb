@@ -303,7 +303,7 @@ Public Class NumberProblems
             Case 1010 : Return "The sum of x consecutive odd numbers is y.  n+(n+2)+(n+4)=y"
             Case 1011 : Return "The sum of x consecutive even numbers is y.  n+(n+2)+(n+4)=y"
             Case 1012 : Return "A fraction of a number decreased by x is y.  f*n-x=y"
-            Case 1013 : Return "A fraction of a number increased by y is y.  f*n+x=y"
+            Case 1013 : Return "A fraction of a number increased by x is y.  f*n+x=y"
             Case 1014 : Return "x times a number increased by y is z.  x*n+y=z"
             Case 1015 : Return "x times a number decreased by y is z.  x*n-y=z"
             Case 1016 : Return "x more than y times a number is z.  y*n+x=z"
@@ -721,12 +721,13 @@ Public Class NumberProblems
     ''' </summary>
     Public Overloads Overrides Function EditItem(ByVal propertyId As Enums.PropertyIdEnumeration) As Boolean
         Dim res As System.Windows.Forms.DialogResult
-        Dim dialog As New ProblemSelector(Me.Problems)
-        res = dialog.ShowDialog()
-        If res = System.Windows.Forms.DialogResult.OK Then
-            Me._problems = dialog.Problems
-            Me.ExerciseSetGenerate()
-        End If
+        Using dialog As New ProblemSelector(Me.Problems)
+            res = dialog.ShowDialog()
+            If res = System.Windows.Forms.DialogResult.OK Then
+                Me._problems = dialog.Problems
+                Me.ExerciseSetGenerate()
+            End If
+        End Using
         Return True
     End Function
 #End Region
