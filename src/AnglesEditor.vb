@@ -40,7 +40,7 @@ Public Class AnglesEditor
 
         i = CInt(Me.TextBox1.Text)
         Select Case i
-            ' Values above 359 and zero are rejected.
+            ' Values above 359 and values of zero or below are rejected.
             Case Is > 359
                 MsgBox("Not a valid angle value.", MsgBoxStyle.Exclamation, Application.ProductName)
                 Me.TextBox1.SelectionStart = 0
@@ -48,7 +48,7 @@ Public Class AnglesEditor
                 Me.TextBox1.Focus()
                 Return False
 
-            Case 0
+            Case Is <= 0
                 MsgBox("Not a valid angle value.", MsgBoxStyle.Exclamation, Application.ProductName)
                 Me.TextBox1.SelectionStart = 0
                 Me.TextBox1.SelectionLength = 20
