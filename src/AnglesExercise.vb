@@ -156,7 +156,7 @@ Public Class AnglesExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim dialog As New AnglesEditor
+        Using dialog As New AnglesEditor
         With dialog
             ' Only the sweep can be edited here; the base angle keeps the value it was created
             ' with.
@@ -183,6 +183,7 @@ Public Class AnglesExercise
                 Return True
             End If
         End If
+        End Using
 
     End Function
 
