@@ -695,6 +695,8 @@ Public Module ApplicationSettings
 				End Select
 			End While
 
+			Return True
+
 		Finally
 			' This runs on every exit from the parsing block, including the early Return for
 			' old versions and exceptions thrown while applying values.
@@ -729,6 +731,7 @@ Public Module ApplicationSettings
 
 		If writer Is Nothing Then
 			Utilities.ShowErrorMessage(My.Resources.MessageAppSettingsFileNotWrittenTo & message)
+			fileAppSettings.Close()
 			Return False
 		End If
 
