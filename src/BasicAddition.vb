@@ -196,7 +196,7 @@ Public Class BasicAddition
 
                         'Get a random value for each number in the pair
                         number1.GeneratedValue = Utilities.GetRandomLong(range1LowCap, range1Cap, dist1, ranges1)
-                        number2.GeneratedValue = Utilities.GetRandomLong(range2LowCap, range2Cap, dist1, ranges1)
+                        number2.GeneratedValue = Utilities.GetRandomLong(range2LowCap, range2Cap, dist2, ranges2)
 
                         'If the summation falls in the accepted range return it
                         If number1.GeneratedValue + number2.GeneratedValue <= sumMax And number1.GeneratedValue + number2.GeneratedValue >= sumMin Then
