@@ -97,8 +97,10 @@ Public Class BasicAdditionExercise
             ' Must come after the loop so the solution uses the updated, formatted numbers.
             CalculateSolution()
 
+            dialog.Dispose()
             Return True
         Else
+            dialog.Dispose()
             Return False
         End If
     End Function
