@@ -197,6 +197,7 @@ Public Class BasicAdditionRegrouping
         Dim firstLeadingDigit As Boolean
         Dim secondLeadingDigit As Boolean
         Dim regroupFromPrevious As Boolean
+        Dim carry As Integer
 
         'This routine regroups rightmost to leftmost. 
         'Note that the length routine returns the # of digits, not the
@@ -232,17 +233,18 @@ Public Class BasicAdditionRegrouping
                         ApplyRegrouping(Regrouping.Regrouping1, firstArray(integerPlace), secondArray(integerPlace), firstLeadingDigit, secondLeadingDigit, regroupFromPrevious)
                     Case 1 'The tens place.
                         'Does the number have to regroup from the previous place?
-                        If Regrouping.Regrouping1 = RegroupingEnumeration.Yes Then regroupFromPrevious = True
+                        If Regrouping.Regrouping1 = RegroupingEnumeration.Yes OrElse carry > 0 Then regroupFromPrevious = True
                         ApplyRegrouping(Regrouping.Regrouping10, firstArray(integerPlace), secondArray(integerPlace), firstLeadingDigit, secondLeadingDigit, regroupFromPrevious)
                     Case 2 'The hundreds place.
                         'Does the number have to regroup from the previous place?
-                        If Regrouping.Regrouping10 = RegroupingEnumeration.Yes Then regroupFromPrevious = True
+                        If Regrouping.Regrouping10 = RegroupingEnumeration.Yes OrElse carry > 0 Then regroupFromPrevious = True
                         ApplyRegrouping(Regrouping.Regrouping100, firstArray(integerPlace), secondArray(integerPlace), firstLeadingDigit, secondLeadingDigit, regroupFromPrevious)
                     Case 3 'The thousands place.
                         'Does the number have to regroup from the previous place?
-                        If Regrouping.Regrouping100 = RegroupingEnumeration.Yes Then regroupFromPrevious = True
+                        If Regrouping.Regrouping100 = RegroupingEnumeration.Yes OrElse carry > 0 Then regroupFromPrevious = True
                         ApplyRegrouping(Regrouping.Regrouping1000, firstArray(integerPlace), secondArray(integerPlace), firstLeadingDigit, secondLeadingDigit, regroupFromPrevious)
                 End Select
+                carry = (firstArray(integerPlace) + secondArray(integerPlace) + carry) \ 10
             End If
         Next
 
