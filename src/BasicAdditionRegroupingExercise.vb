@@ -76,8 +76,10 @@ Public Class BasicAdditionRegroupingExercise
             ' Recalculated only after both numbers are updated, so the answer matches the new
             ' values.
             CalculateSolution()
+            BasicAdditionRegroupingEditor.Dispose()
             Return True
         End If
+        BasicAdditionRegroupingEditor.Dispose()
     End Function
 
     Public Overrides Function Clone() As Object
