@@ -59,8 +59,10 @@ Public Class BasicMultiplicationExercise
         Index += 1
       Next
       CalculateSolution()
+      Editor.Dispose()
       Return True
     End If
+    Editor.Dispose()
   End Function
 
   Public Overrides Function Clone As Object
