@@ -227,6 +227,10 @@ Public MustInherit Class BasicOperationsExercise
 
         width += Me.Labels("operand").Width
 
+        If Me.Labels("answer").Width > width Then
+            width = Me.Labels("answer").Width
+        End If
+
         'Adjust for huge answer
         If Not Me.Operation = 3 Then
             ' With the answer hidden in style 0, the answer box is widened to the full width
@@ -245,18 +249,20 @@ Public MustInherit Class BasicOperationsExercise
     Private Sub CalculateInnerWidthHorizontal()
         Dim widthLabel, widthRunningTotal As Integer
 
-        ' Every label, the answer included, adds its width plus a 2-unit gap. Example: widths
-        ' 20, 10, 20, 10 and 30 give 100. InnerWidth is then 132, and OuterWidth is 100 plus
-        ' the numbering area.
+        ' Every label but the answer adds its width plus a 2-unit gap. Example: widths
+        ' 20, 10, 20 and 10 give 68 without the answer. With an answer of 30, InnerWidth is
+        ' then 100, and OuterWidth is 100 plus the numbering area.
         For index As Integer = 0 To Me.Labels.Count - 1
-            widthLabel = Me.Labels(index).Width
-            widthRunningTotal += widthLabel
-            widthRunningTotal += 2
+            If Me.Labels(index).Key <> "answer" Then
+                widthLabel = Me.Labels(index).Width
+                widthRunningTotal += widthLabel
+                widthRunningTotal += 2
+            End If
         Next
 
         Me.InnerWidthSansAnswer = widthRunningTotal
         Me.InnerWidth = widthRunningTotal + 2 + Me.Labels("answer").Width
-        Me.OuterWidth = widthRunningTotal + Me.ExerciseNumberingAreaWidth
+        Me.OuterWidth = Me.InnerWidth + Me.ExerciseNumberingAreaWidth
     End Sub
 
     Private Sub CalculateInnerHeightVertical()
