@@ -173,8 +173,8 @@ Public Class Circle
     ' Do not change or add Overridable to these methods.
     ' Put cleanup code in Dispose(ByVal disposing As Boolean).
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
-        ' Disposes the Font. Copies made by Clone share that same Font object, so disposing
-        ' one circle disposes the font of its copies too.
+        ' Disposes the Font. Copies made by Clone hold their own Font object, so disposing
+        ' one circle leaves the font of its copies intact.
         If Not Me.disposedValue Then
             If disposing Then
                 Me._font.Dispose()
@@ -200,7 +200,8 @@ Public Class Circle
     Public Function Clone() As Object Implements System.ICloneable.Clone
         'allow base class to handle simple copy
         Dim item As Circle = MyBase.MemberwiseClone()
-        ' This is a shallow copy, so the Font is shared with the original.
+        ' This is a shallow copy, apart from the Font, which each copy owns.
+        If item.Font IsNot Nothing Then item.Font = CType(item.Font.Clone(), Font)
         Return item
     End Function
 
