@@ -269,7 +269,7 @@ Public Class CircleDrillExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim editor As New CircleDrillEditor
+        Using editor As New CircleDrillEditor
         editor.GroupBox1.Text = Me.ExerciseNumber.Text
 
         editor.TextBox1.Text = CStr(ValueSet.Target)
@@ -285,6 +285,7 @@ Public Class CircleDrillExercise
             Return True
 
         End If
+        End Using
 
     End Function
 
@@ -358,7 +359,7 @@ Public Class CircleDrillExercise
         ' These are deep copies, so the clone's values, image and labels can change without
         ' affecting this exercise.
         exercise.ValueSet = CType(Me.ValueSet.Clone(), CircleDrillValueSet)
-        exercise.CircleDrillImage = CType(Me.CircleDrillImage.Clone(), Metafile)
+        If Me.CircleDrillImage IsNot Nothing Then exercise.CircleDrillImage = CType(Me.CircleDrillImage.Clone(), Metafile)
 
         exercise.m_OperandLabel = CType(Me.m_OperandLabel.Clone(), XLabel)
         exercise.m_TargetLabel = CType(Me.m_TargetLabel.Clone(), XLabel)
@@ -421,7 +422,7 @@ Public Class CircleDrillExercise
             ' The Disposed flag ensures the image is released once. Base disposal always runs
             ' through Finally.
             If Not Disposed Then
-                If disposing Then
+                If disposing AndAlso Me.CircleDrillImage IsNot Nothing Then
                     Me.CircleDrillImage.Dispose()
                 End If
             End If
