@@ -315,10 +315,8 @@ Namespace CircleDrills
             Dim highValue As Integer = RangeHigh
             Dim uniqueValue As Boolean
             Dim valueDecimal As Decimal
-            ' existingValues is not reset between exercises. For slice 0 of a later circle, the
-            ' duplicate check still sees the previous circle's ten values, and ReDim Preserve then
-            ' cuts the array to one entry. ReDim Preserve always allocates a new array, so the
-            ' array already passed to AddValues is not overwritten.
+            ' existingValues is emptied at the start of each circle. ReDim Preserve always
+            ' allocates a new array, so the array already passed to AddValues is not overwritten.
             Dim existingValues As Decimal() = Nothing
             Dim ranges As TCollection(Of DigitRange)
 
@@ -339,6 +337,7 @@ Namespace CircleDrills
 
                 Dim temp As New CircleDrillValueSet
                 temp.Target = Target
+                existingValues = Nothing
 
                 ' generate each slice in the circle
                 For it = 0 To 9

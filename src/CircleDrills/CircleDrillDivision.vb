@@ -196,10 +196,9 @@ Namespace CircleDrills
             Dim DigitRanges As MyCollections.TCollection(Of Math.DigitRange) = Math.Utilities.SetRanges(iMinRange, iMaxRange)
             Dim bNoNewDuplicate As Boolean
             Dim dNewValue As Decimal
-            ' This array is declared once for all value sets and is not cleared between them. When
-            ' a later set starts, its first value is checked against all ten values of the
-            ' previous set before ReDim Preserve shrinks the array to one element. ReDim Preserve
-            ' allocates a new array, so the array already passed to AddValues is not altered.
+            ' This array is declared once for all value sets and emptied at the start of each.
+            ' ReDim Preserve allocates a new array, so the array already passed to AddValues is
+            ' not altered.
             Dim dDuplicateIgnoreRanges() As Decimal = Nothing
             Dim adMultipliers() As Decimal
             adMultipliers = Math.Utilities.AcquireDecimalMultipliers(Me.Decimals, 100)
@@ -215,6 +214,7 @@ Namespace CircleDrills
                 ' Add a new value set.
                 Dim epvs As New CircleDrillValueSet
                 epvs.Target = Me.Target
+                dDuplicateIgnoreRanges = Nothing
                 ' Add all ten numbers
                 For iNewValues As Integer = 0 To 9
                     ' Set the initial condition for an acceptable new value number.

@@ -212,8 +212,7 @@ Public Class CircleDrillMultiplication
         Dim newValue As Decimal
         Dim multipliers() As Decimal
         Dim alreadyExists As Boolean
-        ' Declared once, outside the exercise loop, so the array keeps its contents from one
-        ' exercise to the next.
+        ' Declared once, outside the exercise loop, and emptied at the start of each exercise.
         Dim values() As Decimal = Nothing
 
         ' Ranges are built from the low value after it has been checked against the high one, so
@@ -236,6 +235,7 @@ Public Class CircleDrillMultiplication
         'Generate each problem
         For exercise As Integer = 0 To NumberOfExercises - 1
             newValueSet = New CircleDrillValueSet
+            values = Nothing
             newValueSet.Target = Me.Target
             'Generate each number in the value set
             For numberIndex As Integer = 0 To 9

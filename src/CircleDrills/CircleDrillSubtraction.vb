@@ -252,11 +252,10 @@ Inherits DocData.ExerciseSet
         MyBase.DuplicateCount = 0
 
         Dim exercise As Integer
-        ' values is not reset per exercise, so the first draws of a later exercise are compared
-        ' against the previous exercise's values.
         For exercise = 0 To MyBase.NumberOfExercises - 1
             Dim exerciseData As New CircleDrillValueSet
             exerciseData.Target = Target
+            values = Nothing
             Dim i As Integer
             For i = 0 To 9
                 dup = True
