@@ -360,8 +360,10 @@ Public Class Circles
         End If
     End Sub
 
+    Private Shared ReadOnly _random As New Random
+
     Private Sub SetSolutions()
-        Dim rnd As New Random
+        Dim rnd As Random = _random
 
         ' Units are assigned to every value set before any solution is calculated below.
         AcquireRandomMeasurementUnits()
@@ -390,7 +392,7 @@ Public Class Circles
 
     Private Sub AcquireRandomMeasurementUnits()
         Dim sepChar As Char = "|"c
-        Dim rnd As New Random
+        Dim rnd As Random = _random
 
         ' MeasurementUnits may list several units separated by "|", and each circle gets one
         ' at random. For example, "cm|m" puts some circles in cm and some in m, while a value
