@@ -177,7 +177,7 @@ Public Class CirclesExercise
 #End Region
 
     Public Overrides Function Edit() As Boolean
-        Dim editor As New CirclesEditor
+        Using editor As New CirclesEditor
 
         editor.GroupBox1.Text = ExerciseNumber.Text
 
@@ -197,6 +197,7 @@ Public Class CirclesExercise
             _valueSet.SetDisplayValue()
             Return True
         End If
+        End Using
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String
@@ -456,7 +457,7 @@ Public Class CirclesValueSet
         Select Case DisplayedValue
             Case CirclesDisplayedValuesEnumeration.Diameter
                 shownValue = Radius * 2
-            Case CirclesDisplayedValuesEnumeration.Radius
+            Case CirclesDisplayedValuesEnumeration.Radius, CirclesDisplayedValuesEnumeration.RadiusAndDiameter
                 shownValue = Radius
         End Select
 
