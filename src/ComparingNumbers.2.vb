@@ -120,7 +120,7 @@ Public Class ComparingNumbersExercise
 		Labels("answer").Color = keyColor
 	End Sub
 	Public Overrides Function Edit() As Boolean
-		Dim cne As New ComparingNumbersEditor
+		Using cne As New ComparingNumbersEditor
 		cne.GroupBox1.Text = Me.ExerciseNumber.Text
 		cne.TextBox1.Text = CStr(Me.ValueSet.DValue1)
 		cne.TextBox2.Text = CStr(Me.ValueSet.DValue2)
@@ -136,6 +136,7 @@ Public Class ComparingNumbersExercise
 			Me.ValueSet.CompareValues()
 			Edit = True
 		End If
+		End Using
 	End Function
 	Public Overrides Function AcquireFormattedSolution() As String
 		Return Me.ValueSet.Comparison
