@@ -497,6 +497,18 @@ Namespace Components
 		cloneFlexTable._rows = CType(Rows.Clone(), TCollection(Of FlexRow))
 		cloneFlexTable._cells = CType(Cells.Clone(), TCollection(Of FlexCell))
 
+		' Refill the cloned rows and columns with the cloned cells, so all three lists share them
+		For Each row As FlexRow In cloneFlexTable._rows
+			row.Cells.Clear()
+		Next
+		For Each column As FlexColumn In cloneFlexTable._columns
+			column.Cells.Clear()
+		Next
+		For Each cell As FlexCell In cloneFlexTable._cells
+			cloneFlexTable._rows(cell.RowIndex).Cells.Add(cell)
+			cloneFlexTable._columns(cell.ColumnIndex).Cells.Add(cell)
+		Next
+
 		'Clone all the objects that this object  contains.
 		cloneFlexTable._labelInstructions = CType(_labelInstructions.Clone(), XLabel)
 
