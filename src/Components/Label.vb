@@ -289,7 +289,7 @@ Public Class XLabel
     Public Sub ChangeFontToUnderlineStyle()
         Dim underlineStyle As FontStyle
         ' A new Font is created because Font.Style cannot be changed on an existing font.
-        underlineStyle = CType(Font.Style + FontStyle.Underline, FontStyle)
+        underlineStyle = CType(Font.Style Or FontStyle.Underline, FontStyle)
 
         Dim newFont As Font = New Font(Font.Name, Font.Size, underlineStyle)
         Me.Font = newFont
@@ -527,6 +527,7 @@ Public Class XLabel
         End If
 
         brush.Dispose()
+        pen.Dispose()
         newFont.Dispose()
 
     End Sub
