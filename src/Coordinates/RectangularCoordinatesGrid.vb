@@ -562,6 +562,8 @@ Namespace Coordinates
                     Dim arrow As New CustomLineCap(Nothing, path)
                     pen.CustomStartCap = arrow
                     pen.CustomEndCap = arrow
+                    arrow.Dispose()
+                    path.Dispose()
 
                 End If
 
@@ -685,6 +687,8 @@ Namespace Coordinates
                     Dim arrow As New CustomLineCap(Nothing, path)
                     pen.CustomStartCap = arrow
                     pen.CustomEndCap = arrow
+                    arrow.Dispose()
+                    path.Dispose()
 
                 End If
 
