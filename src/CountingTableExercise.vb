@@ -49,7 +49,7 @@ Public Class CountingTableExercise
     ''' Returns True only for OK with a non-empty start box; otherwise it returns False.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim editor As New CountingTableEditor
+        Using editor As New CountingTableEditor
 
         'Set the group box text to the caption for identification
         editor.GroupBox1.Text = ExerciseNumber.Text
@@ -79,6 +79,7 @@ Public Class CountingTableExercise
                 Return True
             End If
         End If
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object
