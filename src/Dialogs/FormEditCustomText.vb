@@ -173,7 +173,9 @@ Public Class FormEditCustomText
         If filePath = String.Empty Then Return False
         Me.Cursor = Cursors.WaitCursor
         'Create writer
-        Dim reportWriter As New XmlTextWriter(filePath, Encoding.Unicode)
+        Dim reportWriter As XmlTextWriter = Nothing
+        Try
+            reportWriter = New XmlTextWriter(filePath, Encoding.Unicode)
         With reportWriter
             .Formatting = Formatting.Indented
             .Indentation = 4
@@ -203,6 +205,22 @@ Public Class FormEditCustomText
             .Flush()
             .Close()
         End With
+        Catch exceptionObject As System.UnauthorizedAccessException
+            Me.Cursor = Cursors.Default
+            Utilities.ShowWarningMessage(exceptionObject.Message)
+            Return False
+        Catch exceptionObject As IO.IOException
+            Me.Cursor = Cursors.Default
+            Utilities.ShowWarningMessage(exceptionObject.Message)
+            Return False
+        Finally
+            If reportWriter IsNot Nothing Then
+                Try
+                    reportWriter.Close()
+                Catch closeException As IO.IOException
+                End Try
+            End If
+        End Try
         'reset the flags
         m_documentChanged = False
         ' Save stays disabled until a grid edit or row removal sets the flag again.
@@ -427,6 +445,9 @@ Public Class FormEditCustomText
                 Catch exceptionObject As IO.IOException
                     Utilities.ShowWarningMessage(My.Resources.MessageFileCannotBeOpened)
                     Exit Sub
+                Catch exceptionObject As System.UnauthorizedAccessException
+                    Utilities.ShowWarningMessage(My.Resources.MessageFileCannotBeOpened)
+                    Exit Sub
                 End Try
 
                 Cursor = Cursors.WaitCursor
@@ -450,8 +471,12 @@ Public Class FormEditCustomText
                         End If
                     Catch exceptionObject As System.IO.IOException
                         'complainer!
+                        Utilities.ShowWarningMessage(My.Resources.MessageFileCannotBeOpened)
+                        Exit Do
                     Catch exceptionObject As OutOfMemoryException
                         'complainer!
+                        Utilities.ShowWarningMessage(My.Resources.MessageFileCannotBeOpened)
+                        Exit Do
                     End Try
                 Loop Until line Is Nothing
 
@@ -497,6 +522,7 @@ Public Class FormEditCustomText
         ButtonSave.Enabled = True
         MenuFileSave.Enabled = True
         m_collectionFilePath = String.Empty
+        txtFileName.Text = String.Empty
         Me.Cursor = Cursors.Default
         m_blockGridEvents = False
     End Sub
