@@ -340,7 +340,7 @@ Namespace DocData
                     displayRow.Height += itemHeight + RowSpacing
                     displayElement.Height += displayRow.Height
                     displayElement.Rows.Add(displayRow)
-                    displayRow = New DisplayRow(displayElement.Width, rowLeft)
+                    displayRow = New DisplayRow(rowWidth, rowLeft)
                 End If
             Next
         End Sub
