@@ -130,7 +130,9 @@ Public MustInherit Class DocObject
     ''' returns the object passed in, so a subclass Clone can end with it.
     ''' </summary>
     Public Function CloneBase(ByVal clonedDocObject As DocObject) As Object
-        clonedDocObject._propertyExpansionInfo = Me._propertyExpansionInfo.Clone()
+        If Me._propertyExpansionInfo IsNot Nothing Then
+            clonedDocObject._propertyExpansionInfo = Me._propertyExpansionInfo.Clone()
+        End If
         Return clonedDocObject
     End Function
 #End Region
