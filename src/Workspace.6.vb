@@ -54,11 +54,12 @@ Partial Friend Class Workspace
     ''' The picture is chosen in the picture editor, the one that edits a picture later.
     ''' </summary>
     Private Sub MenuInsertPicture_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuInsertPicture.Click, ToolStripDesignButtonPicture.Click
-        Dim pictureEditor As New Dialogs.FormPictureEditor
+        Using pictureEditor As New Dialogs.FormPictureEditor
         If pictureEditor.ShowDialog(Me) = Windows.Forms.DialogResult.OK AndAlso pictureEditor.SelectedImage IsNot Nothing Then
             AcquireActiveDocument().AddPictureDesignElement(pictureEditor.SelectedImage)
             UpdateAfterEdit()
         End If
+        End Using
     End Sub
 
     Private Sub MenuInsertSectionOneColumn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuInsertSectionOneColumn.Click, OneColumnToolStripMenuItem.Click

@@ -265,7 +265,7 @@ Namespace DocData
 #Region "Item manipulation methods"
 
         Public Overrides Function EditItem(ByVal propertyId As Enums.PropertyIdEnumeration) As Boolean
-            Dim myEditor As New Dialogs.FormPictureEditor
+            Using myEditor As New Dialogs.FormPictureEditor
             myEditor.SelectedImage = CurrentImage
             Dim result As DialogResult = myEditor.ShowDialog
             ' Only OK replaces the image. Cancelling keeps the old one, and Nothing converts to
@@ -276,6 +276,7 @@ Namespace DocData
             Else
                 Return Nothing
             End If
+            End Using
         End Function
 
         Public Overrides Function EditItem(ByVal item As Items.Item) As Boolean
@@ -285,7 +286,7 @@ Namespace DocData
                 Exit Function
             End If
 
-            Dim myEditor As New Dialogs.FormPictureEditor
+            Using myEditor As New Dialogs.FormPictureEditor
             myEditor.SelectedImage = CurrentImage
             Dim result As DialogResult = myEditor.ShowDialog
             If result = Windows.Forms.DialogResult.OK Then
@@ -294,6 +295,7 @@ Namespace DocData
             Else
                 Return Nothing
             End If
+            End Using
         End Function
 
 #End Region
