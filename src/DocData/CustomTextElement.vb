@@ -200,9 +200,9 @@ Namespace DocData
             End If
 
             indent = Me.Padding.Left + Me.Border.LineWidth
-            ' The border width is subtracted four times in total. For example, column 500, padding
-            ' 10 and 10, and border 2 give indent 12 and rowWidth 500 - 12 - 12 - 4 = 472.
-            rowWidth = column.Width - indent - (Me.Padding.Right + Me.Border.LineWidth) - (Me.Border.LineWidth * 2)
+            ' The border width is subtracted once on each side. For example, column 500, padding
+            ' 10 and 10, and border 2 give indent 12 and rowWidth 500 - 12 - 12 = 476.
+            rowWidth = column.Width - indent - (Me.Padding.Right + Me.Border.LineWidth)
 
             Dim quote As New DisplayElement
             quote.DataElementIndex = Me.Index

@@ -213,10 +213,9 @@ Namespace DocData
             Dim rowHeight, lineWidth As Integer
             Dim leftPaddingLeftBorder As Integer = Padding.Left + Border.LineWidth
             Dim rightPaddingRightBorder As Integer = Padding.Right + Border.LineWidth
-            ' The border width is taken off four times in all: once in each side offset and twice
-            ' more here. A 500-wide column with 10 and 10 padding and a 2-wide border gives 500 -
-            ' 12 - 12 - 4 = 472.
-            lineWidth = column.Width - leftPaddingLeftBorder - rightPaddingRightBorder - Border.LineWidth * 2
+            ' The border width is taken off twice in all: once in each side offset. A 500-wide
+            ' column with 10 and 10 padding and a 2-wide border gives 500 - 12 - 12 = 476.
+            lineWidth = column.Width - leftPaddingLeftBorder - rightPaddingRightBorder
             ' Create the new display element
             Dim ele As New DisplayElement
             ele.DataElementIndex = Index
@@ -384,15 +383,16 @@ Namespace DocData
             Dim RetValue As Boolean
             ' Regardless of whether we're editing a Title or a Text Block, we're showing the same
             ' kind of form.
-            Dim dlg As New FormTextEditor
-            dlg.MyText = Text
-            Dim dr As DialogResult = dlg.ShowDialog()
-            If dr = DialogResult.OK Then
-                ' The edited text goes through the Text setter, so it is cut to 5000 characters as
-                ' well.
-                Text = dlg.MyText
-                Return True
-            End If
+            Using dlg As New FormTextEditor
+                dlg.MyText = Text
+                Dim dr As DialogResult = dlg.ShowDialog()
+                If dr = DialogResult.OK Then
+                    ' The edited text goes through the Text setter, so it is cut to 5000 characters as
+                    ' well.
+                    Text = dlg.MyText
+                    Return True
+                End If
+            End Using
             Return RetValue
         End Function
 
