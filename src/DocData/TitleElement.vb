@@ -177,8 +177,8 @@ Namespace DocData
             Dim titleLeftBorder As Integer = Padding.Left + Border.LineWidth
             Dim titleRightBorder As Integer = Padding.Right + Border.LineWidth
             ' For example, a column 600 wide with padding 10 and a border of 1 gives 600 - 11 - 11
-            ' - 2 = 576 for the text.
-            Dim columnTextWidth As Integer = column.Width - titleLeftBorder - titleRightBorder - (Border.LineWidth * 2)
+            ' = 578 for the text.
+            Dim columnTextWidth As Integer = column.Width - titleLeftBorder - titleRightBorder
             Dim titleText As New DisplayElement
             titleText.DataElementIndex = Index
             titleText.DataSectionIndex = column.SectionIndex
@@ -290,7 +290,7 @@ Namespace DocData
         ''' the text was changed.
         ''' </summary>
         Public Overrides Function EditItem(ByVal propertyId As Enums.PropertyIdEnumeration) As Boolean
-            Dim dlgEditor As New Dialogs.FormTextEditor
+            Using dlgEditor As New Dialogs.FormTextEditor
             dlgEditor.MyText = Text
             Dim result As DialogResult = dlgEditor.ShowDialog()
             If result = DialogResult.OK Then
@@ -300,6 +300,7 @@ Namespace DocData
             Else
                 Return False
             End If
+            End Using
         End Function
         Public Overrides Function Clone() As Object
             Dim clonedObject As TitleElement = DirectCast(MemberwiseClone(), TitleElement)
