@@ -48,7 +48,7 @@ Public Class ExpandedNotationEditor
             Return False
         End If
         'is the number negative?
-        If Me.TextBox1.Text.Substring(0, 1) = "-" Then
+        If n < 0 Then
             MsgBox("Value cannot be negative.", MsgBoxStyle.Exclamation, Application.ProductName)
             TextBox1.SelectionStart = 0
             TextBox1.SelectionLength = 0
