@@ -377,7 +377,7 @@ Public Class AdvancedAdditionExercise
         Dim n As Math.Number
         Dim numValue As Decimal
 
-        Dim myInteger As New AdvancedAdditionEditor
+        Using myInteger As New AdvancedAdditionEditor
         myInteger.GroupBox1.Text = Me.ExerciseNumber.Text
 
         'Copy values from Exercise NumberGroup object to Editor's text boxes
@@ -426,6 +426,7 @@ Public Class AdvancedAdditionExercise
             Return True
         End If
 
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object

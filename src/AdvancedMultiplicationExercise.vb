@@ -592,7 +592,7 @@ Public Class AdvancedMultiplicationExercise
     Dim counter As Integer
     Dim value As Decimal
     Dim result As Boolean
-    Dim advAdEditor As New AdvancedMultiplicationEditor
+    Using advAdEditor As New AdvancedMultiplicationEditor
 
     advAdEditor.GroupBox1.Text = Me.ExerciseNumber.Text
 
@@ -656,6 +656,7 @@ Public Class AdvancedMultiplicationExercise
     ' The function returns False when the dialog is not closed with OK.
     Return result
 
+    End Using
   End Function
   '--------------------------------------------------------------------------------------------------------------
 

@@ -36,7 +36,7 @@ Public Class BasicDivisionExercise
     Public Overrides Function Edit() As Boolean
         Dim index As Integer
         Dim digit As Decimal
-        Dim dialog As New BasicDivisionEditor
+        Using dialog As New BasicDivisionEditor
 
         dialog.GroupBox1.Text = ExerciseNumber.Text
         For Each number As Number In NumberGroup.Numbers
@@ -59,6 +59,7 @@ Public Class BasicDivisionExercise
         Next
         CalculateSolution()
         Return True
+        End Using
     End Function
 
 End Class

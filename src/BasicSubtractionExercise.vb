@@ -33,7 +33,7 @@ Public Class BasicSubtractionExercise
     Public Overrides Function Edit() As Boolean
         Dim index As Integer
         Dim digit As Decimal
-        Dim dialog As New BasicSubtractionEditor
+        Using dialog As New BasicSubtractionEditor
 
         dialog.GroupBox1.Text = ExerciseNumber.Text
         For Each number As Number In NumberGroup.Numbers
@@ -56,6 +56,7 @@ Public Class BasicSubtractionExercise
         Next
         CalculateSolution()
         Return True
+        End Using
     End Function
 
 End Class

@@ -268,7 +268,7 @@ Public Class BeforeAfterBetweenExercise : Inherits GeneralExercise
 	''' </summary>
 	Public Overrides Function Edit() As Boolean
 
-		Dim editor As New BeforeAfterBetweenEditor()
+		Using editor As New BeforeAfterBetweenEditor()
 		editor.GroupBox1.Text = ExerciseNumber.Text
 		editor.TextBox1.Text = CStr(ValueSet.Value1)
 
@@ -287,6 +287,7 @@ Public Class BeforeAfterBetweenExercise : Inherits GeneralExercise
 				End If
 		End Select
 
+		End Using
 	End Function
 
 	Public Overrides Function AcquireFormattedSolution() As String

@@ -256,7 +256,7 @@ Public Class ExpandedNotationExercise
     ''' </summary>
     Public Overrides Function Edit() As Boolean
         'get number
-        Dim editor As New ExpandedNotationEditor
+        Using editor As New ExpandedNotationEditor
         editor.GroupBox1.Text = Me.ExerciseNumber.Text
         editor.TextBox1.Text = CType(Me.ValueSet.Number, String)
         Dim dr As DialogResult = editor.ShowDialog()
@@ -266,6 +266,7 @@ Public Class ExpandedNotationExercise
             Me.ValueSet.CalculateSolution()
             Return True
         End If
+        End Using
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String

@@ -166,7 +166,7 @@ Public Class TellingTimeExercise
     ''' that is not a number.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim form As New TellingTimeEditor()
+        Using form As New TellingTimeEditor()
         form.GroupBox1.Text = ExerciseNumber.Text
         form.TextBox1.Text = CStr(ValueSet.Hour)
         form.TextBox2.Text = CStr(ValueSet.Minutes)
@@ -185,6 +185,7 @@ Public Class TellingTimeExercise
                 Return True
             End If
         End If
+        End Using
     End Function
 
     Public Overrides Sub ApplyFontColorChange(ByVal newColor As Color)

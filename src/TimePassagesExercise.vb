@@ -182,7 +182,7 @@ Public Class TimePassagesExercise
     ''' </summary>
     Public Overrides Function Edit() As Boolean
 
-        Dim editor As New TimePassagesEditor
+        Using editor As New TimePassagesEditor
         ' The group box caption shows the exercise number text.
         editor.GroupBox1.Text = ExerciseNumber.Text
         editor.NumericUpDown1.Value = CType(Me.ValueSet.CurrentHours, Decimal)
@@ -205,6 +205,7 @@ Public Class TimePassagesExercise
             Me.AnalogClock2.Update(Me.ValueSet.ResultMinutes, Me.ValueSet.ResultHours)
             Return True
         End If
+        End Using
     End Function
 
     Public Overrides Sub ApplyFontColorChange(ByVal newColor As System.Drawing.Color)

@@ -153,7 +153,7 @@ Public Class USMeasureExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim MyEditor As New USMeasureEditor
+        Using MyEditor As New USMeasureEditor
 
         MyEditor.GroupBox1.Text = Me.ExerciseNumber.Text
         ' CStr and CDec below both use the current culture, as does the editor's TryParse.
@@ -171,6 +171,7 @@ Public Class USMeasureExercise
                 Return True
             End If
         End If
+        End Using
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String

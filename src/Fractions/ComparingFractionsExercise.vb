@@ -368,7 +368,7 @@ Public Class ComparingFractionsExercise
 
     Public Overrides Function Edit() As Boolean
 
-        Dim myEditor As New ComparingFractionsEditor
+        Using myEditor As New ComparingFractionsEditor
         myEditor.GroupBox1.Text = Me.ExerciseNumber.Text
         myEditor.Setup(Me.FractionValueGroup)
         Dim result As System.Windows.Forms.DialogResult = myEditor.ShowDialog
@@ -381,6 +381,7 @@ Public Class ComparingFractionsExercise
             Return True
         End If
 
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object

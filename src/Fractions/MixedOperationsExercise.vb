@@ -368,7 +368,7 @@ Public Class MixedOperationsExercise
     ''' </summary>
     Public Overrides Function Edit() As Boolean
 
-        Dim editor As New MixedOperationsEditor
+        Using editor As New MixedOperationsEditor
         Dim editResult As DialogResult
 
         editor.GroupBox1.Text = Me.ExerciseNumber.Text
@@ -385,6 +385,7 @@ Public Class MixedOperationsExercise
             Return True
         End If
 
+        End Using
     End Function
 #End Region
 

@@ -1047,7 +1047,7 @@ Namespace Money
 				' was confirmed.
 				Case PropertyIdEnumeration.ButtonEditElement
 
-					Dim selector As New ProblemSelector(Problems)
+					Using selector As New ProblemSelector(Problems)
 					Dim result As DialogResult = selector.ShowDialog()
 					If result = DialogResult.OK Then
 						' The selector's collection replaces the current one, and the set is
@@ -1056,11 +1056,13 @@ Namespace Money
 						ExerciseSetGenerate()
 					End If
 
+					End Using
+
 					Return True
 
 				Case PropertyIdEnumeration.ButtonEditElementExtra1
 
-					Dim editor As New ShoppingItemsEditor(ShoppingItems)
+					Using editor As New ShoppingItemsEditor(ShoppingItems)
 					Dim result As DialogResult = editor.ShowDialog()
 					If result = DialogResult.OK Then
 						' GetActiveElements rebuilds ActiveShoppingItems from this new collection
@@ -1069,16 +1071,20 @@ Namespace Money
 						ExerciseSetGenerate()
 					End If
 
+					End Using
+
 					Return True
 
 				Case PropertyIdEnumeration.ButtonEditElementExtra2
 
-					Dim editor As New ShoppersEditor(Shoppers)
+					Using editor As New ShoppersEditor(Shoppers)
 					Dim result As DialogResult = editor.ShowDialog()
 					If result = DialogResult.OK Then
 						_shoppers = editor.Shoppers
 						ExerciseSetGenerate()
 					End If
+
+					End Using
 
 					Return True
 

@@ -263,7 +263,7 @@ Namespace Numeration
         ''' An empty text box leaves that number unchanged; any other text goes through CInt.
         ''' </summary>
         Public Overrides Function Edit() As Boolean
-            Dim edtr As New LowestCommonMultipleEditor
+            Using edtr As New LowestCommonMultipleEditor
 
             edtr.GroupBox1.Text = ExerciseNumber.Text
             edtr.TextBox1.Text = CStr(_valueSet.Value1)
@@ -287,6 +287,7 @@ Namespace Numeration
                 Return True
             End If
             Return False
+            End Using
         End Function
 
 
