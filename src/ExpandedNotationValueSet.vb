@@ -356,8 +356,8 @@ Public Class ExpandedNotationValueSet
                 Case Is >= 0.001D
                     Dim temp As Decimal = number * 1000 : integerPart = Fix(temp) : decimalPart = CType(integerPart * 0.001, Decimal)
 
-                ' Once the remainder reaches zero, the remaining passes add nothing.
-                Case 0
+                ' Once the remainder is zero or below a thousandth, the remaining passes add nothing.
+                Case Else
                     decimalPart = 0
 
             End Select
@@ -490,8 +490,8 @@ Public Class ExpandedNotationValueSet
                     placeValueName = CType(If(integerPart = 1, "thousandth", "thousandths"), String)
 
                 ' Resetting the digit to zero keeps the last place from being appended again once
-                ' nothing remains.
-                Case Is = 0
+                ' nothing at or above a thousandth remains.
+                Case Else
                     integerPart = 0
 
             End Select
