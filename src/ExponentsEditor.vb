@@ -39,9 +39,10 @@ Public Class ExponentsEditor
         If Not Integer.TryParse(TextBox1.Text, Num) Or _
             Not Integer.TryParse(TextBox2.Text, Num) Then
             MsgBox("Not a valid number.", MsgBoxStyle.Exclamation, Application.ProductName)
-            TextBox1.SelectionStart = 0
-            TextBox1.SelectionLength = 20
-            TextBox1.Focus()
+            Dim BadBox As TextBox = If(Integer.TryParse(TextBox1.Text, Num), TextBox2, TextBox1)
+            BadBox.SelectionStart = 0
+            BadBox.SelectionLength = 20
+            BadBox.Focus()
             Return False
         End If
         ' Base limits match the RangeLow/RangeHigh validator bounds of -999 to 999.
