@@ -178,7 +178,7 @@ Public Class ExponentsExercise
 
     Public Overrides Function Edit() As Boolean
         'create the editor
-        Dim editor As New ExponentsEditor
+        Using editor As New ExponentsEditor
         editor.GroupBox1.Text = ExerciseNumber.Text
         editor.TextBox1.Text = CStr(_valueSet.Base)
         editor.TextBox2.Text = CStr(_valueSet.Exponent)
@@ -188,9 +188,17 @@ Public Class ExponentsExercise
             Case DialogResult.OK
                 'check the input
                 If editor.TextBox1.Text <> String.Empty And editor.TextBox2.Text <> String.Empty Then
+                    Dim newBase As Integer
+                    Dim newExponent As Integer
+                    Try
+                        newBase = CInt(editor.TextBox1.Text)
+                        newExponent = CInt(editor.TextBox2.Text)
+                    Catch ex As InvalidCastException
+                        Return False
+                    End Try
                     'modify the valueSet
-                    _valueSet.Base = CInt(editor.TextBox1.Text)
-                    _valueSet.Exponent = CInt(editor.TextBox2.Text)
+                    _valueSet.Base = newBase
+                    _valueSet.Exponent = newExponent
                     ' The solution strings must be recalculated before SetSolutionValues reads
                     ' them.
                     _valueSet.CalculateSolution()
@@ -200,6 +208,7 @@ Public Class ExponentsExercise
 
         End Select
         Return False
+        End Using
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String
