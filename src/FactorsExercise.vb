@@ -174,7 +174,7 @@ Public Class FactorsExercise
     ''' recalculated so the key matches the new number, and only then does this return True.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim form As New FactorsEditor
+        Using form As New FactorsEditor
         form.GroupBox1.Text = Me.ExerciseNumber.Text
         form.TextBox1.Text = _valueSet.NumericValue
         Dim result As DialogResult = form.ShowDialog()
@@ -185,6 +185,7 @@ Public Class FactorsExercise
                 Return True
             End If
         End If
+        End Using
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String
