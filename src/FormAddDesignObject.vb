@@ -77,8 +77,8 @@ Public Class FormAddDesignObject
 
                     ' The dialog stays open; the name is then selected for retyping.
                     Me.DialogResult = System.Windows.Forms.DialogResult.None
-                    TextBoxName.SelectionLength = TextBoxName.Text.Length()
                     TextBoxName.SelectionStart = 0
+                    TextBoxName.SelectionLength = TextBoxName.Text.Length()
 
                 End If
 
@@ -86,10 +86,12 @@ Public Class FormAddDesignObject
 
                 ' Any other prompt result also keeps this dialog open.
                 Me.DialogResult = System.Windows.Forms.DialogResult.None
-                TextBoxName.SelectionLength = TextBoxName.Text.Length()
                 TextBoxName.SelectionStart = 0
+                TextBoxName.SelectionLength = TextBoxName.Text.Length()
 
             End If
+
+            Ask.Dispose()
 
         Else
 
