@@ -84,6 +84,7 @@ Public Class FormFontFormat
             fontFamily.IsStyleAvailable(FontStyle.Bold)) Then _
           ComboBoxStyle.Items.Add(FontStyle.Bold.ToString() & _
           ", " & FontStyle.Italic.ToString())
+        fontFamily.Dispose()
 
         ' Try to retain the old font style text.
         ' So, loop through the items in the font style combo box
