@@ -256,6 +256,7 @@ Public MustInherit Class FractionExercise
 
 		Labels("operand").Left = currentLeft
 		currentLeft += Labels("operand").Width
+		currentLeft += 2
 
 		Fraction2.SetHorizontalLeft(currentLeft)
 		currentLeft += Fraction2.Width
