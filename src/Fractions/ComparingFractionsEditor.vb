@@ -57,28 +57,45 @@ Public Class ComparingFractionsEditor
 
     Private Function IsValidEdit() As Boolean
 
-        ' Whole-number boxes are not checked here, because an empty one stands for zero.
-        If (txtNum1.Text = "") Or (txtNum1.Text = CStr(0)) Then
+        ' An empty whole-number box is allowed, because it stands for zero.
+        If (txtWhl1.Text <> "") AndAlso Not IsValidInteger(txtWhl1.Text, True) Then
+            InvalidMessage(txtWhl1)
+            Return False
+        End If
+
+        If (txtWhl2.Text <> "") AndAlso Not IsValidInteger(txtWhl2.Text, True) Then
+            InvalidMessage(txtWhl2)
+            Return False
+        End If
+
+        If Not IsValidInteger(txtNum1.Text, False) Then
             InvalidMessage(txtNum1)
             Return False
         End If
 
-        If (txtDen1.Text = "") Or (txtDen1.Text = CStr(0)) Then
+        If Not IsValidInteger(txtDen1.Text, False) Then
             InvalidMessage(txtDen1)
             Return False
         End If
 
-        If (txtNum2.Text = "") Or (txtNum2.Text = CStr(0)) Then
+        If Not IsValidInteger(txtNum2.Text, False) Then
             InvalidMessage(txtNum2)
             Return False
         End If
 
-        If (txtDen2.Text = "") Or (txtDen2.Text = CStr(0)) Then
+        If Not IsValidInteger(txtDen2.Text, False) Then
             InvalidMessage(txtDen2)
             Return False
         End If
 
         Return True
+
+    End Function
+
+    Private Shared Function IsValidInteger(ByVal text As String, ByVal allowZero As Boolean) As Boolean
+
+        Dim value As Integer
+        Return Integer.TryParse(text, value) AndAlso (allowZero OrElse value <> 0)
 
     End Function
 
