@@ -222,7 +222,8 @@ Public Class DivisionWholeNumbers
             'duplicate checking
             For ic As Integer = 0 To index - 1
                ' Compares the new pair with every set already added in this run.
-               If f1 = Me.ValueSets(ic).Fraction1 And f2 = Me.ValueSets(ic).Fraction2 Then
+               If (taskIndex = 0 AndAlso f1 = Me.ValueSets(ic).Fraction1 AndAlso f2 = Me.ValueSets(ic).Fraction2) OrElse _
+                  (taskIndex <> 0 AndAlso f2 = Me.ValueSets(ic).Fraction1 AndAlso f1 = Me.ValueSets(ic).Fraction2) Then
                   duplicate = True
                   Exit For
                Else
