@@ -55,19 +55,20 @@ Public Class DivisionWholeNumbersEditor
    End Sub
 
    Private Function IsValidEdit() As Boolean
+      Dim value As Integer
 
-      If Me.txtNum.Text.Trim = "" Or Me.txtNum.Text.Trim = "0" Then
+      If Not Integer.TryParse(Me.txtNum.Text.Trim, value) OrElse value = 0 Then
          InvalidMessage(Me.txtNum)
          Return False
       End If
 
-      If Me.txtDen.Text.Trim = "" Or Me.txtDen.Text.Trim = "0" Then
+      If Not Integer.TryParse(Me.txtDen.Text.Trim, value) OrElse value = 0 Then
          InvalidMessage(Me.txtDen)
          Return False
       End If
 
       'whole number CAN be 0
-      If Me.txtWhl.Text.Trim = "" Then
+      If Not Integer.TryParse(Me.txtWhl.Text.Trim, value) Then
          InvalidMessage(Me.txtWhl)
          Return False
       End If
