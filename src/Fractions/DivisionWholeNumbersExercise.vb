@@ -140,10 +140,10 @@ Namespace Fractions
         End Sub 'CalculateInnerWidthHorizontal
 
         ''' <summary>
-        ''' The height follows the first fraction only; every part is placed from the same top.
+        ''' The height follows the tallest of the two operands and the solution; every part is placed from the same top.
         ''' </summary>
         Private Overloads Sub CalculateInnerHeightHorizontal()
-            InnerHeight = _fraction1Display.Height
+            InnerHeight = Global.System.Math.Max(_fraction1Display.Height, Global.System.Math.Max(_fraction2Display.Height, _solutionDisplay.Height))
 
         End Sub 'CalculateInnerHeightHorizontal
 
@@ -311,7 +311,7 @@ Namespace Fractions
         ''' value set is left unchanged and False, the default, is returned.
         ''' </summary>
         Public Overrides Function Edit() As Boolean
-            Dim editor As New DivisionWholeNumbersEditor
+            Using editor As New DivisionWholeNumbersEditor
             editor.GroupBox1.Text = ExerciseNumber.Text
             If _valueSet.Task = 0 Then
                 editor.Setup(_valueSet.Fraction2, _valueSet.Fraction1.WholeNumber)
@@ -334,6 +334,7 @@ Namespace Fractions
                 UpdateValues(_valueSet)
                 Return True
             End If
+            End Using
 
         End Function
 
