@@ -34,11 +34,18 @@ Public Class EquivalentFractionsEditor
     Private Sub TextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtNum1.KeyPress, txtDen1.KeyPress
 
         ' Only digits and control keys such as Backspace reach the box.
-        e.Handled = Not (Char.IsControl(e.KeyChar) OrElse Char.IsNumber(e.KeyChar))
+        e.Handled = Not (Char.IsControl(e.KeyChar) OrElse (e.KeyChar >= "0"c AndAlso e.KeyChar <= "9"c))
 
     End Sub
 
     Private Function IsValidEdit() As Boolean
+
+        For Each box As TextBox In New TextBox() {txtNum1, txtDen1}
+            If box.Text <> "" AndAlso Not Integer.TryParse(box.Text, Nothing) Then
+                InvalidMessage(box)
+                Return False
+            End If
+        Next
 
         ' Empty and "0" are rejected, so AcquireEditedValues never converts an empty string.
         If txtNum1.Text = "" Or txtNum1.Text = CStr(0) Then
@@ -46,7 +53,7 @@ Public Class EquivalentFractionsEditor
             Return False
         End If
 
-        If txtDen1.Text = "" Or txtDen1.Text = CStr(0) Then
+        If txtDen1.Text.TrimStart("0"c) = "" Then
             InvalidMessage(txtDen1)
             Return False
         End If
