@@ -198,7 +198,7 @@ Public Class EquivalentFractionsExercise : Inherits ZallaLor.MathResourceStudio.
     End Function
     '----------------------------------------------------------------------------------------
     Public Overrides Function Edit() As Boolean
-        Dim editor As New EquivalentFractionsEditor
+        Using editor As New EquivalentFractionsEditor
         editor.GroupBox1.Text = ExerciseNumber.Text
         editor.Setup(ValueSet.BaseFraction)
         Dim result As DialogResult = editor.ShowDialog
@@ -213,6 +213,7 @@ Public Class EquivalentFractionsExercise : Inherits ZallaLor.MathResourceStudio.
             CalculateSolution()
             Return True
         End If
+        End Using
     End Function
     '----------------------------------------------------------------------------------------
     Public Overrides Function Clone() As Object
