@@ -54,6 +54,13 @@ Public Class FractionsDecimalsEditor
 
   Private Function IsValidEdit() As Boolean
 
+    For Each box As TextBox In New TextBox() {txtWhl1, txtNum1, txtDen1}
+      If box.Text <> "" AndAlso Not Integer.TryParse(box.Text, Nothing) Then
+        InvalidMessage(box)
+        Return False
+      End If
+    Next
+
     'Numerator cannot be empty or zero.
     If txtNum1.Text = "" Or txtNum1.Text = CStr(0) Then
       InvalidMessage(txtNum1)
@@ -61,7 +68,7 @@ Public Class FractionsDecimalsEditor
     End If
 
     'Denominator cannot be empty or zero.
-    If txtDen1.Text = "" Or txtDen1.Text = CStr(0) Then
+    If txtDen1.Text = "" Or Val(txtDen1.Text) = 0 Then
       InvalidMessage(txtDen1)
       Return False
     End If
