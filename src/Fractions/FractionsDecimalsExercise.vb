@@ -298,9 +298,9 @@ Public Class FractionsDecimalsExercise
     Public Overrides Sub ApplyKeyColorChange(ByVal keyColor As Color)
 
         If Me.ValueSet.FractionToDecimal Then
-            Me.FractionDisplay.SetColor(keyColor)
-        Else
             _labels("decimal").Color = keyColor
+        Else
+            Me.FractionDisplay.SetColor(keyColor)
         End If
 
     End Sub
@@ -349,7 +349,7 @@ Public Class FractionsDecimalsExercise
     ''' that order. On any other result the function returns False.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim editor As New FractionsDecimalsEditor
+        Using editor As New FractionsDecimalsEditor
         editor.GroupBox1.Text = Me.ExerciseNumber.Text
         editor.Setup(Me.ValueSet.Fraction)
         Dim result As System.Windows.Forms.DialogResult
@@ -362,6 +362,7 @@ Public Class FractionsDecimalsExercise
 
             Return True
         End If
+        End Using
     End Function
 
     ''' <summary>
