@@ -69,13 +69,20 @@ Public Class MixedOperationsEditor
     ''' </summary>
     Private Function IsValidEdit() As Boolean
 
+        For Each box As TextBox In New TextBox() {txtWhl1, txtNum1, txtDen1, txtWhl2, txtNum2, txtDen2}
+            If box.Text <> "" AndAlso Not Integer.TryParse(box.Text, Nothing) Then
+                InvalidMessage(box)
+                Return False
+            End If
+        Next
+
         'check text boxes for invalid (zero) values for numerator and denomiator
         If txtNum1.Text = "" Or txtNum1.Text = CStr(0) Then
             'either no numerator, or numerator is zero
             InvalidMessage(txtNum1)
             Return False
         End If
-        If txtDen1.Text = "" Or txtDen1.Text = CStr(0) Then
+        If txtDen1.Text.Trim.TrimStart("0"c) = "" Then
             'either no denominator, or denominator is zero
             InvalidMessage(txtDen1)
             Return False
@@ -88,7 +95,7 @@ Public Class MixedOperationsEditor
             InvalidMessage(txtNum2)
             Return False
         End If
-        If txtDen2.Text = "" Or txtDen2.Text = CStr(0) Then
+        If txtDen2.Text.Trim.TrimStart("0"c) = "" Then
             'either no denominator, or denominator is zero
             InvalidMessage(txtDen2)
             Return False
