@@ -304,7 +304,8 @@ Inherits DocData.ExerciseSet
 
                 'Check for duplicates
 				For k As Integer = 0 To j - 1
-					If fraction1 = Me.ValueSets.Item(k).Fraction1 And fraction2 = Me.ValueSets.Item(k).Fraction2 Then
+					If (counterTimesTangoTwo = 0 AndAlso fraction1 = Me.ValueSets.Item(k).Fraction1 AndAlso fraction2 = Me.ValueSets.Item(k).Fraction2) _
+					OrElse (counterTimesTangoTwo <> 0 AndAlso fraction2 = Me.ValueSets.Item(k).Fraction1 AndAlso fraction1 = Me.ValueSets.Item(k).Fraction2) Then
 						'Duplicate Found
 						duplicate = True
 						'Do not need to go further in loop
