@@ -55,21 +55,32 @@ Public Class MultiplicationXWholeNumbersEditor
     ''' blank. Stops at the first failing box, so only one message appears.
     ''' </summary>
     Private Function IsValidEdit() As Boolean
-        If txtNum.Text.Trim = "" Or txtNum.Text.Trim = CStr(0) Then
+        If txtNum.Text.Trim = "" Or txtNum.Text.Trim = CStr(0) Or Not IsInteger(txtNum.Text.Trim) Then
             Call InvalidMessage(txtNum)
             Return False
         End If
 
-        If txtDen.Text.Trim = "" Or txtDen.Text.Trim = CStr(0) Then
+        If txtDen.Text.Trim = "" Or Val(txtDen.Text) = 0 Or Not IsInteger(txtDen.Text.Trim) Then
             Call InvalidMessage(txtDen)
             Return False
         End If
 
-        If txtWhl.Text.Trim = "" Then
+        If txtWhl.Text.Trim = "" Or Not IsInteger(txtWhl.Text.Trim) Then
             Call InvalidMessage(txtWhl)
             Return False
         End If
         Return True
+    End Function
+
+    Private Shared Function IsInteger(ByVal text As String) As Boolean
+        Try
+            Dim value As Integer = CInt(text)
+            Return True
+        Catch ex As InvalidCastException
+            Return False
+        Catch ex As OverflowException
+            Return False
+        End Try
     End Function
 
     Private Shared Sub InvalidMessage(ByVal txtBox As TextBox)
