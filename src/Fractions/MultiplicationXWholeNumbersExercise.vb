@@ -126,8 +126,8 @@ Public Class MultiplicationXWholeNumbersExercise
         Me.OuterWidth = totalWidth + Me.ExerciseNumberingAreaWidth
     End Sub
     Private Sub CalculateInnerHeightHorizontal()
-        ' Height comes from Fraction1 alone.
-        Me.InnerHeight = Me.Fraction1Display.Height
+        ' Height comes from the tallest of the three displays.
+        Me.InnerHeight = System.Math.Max(Me.Fraction1Display.Height, System.Math.Max(Me.Fraction2Display.Height, Me.SolutionDisplay.Height))
     End Sub
 
     ''' <summary>
@@ -247,7 +247,7 @@ Public Class MultiplicationXWholeNumbersExercise
     ''' Returns True only on OK.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim editor As MultiplicationXWholeNumbersEditor = New MultiplicationXWholeNumbersEditor()
+        Using editor As MultiplicationXWholeNumbersEditor = New MultiplicationXWholeNumbersEditor()
         editor.GroupBox1.Text = Me.ExerciseNumber.Text
         If Me.ValueSet.Task = 0 Then
             editor.Setup(Me.ValueSet.Fraction1, Me.ValueSet.Fraction2.WholeNumber)
@@ -268,6 +268,7 @@ Public Class MultiplicationXWholeNumbersExercise
             Return True
         End If
         Return False
+        End Using
     End Function
     Public Overrides Function Clone() As Object
         ' MemberwiseClone shares reference fields, so displays, collections and the number label
