@@ -47,13 +47,20 @@ Public Class SimplifyingFractionsEditor
 
 	Private Function IsValidEdit() As Boolean
 
+		For Each box As TextBox In New TextBox() {txtWhl1, txtNum1, txtDen1}
+			If box.Text <> "" AndAlso Not Integer.TryParse(box.Text, Nothing) Then
+				InvalidMessage(box)
+				Return False
+			End If
+		Next
+
 		' Numerator and denominator must not be blank or "0". The whole number may be blank.
 		If txtNum1.Text = "" Or txtNum1.Text = CStr(0) Then
 			InvalidMessage(txtNum1)
 			Return False
 		End If
 
-		If txtDen1.Text = "" Or txtDen1.Text = CStr(0) Then
+		If txtDen1.Text.TrimStart("0"c) = "" Then
 			InvalidMessage(txtDen1)
 			Return False
 		End If
