@@ -331,6 +331,7 @@ Public Class SimplifyingFractionsExercise
             Me.CalculateSolution()
             _changed = True
         End If
+        _editor.Dispose()
         Return _changed
     End Function
 
