@@ -64,24 +64,30 @@ Public Class FractionsAdditionEditor
     ''' Numerators and denominators must be non-empty and non-zero. Whole-number boxes may be blank.
     ''' </summary>
     Private Function IsValidEdit() As Boolean
+        For Each box As TextBox In New TextBox() {txtWhl1, txtNum1, txtDen1, txtWhl2, txtNum2, txtDen2}
+            If box.Text <> "" AndAlso Not Integer.TryParse(box.Text, Nothing) Then
+                InvalidMessage(box)
+                Return False
+            End If
+        Next
         'First let's check for a number
-        If Me.txtNum1.Text = "" Or Me.txtNum1.Text = 0 Then
+        If Me.txtNum1.Text = "" OrElse Me.txtNum1.Text = 0 Then
             InvalidMessage(Me.txtNum1)
             Return False
         End If
 
-        If Me.txtDen1.Text = "" Or Me.txtDen1.Text = 0 Then
+        If Me.txtDen1.Text = "" OrElse Me.txtDen1.Text = 0 Then
             InvalidMessage(Me.txtDen1)
             Return False
         End If
 
 
-        If Me.txtNum2.Text = "" Or Me.txtNum2.Text = 0 Then
+        If Me.txtNum2.Text = "" OrElse Me.txtNum2.Text = 0 Then
             InvalidMessage(Me.txtNum2)
             Return False
         End If
 
-        If Me.txtDen2.Text = "" Or Me.txtDen2.Text = 0 Then
+        If Me.txtDen2.Text = "" OrElse Me.txtDen2.Text = 0 Then
             InvalidMessage(Me.txtDen2)
             Return False
         End If
