@@ -59,17 +59,18 @@ Public Class FractionsAdditionExercise
     ''' solution is recalculated. Any other result returns False.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim editor As New FractionsAdditionEditor
-        editor.GroupBox1.Text = Me.ExerciseNumber.Text
-        editor.Setup(Me.FractionValueGroup)
-        Dim dr As DialogResult = editor.ShowDialog
+        Using editor As New FractionsAdditionEditor
+            editor.GroupBox1.Text = Me.ExerciseNumber.Text
+            editor.Setup(Me.FractionValueGroup)
+            Dim dr As DialogResult = editor.ShowDialog
 
-        If dr = DialogResult.OK Then
-            Me.FractionValueGroup = editor.AcquireEditedValues
-            Me.UpdateValues(Me.FractionValueGroup)
-            Me.CalculateSolution()
-            Return True
-        End If
+            If dr = DialogResult.OK Then
+                Me.FractionValueGroup = editor.AcquireEditedValues
+                Me.UpdateValues(Me.FractionValueGroup)
+                Me.CalculateSolution()
+                Return True
+            End If
+        End Using
     End Function
 
     ''' <summary>
