@@ -86,24 +86,31 @@ Public Class FractionsDivisionEditor
     ''' </summary>
     Private Function IsValidEdit() As Boolean
 
-        ' Numerators and denominators must be filled and not "0". Whole-number boxes may stay
+        For Each box As TextBox In New TextBox() {txtWhl1, txtNum1, txtDen1, txtWhl2, txtNum2, txtDen2}
+            If box.Text <> "" AndAlso Not Integer.TryParse(box.Text, Nothing) Then
+                InvalidMessage(box)
+                Return False
+            End If
+        Next
+
+        ' Numerators and denominators must be filled and not zero. Whole-number boxes may stay
         ' empty.
-        If txtNum1.Text = "" Or txtNum1.Text = CStr(0) Then
+        If txtNum1.Text.TrimStart("0"c) = "" Then
             InvalidMessage(txtNum1)
             Return False
         End If
 
-        If txtDen1.Text = "" Or txtDen1.Text = CStr(0) Then
+        If txtDen1.Text.TrimStart("0"c) = "" Then
             InvalidMessage(txtDen1)
             Return False
         End If
 
-        If txtNum2.Text = "" Or txtNum2.Text = CStr(0) Then
+        If txtNum2.Text.TrimStart("0"c) = "" Then
             InvalidMessage(txtNum2)
             Return False
         End If
 
-        If txtDen2.Text = "" Or txtDen2.Text = CStr(0) Then
+        If txtDen2.Text.TrimStart("0"c) = "" Then
             InvalidMessage(txtDen2)
             Return False
         End If
