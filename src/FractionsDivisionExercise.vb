@@ -80,7 +80,7 @@ Public Class FractionsDivisionExercise
 
         ' If the dialog is not closed with OK, the function ends without a Return and yields
         ' False.
-        Dim editor As New FractionsDivisionEditor
+        Using editor As New FractionsDivisionEditor
         editor.GroupBox1.Text = Me.ExerciseNumber.Text
 
         editor.Setup(Me.FractionValueGroup)
@@ -93,6 +93,7 @@ Public Class FractionsDivisionExercise
             CalculateSolution()
             Return True
         End If
+        End Using
 
     End Function
 
