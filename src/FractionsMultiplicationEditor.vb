@@ -53,11 +53,17 @@ Public Class FractionsMultiplicationEditor
     ''' as 0.
     ''' </summary>
     Private Function IsValidEdit() As Boolean
+        For Each box As TextBox In New TextBox() {txtWhl1, txtNum1, txtDen1, txtWhl2, txtNum2, txtDen2}
+            If box.Text <> "" AndAlso Not Integer.TryParse(box.Text, Nothing) Then
+                InvalidMessage(box)
+                Return False
+            End If
+        Next
         If txtNum1.Text = "" Or txtNum1.Text = CStr(0) Then
             InvalidMessage(txtNum1)
             Return False
         End If
-        If txtDen1.Text = "" Or txtDen1.Text = CStr(0) Then
+        If txtDen1.Text = "" Or Val(txtDen1.Text) = 0 Then
             InvalidMessage(txtDen1)
             Return False
         End If
@@ -65,7 +71,7 @@ Public Class FractionsMultiplicationEditor
             InvalidMessage(txtNum2)
             Return False
         End If
-        If txtDen2.Text = "" Or txtDen2.Text = CStr(0) Then
+        If txtDen2.Text = "" Or Val(txtDen2.Text) = 0 Then
             InvalidMessage(txtDen2)
             Return False
         End If
