@@ -57,7 +57,7 @@ Public Class FractionsMultiplicationExercise
 #Region " Implement IExercise "
 
     Public Overrides Function Edit() As Boolean
-        Dim editor As New FractionsMultiplicationEditor
+        Using editor As New FractionsMultiplicationEditor
         editor.GroupBox1.Text = ExerciseNumber.Text
         editor.Setup(FractionValueGroup)
         Dim result As DialogResult = editor.ShowDialog()
@@ -69,6 +69,7 @@ Public Class FractionsMultiplicationExercise
             CalculateSolution()
             Return True
         End If
+        End Using
     End Function
     Public Overrides Function Clone() As Object
         Dim newexercise As FractionsMultiplicationExercise = MemberwiseClone()
