@@ -20,7 +20,7 @@ Public Class FractionsMultiplicationNumberProperties
     Private _rangeLow As Integer = 1
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim generator As NumberProperties
+        Dim generator As FractionsMultiplicationNumberProperties
         generator = MemberwiseClone()
         Return generator
     End Function
