@@ -70,28 +70,44 @@ Public Class FractionsSubtractionEditor
     ''' Numerators and denominators must be filled and not 0; whole-number boxes may stay empty.
     ''' </summary>
     Private Function IsValidEdit() As Boolean
+        Dim wholeValue As Integer
 
-        If Me.txtNum1.Text = "" Or Me.txtNum1.Text = CStr(0) Then
+        If Not IsPositiveInteger(Me.txtNum1.Text) Then
             InvalidMessage(Me.txtNum1)
             Return False
         End If
 
-        If Me.txtDen1.Text = "" Or Me.txtDen1.Text = CStr(0) Then
+        If Not IsPositiveInteger(Me.txtDen1.Text) Then
             InvalidMessage(Me.txtDen1)
             Return False
         End If
 
-        If Me.txtNum2.Text = "" Or Me.txtNum2.Text = CStr(0) Then
+        If Not IsPositiveInteger(Me.txtNum2.Text) Then
             InvalidMessage(Me.txtNum2)
             Return False
         End If
 
-        If Me.txtDen2.Text = "" Or Me.txtDen2.Text = CStr(0) Then
+        If Not IsPositiveInteger(Me.txtDen2.Text) Then
             InvalidMessage(Me.txtDen2)
             Return False
         End If
 
+        If Me.txtWhl1.Text <> "" AndAlso Not Integer.TryParse(Me.txtWhl1.Text, wholeValue) Then
+            InvalidMessage(Me.txtWhl1)
+            Return False
+        End If
+
+        If Me.txtWhl2.Text <> "" AndAlso Not Integer.TryParse(Me.txtWhl2.Text, wholeValue) Then
+            InvalidMessage(Me.txtWhl2)
+            Return False
+        End If
+
         Return True
+    End Function
+
+    Private Shared Function IsPositiveInteger(ByVal text As String) As Boolean
+        Dim value As Integer
+        Return Integer.TryParse(text, value) AndAlso value > 0
     End Function
 
     Private Shared Sub InvalidMessage(ByVal txtBox As TextBox)
