@@ -58,7 +58,7 @@ Public Class FractionsSubtractionExercise
     ''' True only when the dialog returns OK; any other result falls through to False.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim editor As New FractionsSubtractionEditor
+        Using editor As New FractionsSubtractionEditor
         editor.GroupBox1.Text = Me.ExerciseNumber.Text
         editor.Setup(Me.FractionValueGroup)
 
@@ -72,6 +72,7 @@ Public Class FractionsSubtractionExercise
                 Return True
 
         End Select
+        End Using
 
     End Function
 
