@@ -130,7 +130,7 @@ Public Class MeasuringLinesExercise
 
     Public Overrides Function Edit() As Boolean
 
-        Dim frmEditor As New MeasuringLinesEditor
+        Using frmEditor As New MeasuringLinesEditor
 
         frmEditor.GroupBox1.Text = ExerciseNumber.Text
 
@@ -151,6 +151,7 @@ Public Class MeasuringLinesExercise
             Return True
 
         End If
+        End Using
 
     End Function
 
