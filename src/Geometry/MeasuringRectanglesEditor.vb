@@ -29,19 +29,23 @@ Public Class MeasuringRectanglesEditor
         End Select
     End Sub
     Private Function IsValidEdit() As Boolean
+        Return IsValidSize(TextBox1) AndAlso IsValidSize(TextBox2)
+    End Function
+
+    Private Function IsValidSize(ByVal box As TextBox) As Boolean
         Dim num As Integer
 
         'Is it a number?
-        If Not Integer.TryParse(TextBox1.Text, num) Then
+        If Not Integer.TryParse(box.Text, num) Then
             'Not a number
             MsgBox("Not a valid number.", MsgBoxStyle.Exclamation, Application.ProductName)
-            TextBox1.SelectionStart = 0
-            TextBox1.SelectionLength = 20
-            TextBox1.Focus()
-            IsValidEdit = False
+            box.SelectionStart = 0
+            box.SelectionLength = 20
+            box.Focus()
+            IsValidSize = False
             Exit Function
         End If
-        Dim value As Integer = CInt(TextBox1.Text)
+        Dim value As Integer = CInt(box.Text)
 
         'Is the number in the correct range?
         Select Case value
@@ -49,15 +53,15 @@ Public Class MeasuringRectanglesEditor
             ' user can retype it.
             Case Is > 1300
                 MsgBox("Value cannot be greater than 1300.", MsgBoxStyle.Exclamation, Application.ProductName)
-                TextBox1.SelectionStart = 0
-                TextBox1.SelectionLength = 20
-                TextBox1.Focus()
+                box.SelectionStart = 0
+                box.SelectionLength = 20
+                box.Focus()
                 Return False
             Case Is < 25
                 MsgBox("Value cannot be less than 25.", MsgBoxStyle.Exclamation, Application.ProductName)
-                TextBox1.SelectionStart = 0
-                TextBox1.SelectionLength = 20
-                TextBox1.Focus()
+                box.SelectionStart = 0
+                box.SelectionLength = 20
+                box.Focus()
                 Return False
         End Select
         Return True

@@ -160,7 +160,7 @@ Public Class MeasuringRectanglesExercise
         editor.TextBox1.Text = CStr(Me.mValueSet.BaseWidth)
         editor.TextBox2.Text = CStr(Me.mValueSet.BaseHeight)
         Dim response As DialogResult = editor.ShowDialog()
-        If response = Windows.Forms.DialogResult.OK AndAlso Not editor.TextBox1.Text = String.Empty Then
+        If response = Windows.Forms.DialogResult.OK AndAlso Not editor.TextBox1.Text = String.Empty AndAlso Integer.TryParse(editor.TextBox2.Text, Nothing) Then
             mValueSet.BaseWidth = CInt(editor.TextBox1.Text)
             mValueSet.BaseHeight = CInt(editor.TextBox2.Text)
             mValueSet.SetDimensions()
