@@ -579,6 +579,10 @@ Namespace Geometry
             Dim clonedItem As Polygons = CType(Me.MemberwiseClone, Polygons)
             ' Copy deep references
             clonedItem._valueSets = CType(ValueSets.Clone, TCollection(Of PolygonsValueSet))
+            clonedItem._polygonItems = New TCollection(Of PolygonItem)
+            For Each item As PolygonItem In PolygonItems
+                clonedItem._polygonItems.Add(CType(item.Clone, PolygonItem))
+            Next
 
             ' Apply Clone method on ancestor for remaining cloning.
             clonedItem = CType(Clone(clonedItem), Polygons)
