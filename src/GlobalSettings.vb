@@ -412,9 +412,13 @@ Public Module GlobalSettings
         If customTextFilePath = String.Empty Then
             ' Calling AcquireCustomTextDirectory first copies the sample files, so riddles.vqr
             ' exists afterwards if the install folder provides it.
-            customTextFilePath = AcquireCustomTextDirectory() & "\riddles.vqr"
+            Dim customTextDirectory As String = AcquireCustomTextDirectory()
+            If customTextDirectory = String.Empty Then Return String.Empty
+            customTextFilePath = customTextDirectory & "\riddles.vqr"
         ElseIf Not (IO.File.Exists(customTextFilePath)) Then
-            customTextFilePath = AcquireCustomTextDirectory() & "\riddles.vqr"
+            Dim customTextDirectory As String = AcquireCustomTextDirectory()
+            If customTextDirectory = String.Empty Then Return String.Empty
+            customTextFilePath = customTextDirectory & "\riddles.vqr"
         End If
 
         'does custom text file path exist?

@@ -323,7 +323,9 @@ Partial Public Class Document
     Public Function SaveDesignGroup() As Boolean
 
         'save the settings
-        Dim designObjectPath As String = GlobalSettings.AcquireValriTecDocumentsPath() & "\Design Objects"
+        Dim documentsPath As String = GlobalSettings.AcquireValriTecDocumentsPath()
+        If documentsPath = String.Empty Then Return False
+        Dim designObjectPath As String = documentsPath & "\Design Objects"
 
         ' If the folder can't be created, the user is warned with the reason and nothing is saved.
         If Not Directory.Exists(designObjectPath) Then
