@@ -565,8 +565,8 @@ Public Class BarGraph
 #Region " Clone "
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        ' MemberwiseClone leaves the four label bands shared between the copy and this graph. Only
-        ' columns, rows and grid cells are copied.
+        ' MemberwiseClone shares every reference field. Columns, rows, grid cells and the four
+        ' label bands are copied below.
         Dim copy As BarGraph = DirectCast(MyBase.MemberwiseClone, BarGraph)
         Dim columns As New TCollection(Of Column)
         For Each column As Column In _columns
@@ -587,6 +587,11 @@ Public Class BarGraph
             cells.Add(DirectCast(cell.Clone, Cell))
         Next
         copy._cells = cells
+
+        copy._leftCoordinates = DirectCast(_leftCoordinates.Clone, Column)
+        copy._rightCoordinates = DirectCast(_rightCoordinates.Clone, Column)
+        copy._topCoordinates = DirectCast(_topCoordinates.Clone, Row)
+        copy._bottomCoordinates = DirectCast(_bottomCoordinates.Clone, Row)
 
         Return copy
     End Function
