@@ -584,13 +584,13 @@ Namespace Graphing
       ' Adjust the column widths
       Try
         ' For example, 10 columns over a graphSize of 400 gives each column a width of 40 units.
-        Me._columnWidth = Me._innerWidth / Me._columns.Count
+        If Me._columns.Count > 0 Then Me._columnWidth = Me._innerWidth / Me._columns.Count
       Catch ex As DivideByZeroException
       End Try
 
       ' Adjust the row lengths
       Try
-        Me._rowHeight = Me._innerHeight / Me._rows.Count
+        If Me._rows.Count > 0 Then Me._rowHeight = Me._innerHeight / Me._rows.Count
       Catch ex As DivideByZeroException
       End Try
 
@@ -631,11 +631,13 @@ Namespace Graphing
       ' below it.
       Dim number As Integer = (Me._rows.Count \ 2) * increment
 
+      If Me._columns.Count < 2 Then Return
+
       For r As Integer = 0 To Me._rows.Count - 1
         ' Cells are stored row by row in Build, so row r, column c sits at r * columns + c. The
         ' label goes in the column just left of the y axis. With 10 columns this is r * 10 + 4,
-        ' column 4, whose right edge is the axis drawn by DrawXY. With fewer than two columns the
-        ' index for row 0 is negative.
+        ' column 4, whose right edge is the axis drawn by DrawXY. With fewer than two columns there
+        ' is no such column, so no labels are set.
         cellIndex = r * Me._columns.Count + (Me._columns.Count \ 2) - 1
         Dim cell As Cell = Me._cells(cellIndex)
         cell.Alignment = cellAlignment
@@ -659,6 +661,8 @@ Namespace Graphing
       If Not Math.Utilities.IsEven(Me._columns.Count) Then
         number += increment
       End If
+
+      If Me._rows.Count < 1 Then Return
 
       For c As Integer = 0 To Me._columns.Count - 1
         ' This is the row whose top edge is the x axis, so the labels sit just under it, each at
