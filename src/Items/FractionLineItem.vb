@@ -270,6 +270,10 @@ Namespace Items
 
         Public Overrides Function Clone() As Object
             Dim copy As FractionLineItem = MemberwiseClone()
+
+            copy.UnitLines = CType(UnitLines.Clone, Components.XLineCollection)
+            copy.FractionLines = CType(FractionLines.Clone, Components.XLineCollection)
+            copy.UnitLabels = CType(UnitLabels.Clone, Components.XLabelCollection)
             Return copy
         End Function
 
