@@ -126,6 +126,7 @@ Namespace Items
 
         Public Overrides Function Clone() As Object
             Dim copy As ImageItem = MemberwiseClone()
+            If _picture IsNot Nothing Then copy._picture = CType(_picture.Clone, XPicture)
             Return copy
         End Function
 
