@@ -502,7 +502,7 @@ Friend Module Utilities
             Case Else
                 Dim d As Decimal = CDec(System.Math.Pow(10, decimalPlaces - decimalPlaces - decimalPlaces))
                 Dim e As Decimal = number / d
-                RoundMidPointAwayFromZero = System.Math.Round(e, 1, MidpointRounding.AwayFromZero) * d
+                RoundMidPointAwayFromZero = System.Math.Round(e, 0, MidpointRounding.AwayFromZero) * d
 
         End Select
 
@@ -518,7 +518,7 @@ Friend Module Utilities
             Case Else
                 Dim d As Decimal = CDec(System.Math.Pow(10, decimalPlaces - decimalPlaces - decimalPlaces))
                 Dim e As Decimal = number / d
-                Return System.Math.Round(e, 1, MidpointRounding.ToEven) * d
+                Return System.Math.Round(e, 0, MidpointRounding.ToEven) * d
 
         End Select
 
@@ -791,7 +791,7 @@ Friend Module Utilities
 
         Dim arrRange() As String = decimalPlaces.Split(separator)
         Dim rangeCount As Integer = arrRange.Length
-        Dim randomNumber As New Random
+        Dim randomNumber As Random = MyRandom
         Dim number As Integer
         Dim counter As Integer
 
@@ -1134,7 +1134,7 @@ Friend Module Utilities
         ' count as fractional here.
         If wholeNumber = 0 Then Return value > 0
         Dim modi As Decimal = value Mod wholeNumber
-        Return modi > 0
+        Return modi <> 0
 
     End Function
 
