@@ -404,7 +404,7 @@ Namespace Math
                 iterator.MoveNext()
                 Dim columns As Integer = Utilities.IntegerStringToInvariantInteger(iterator.Current.Value)
                 ' Build Table
-                Me.Build(OperationsEnumeration.Addition, columns, rows)
+                Me.Build(Me.Operation, columns, rows)
 
                 ' Get Instructions
                 iterator.MoveNext()
