@@ -910,10 +910,23 @@ Public Class MetricMeasure
     End Function
 
     Public Overrides Function Clone() As Object
-        ' MemberwiseClone is shallow. The clone gets its own ValueSets collection but shares
-        ' the Measures collection and MyRandom with the original.
+        ' MemberwiseClone is shallow. The clone gets its own ValueSets and Measures collections
+        ' but shares MyRandom with the original.
         Dim setTemp As MetricMeasure = CType(Me.MemberwiseClone(), MetricMeasure)
         setTemp._valueSets = CType(Me.ValueSets.Clone, TCollection(Of MetricMeasureValueSet))
+        setTemp._measures = New TCollection(Of MetricMeasuresCategory)
+        setTemp.LoadMeasures()
+        For i As Integer = 0 To Me.Measures.Count - 1
+            setTemp.Measures(i).Name = Me.Measures(i).Name
+            setTemp.Measures(i).Checked = Me.Measures(i).Checked
+            setTemp.Measures(i).IsExpanded = Me.Measures(i).IsExpanded
+            For j As Integer = 0 To Me.Measures(i).Units.Count - 1
+                setTemp.Measures(i).Units(j).Checked = Me.Measures(i).Units(j).Checked
+                setTemp.Measures(i).Units(j).Name = Me.Measures(i).Units(j).Name
+                setTemp.Measures(i).Units(j).Abbreviation = Me.Measures(i).Units(j).Abbreviation
+                setTemp.Measures(i).Units(j).Level = Me.Measures(i).Units(j).Level
+            Next
+        Next
         setTemp = CType(MyBase.Clone(setTemp), MetricMeasure)
         Return setTemp
     End Function
