@@ -48,7 +48,7 @@ Public Class MetricMeasureEditor
             TextBox1.Focus()
             Return False
         End If
-        If TextBox1.Text.Substring(0, 1) = "-" Then
+        If testAmount < 0 Then
             MsgBox("Value cannot be negative.", MsgBoxStyle.Exclamation, Application.ProductName)
             TextBox1.SelectionStart = 0
             TextBox1.SelectionLength = 0
