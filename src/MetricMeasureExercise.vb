@@ -183,7 +183,7 @@ Public Class MetricMeasureExercise
     ''' back.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim editor As New MetricMeasureEditor
+        Using editor As New MetricMeasureEditor
         editor.GroupBox1.Text = ExerciseNumber.Text
         editor.TextBox1.Text = CStr(ValueSet.OriginalUnit.Value)
 
@@ -197,6 +197,7 @@ Public Class MetricMeasureExercise
                 Return True
             End If
         End If
+        End Using
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String
@@ -213,7 +214,7 @@ Public Class MetricMeasureExercise
     Public Overrides Sub ApplyFontColorChange(ByVal newColor As System.Drawing.Color)
         Dim label As Components.XLabel
         For Each label In _labels
-            label.Color = newColor
+            If label.Key <> "answer" Then label.Color = newColor
         Next
         Dim line As Components.XLine
         For Each line In _lines

@@ -184,13 +184,10 @@ Public Class USMeasureExercise
         Next
     End Sub
 
-    ''' <summary>
-    ''' The answer label is recoloured too, replacing its key colour.
-    ''' </summary>
     Public Overrides Sub ApplyFontColorChange(ByVal newColor As System.Drawing.Color)
 
         For Each label As Components.XLabel In _labels
-            label.Color = newColor
+            If label.Key <> "answer" Then label.Color = newColor
         Next
 
         For Each line As Components.XLine In _lines

@@ -240,13 +240,11 @@ Public Class MoneyInWordsExercise
             xline.Visible = visible
         Next
     End Sub
-    ''' <summary>
-    ''' This also overwrites the answer label's key color.
-    ''' </summary>
     Public Overrides Sub ApplyFontColorChange(ByVal newColor As System.Drawing.Color)
+        Dim keyLabel As String = If(ValueSet.SolutionIsNumber, "number", "expanded")
 
         For Each label In _labels
-            label.Color = newColor
+            If label.Key <> keyLabel Then label.Color = newColor
         Next
         For Each line In _lines
             line.Color = newColor
