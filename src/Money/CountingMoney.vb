@@ -425,9 +425,8 @@ Namespace Money
             Dim moneyImageFiles() As System.IO.FileInfo
             Dim directory As System.IO.DirectoryInfo
             Dim imageDirectory As String = String.Empty
-            ' Returns False only when the folder listing itself fails. An existing folder with no
-            ' usable "obverse" files still returns True with MoneyImages empty, so the defaults
-            ' are not loaded in that case.
+            ' Returns False when the folder listing fails or when no usable "obverse" files are
+            ' loaded, so the defaults are loaded in either case.
             Select Case Currency
                 'Select directory to load appropriate money images
                 'according to selected currency
@@ -603,7 +602,7 @@ Namespace Money
                 End If
             Next moneyFile
 
-            Return True
+            Return MoneyImages.Count > 0
 
         End Function
 
@@ -1372,12 +1371,13 @@ Namespace Money
 
 
         Public Overrides Function Clone() As Object
-            ' MemberwiseClone copies references. Only _valueSets is replaced here, so the copy
-            ' shares _moneyImages with this instance.
+            ' MemberwiseClone copies references. _valueSets and _moneyImages are replaced here,
+            ' so the copy does not share them with this instance.
             Dim exerciseSet As CountingMoney = DirectCast(Me.MemberwiseClone, CountingMoney)
 
             ' Clone reference type fields
             exerciseSet._valueSets = DirectCast(ValueSets.Clone, TCollection(Of CountingMoneyValueSet))
+            exerciseSet._moneyImages = DirectCast(MoneyImages.Clone, TCollection(Of MoneyImage))
 
             ' Clone base class reference fields
             exerciseSet = DirectCast(Me.Clone(exerciseSet), CountingMoney)
