@@ -212,7 +212,7 @@ Public Class MoneyInWordsExercise
     ''' False.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim dialog As New MoneyInWordsEditor
+        Using dialog As New MoneyInWordsEditor
         dialog.GroupBox1.Text = ExerciseNumber.Text
         dialog.TextBox1.Text = ValueSet.Number
         Select Case dialog.ShowDialog
@@ -224,6 +224,7 @@ Public Class MoneyInWordsExercise
                     Return True
                 End If
         End Select
+        End Using
     End Function
     Public Overrides Function AcquireFormattedSolution() As String
         If ValueSet.SolutionIsNumber Then
