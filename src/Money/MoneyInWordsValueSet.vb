@@ -300,7 +300,7 @@ Namespace Money
                 Case MIN_HUNDREDS To (MAX_HUNDREDS)
                     ' With the conjunction, 305 gives "three hundred and five ". Without it, 305
                     ' gives "three hundred five ".
-                    If (Me.ConjunctionHundreds = True) Then
+                    If (Me.ConjunctionHundreds = True) AndAlso (amount Mod 100 <> 0) Then
                         Return IntegerValueToWords(amount \ MIN_HUNDREDS) & "hundred and " & _
                                                    IntegerValueToWords(CLng(amount Mod 100))
                     Else
