@@ -120,6 +120,8 @@ Public Class ShoppersEditor
             End If
             m_blockGridEvents = False
             Me.Cursor = Cursors.Default
+        Else
+            fileDlg.Dispose()
         End If
     End Sub
 
@@ -240,6 +242,7 @@ Public Class ShoppersEditor
         ' afterwards.
         If result = Windows.Forms.DialogResult.Yes Then
             _shoppers = GetDefaultShoppers()
+            CollectionToGrid()
         End If
     End Sub
 
@@ -279,6 +282,7 @@ Public Class ShoppersEditor
         m_blockGridEvents = True
         ' Runs with events blocked, so the empty list is not counted as an edit.
         Me.DataGridView.Rows.Clear()
+        m_documentChanged = False
         btnSave.Enabled = False
         m_filePath = String.Empty
         m_blockGridEvents = False
@@ -319,6 +323,7 @@ Public Class ShoppersEditor
                 If fileDlg.FileName Is Nothing Then Return False
                 m_filePath = fileDlg.FileName
             Else
+                fileDlg.Dispose()
                 Return False
             End If
             fileDlg.Dispose()
@@ -328,6 +333,7 @@ Public Class ShoppersEditor
                 ' Only Save As stores the path in the settings, so the editor opens on this file
                 ' next time.
                 ApplicationSettings.ShoppersFilePath = m_filePath
+                m_documentChanged = False
                 Return True
             End If
         End If
@@ -348,6 +354,7 @@ Public Class ShoppersEditor
             Return False
         End If
 
+        Try
         Dim writer As XmlTextWriter = Properties.XmlUtilities.GetXmlTextWriter(fs)
 
         If writer Is Nothing Then
@@ -378,7 +385,9 @@ Public Class ShoppersEditor
         writer.WriteEndElement()
         writer.WriteEndDocument()
         writer.Flush()
-        fs.Close()
+        Finally
+            fs.Close()
+        End Try
         Return True
     End Function
 
@@ -490,7 +499,7 @@ Public Class ShoppersEditor
 
         ' Clears the old selection so only the new row ends up selected, and scrolls it into view.
         If Me.DataGridView.SelectedRows.Count > 0 Then
-            For i As Integer = 0 To Me.DataGridView.SelectedRows.Count - 1
+            For i As Integer = Me.DataGridView.SelectedRows.Count - 1 To 0 Step -1
                 Me.DataGridView.SelectedRows(i).Selected = False
             Next
         End If

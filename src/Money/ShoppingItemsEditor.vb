@@ -425,6 +425,7 @@ Namespace Money
 			Me.DataGridView.Rows.Clear()
 
 			' Reset file path to empty.
+			Me.m_documentChanged = False
 			Me.btnSave.Enabled = False
 			' An empty path makes the next Save go through SaveCollectionAs.
 			Me.m_filePath = String.Empty
@@ -486,6 +487,7 @@ Namespace Money
 				' returns False.
 				Me.m_filePath = sfd.FileName
 			Else
+				sfd.Dispose()
 				Return False
 			End If
 
@@ -810,7 +812,7 @@ Namespace Money
 
 			If Me.DataGridView.SelectedRows.Count > 0 Then
 				Dim i As Integer
-				For i = 0 To Me.DataGridView.SelectedRows.Count - 1
+				For i = Me.DataGridView.SelectedRows.Count - 1 To 0 Step -1
 					Me.DataGridView.SelectedRows(i).Selected = False
 				Next
 			End If
