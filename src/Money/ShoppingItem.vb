@@ -109,7 +109,8 @@ Namespace Money
         Public Sub SetUnitPrice(ByVal roundTo As String)
 
             ' The price is worked in whole cents so the step can be applied with integer division,
-            ' and the result is always a whole multiple of roundTo, taken downward.
+            ' and the result is always a whole multiple of roundTo, taken downward unless that falls
+            ' below LowPrice, when it is taken one step up.
             Dim integerRoundTo As Integer
             Dim integerLowPrice As Integer
             Dim integerHighPrice As Integer
@@ -130,7 +131,7 @@ Namespace Money
             integerRoundTo = sigDecimals
             ' Example: LowPrice 1.10, HighPrice 5.00 and roundTo "0.25" give a draw in cents from
             ' 110 upward. A draw of 437 becomes 437 \ 25 = 17 steps, 17 * 25 = 425, so $4.25. A
-            ' draw of 110 becomes 100, so the price can fall below LowPrice.
+            ' draw of 110 would become 100, below LowPrice, so it goes up one step to 125.
             integerLowPrice = LowPrice * 100
             integerHighPrice = HighPrice * 100
 
@@ -146,6 +147,9 @@ Namespace Money
             ' Get number divided into random unit
             ' e.g. 1 from 11 / 10 (whole numbers only)
             multiplier = integerRandomPrice \ integerRoundTo
+            If integerRoundTo * multiplier < integerLowPrice Then
+                multiplier += 1
+            End If
 
             ' Multiply random amount by a random unit
             ' e.g. 1 by 10
