@@ -370,6 +370,7 @@ Namespace Money
 
 			If dr = Windows.Forms.DialogResult.Yes Then
 				Me._shoppingItems = ShoppingUtilitiesModule.GetDefaultShoppingItems()
+				Me.CollectionToGrid()
 			End If
 		End Sub
 
@@ -504,6 +505,9 @@ Namespace Money
 				' setting.
 				ApplicationSettings.ShoppingItemsFilePath = Me.m_filePath
 
+				Me.m_documentChanged = False
+				Me.btnSave.Enabled = False
+
 				Return True
 			Else
 				Return False
@@ -592,7 +596,7 @@ Namespace Money
 			Dim foundMatch As Boolean = False
 			Dim row As DataGridViewRow
 			For Each row In Me.DataGridView.Rows
-				If row.Cells(1).ToString <> String.Empty Then
+				If row.Cells(1).Value IsNot Nothing AndAlso CStr(row.Cells(1).Value) <> String.Empty Then
 					foundMatch = True
 					Exit For
 				End If
