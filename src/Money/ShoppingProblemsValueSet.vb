@@ -499,7 +499,7 @@ Namespace Money
             Dim discountString As String = ShoppingUtilitiesModule.ToPercentString(Me.DiscountRate)
             Dim askString As String = String.Empty
 
-            Select Case Math.Utilities.GetRandomInteger(0, 2)
+            Select Case Math.Utilities.GetRandomInteger(0, 3)
                 Case 0
                     askString = ", how much would it cost " & Me.Shopper.ObjectivePronoun & " if there was a " & discountString & " discount as well as a " & salesTaxString & " sales tax?"
                 Case 1
@@ -527,7 +527,7 @@ Namespace Money
             Dim discountString As String = ShoppingUtilitiesModule.ToPercentString(Me.DiscountRate)
             Dim askString As String = String.Empty
 
-            Select Case Math.Utilities.GetRandomInteger(0, 2)
+            Select Case Math.Utilities.GetRandomInteger(0, 3)
                 Case 0
                     askString = ". How much would it cost " & Me.Shopper.ObjectivePronoun & " if there was a " & discountString & " discount as well as a " & salesTaxString & " sales tax?"
                 Case 1
