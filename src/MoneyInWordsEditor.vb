@@ -51,7 +51,7 @@ Public Class MoneyInWordsEditor
 
 
         'Check for a negative
-        If TextBox1.Text.Substring(0, 1) = "-" Then
+        If number < 0 OrElse TextBox1.Text.Substring(0, 1) = "-" Then
             MsgBox("Value cannot be negative.", MsgBoxStyle.Exclamation, Application.ProductName)
             TextBox1.SelectionStart = 0
             TextBox1.SelectionLength = 0
