@@ -426,9 +426,11 @@ Public Class MultipleAddendsExercise
 
             ' The answer is recomputed from the edited addends.
             Me.CalculateSolution()
+            editor.Dispose()
             Return True
         Else
             ' False on cancel, and the numbers are left unchanged.
+            editor.Dispose()
             Return result
         End If
 
