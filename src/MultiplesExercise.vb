@@ -143,7 +143,7 @@ Public Class MultiplesExercise : Inherits Items.Exercise
   End Sub
 
   Public Overrides Function Edit() As Boolean
-    Dim frmMultiplesExerciseEditor As New MultiplesEditor
+    Using frmMultiplesExerciseEditor As New MultiplesEditor
     frmMultiplesExerciseEditor.GroupBox1.Text = Me.ExerciseNumber.Text
     frmMultiplesExerciseEditor.TextBox1.Text = CStr(Me._valueSet.NumericValue)
 
@@ -163,6 +163,7 @@ Public Class MultiplesExercise : Inherits Items.Exercise
         Return False
 
     End Select
+    End Using
 
   End Function
 
