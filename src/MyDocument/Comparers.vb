@@ -24,6 +24,7 @@ Namespace MyDocument
         Private _width As Integer
         Private _left As Integer
         Private _top As Integer
+        Private _baseTexts() As String = {String.Empty, String.Empty, String.Empty}
 
         Private _visible As Boolean
 
@@ -128,6 +129,10 @@ Namespace MyDocument
                 theLabel.Text = Regex.Replace(theLabel.Text, sPattern, sDate, RegexOptions.None)
             Next
 
+            For i = 0 To _labels.Count - 1
+                _baseTexts(i) = _labels(i).Text
+            Next
+
             Dim nonEmpty As Boolean
             For Each theLabel As Components.XLabel In _labels
                 ' Whitespace-only fields count as empty, so a header of blanks reserves no text
@@ -184,7 +189,7 @@ Namespace MyDocument
             Dim sPattern As String = "<p>"
             Dim sPage As String = CStr(pageNumber)
             For Each theLabel As Components.XLabel In _labels
-                ' Each replacement starts again from the stored field text, not from the label's
+                ' Each replacement starts again from the text stored by Build, not from the label's
                 ' current text, so calling this for page 2 after page 1 gives "2" rather than
                 ' leaving the label at "1". Labels whose field has no "<p>" keep the text Build
                 ' gave them.
@@ -193,16 +198,16 @@ Namespace MyDocument
                         ' Contains is case-sensitive, so the IgnoreCase option only affects fields
                         ' that already contain lowercase "<p>".
                         If Field1.Contains(sPattern) Then
-                            theLabel.Text = Regex.Replace(Field1, sPattern, sPage, RegexOptions.IgnoreCase)
+                            theLabel.Text = Regex.Replace(_baseTexts(0), sPattern, sPage, RegexOptions.IgnoreCase)
                         End If
                     Case 1
                         If Field2.Contains(sPattern) Then
-                            theLabel.Text = Regex.Replace(Field2, sPattern, sPage, RegexOptions.IgnoreCase)
+                            theLabel.Text = Regex.Replace(_baseTexts(1), sPattern, sPage, RegexOptions.IgnoreCase)
                         End If
 
                     Case 2
                         If Field3.Contains(sPattern) Then
-                            theLabel.Text = Regex.Replace(Field3, sPattern, sPage, RegexOptions.IgnoreCase)
+                            theLabel.Text = Regex.Replace(_baseTexts(2), sPattern, sPage, RegexOptions.IgnoreCase)
                         End If
                 End Select
                 i += 1
@@ -907,7 +912,7 @@ Namespace MyDocument
         Public Sub Draw(ByVal graphics As Graphics, ByVal offsetLeft As Integer, ByVal offsetTop As Integer, ByVal zoom As Decimal, ByVal drawKey As Boolean, ByVal toPrinter As Boolean)
             If graphics Is Nothing Then Throw New ArgumentNullException("graphics")
 
-            Dim sf As New StringFormat()
+            Dim sf As StringFormat
             If toPrinter Then
                 ' The printer path uses typographic formatting without extra padding, so text
                 ' measured for layout and text printed line up more closely. NoClip lets glyphs
@@ -929,6 +934,7 @@ Namespace MyDocument
                 ' default is 4
             End If
 
+            Try
             If Header IsNot Nothing Then
                 ' The number is applied just before drawing, so the header text always matches
                 ' this page's PageNumber at draw time.
@@ -946,8 +952,10 @@ Namespace MyDocument
             For Each segment As PageSectionSegment In SectionSegments
                 segment.Draw(graphics, offsetLeft, offsetTop, zoom, sf, drawKey, toPrinter)
             Next
+            Finally
             ' The format is disposed only after every segment has drawn with it.
             sf.Dispose()
+            End Try
         End Sub
 
     End Class
