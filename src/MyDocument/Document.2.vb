@@ -31,21 +31,21 @@ Namespace MyDocument
                     Return False
                 End If
             Catch ane As ArgumentNullException
-                TrySaveAs()
+                Return TrySaveAs()
             Catch ae As ArgumentException
-                TrySaveAs()
+                Return TrySaveAs()
             Catch uae As UnauthorizedAccessException
-                TrySaveAs()
+                Return TrySaveAs()
             Catch nse As NotSupportedException
-                TrySaveAs()
+                Return TrySaveAs()
             Catch dnfe As DirectoryNotFoundException
-                TrySaveAs()
+                Return TrySaveAs()
             Catch plte As PathTooLongException
-                TrySaveAs()
+                Return TrySaveAs()
             Catch fnfe As FileNotFoundException
-                TrySaveAs()
+                Return TrySaveAs()
             Catch ioe As IOException
-                TrySaveAs()
+                Return TrySaveAs()
             End Try
         End Function
 
@@ -113,7 +113,7 @@ Namespace MyDocument
                 Return False
             End Try
 
-            SaveDocument(fs)
+            If Not SaveDocument(fs) Then Return False
             FilePath = fileName
             DocumentChanged = False
             fs.Close()
@@ -187,7 +187,7 @@ Namespace MyDocument
                     Catch ioe As IOException
                         Return False
                     End Try
-                    SaveDocument(fs)
+                    If Not SaveDocument(fs) Then Return False
                     fs.Close()
                     ' The flag is raised only after the file has been written.
                     Workspace.NewQuickDocument = True
@@ -250,6 +250,7 @@ Namespace MyDocument
                 Utilities.ShowErrorMessage("Document could not be saved.")
             Finally
                 HideProgressBar()
+                fs.Close()
             End Try
         End Function
 
