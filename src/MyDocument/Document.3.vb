@@ -324,6 +324,7 @@ Partial Public Class Document
                     Dim activeSet As ExerciseSet = activeElement
                     'generate the set
                     activeSet.Shuffle()
+                    PairAnswerBankWithShuffledItems(activeSet)
                     'display the elements
                     RefreshActiveElementAndBuild()
                     DoDocumentChanged()
@@ -334,6 +335,18 @@ Partial Public Class Document
 
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' The answer bank pairs its entries with the exercises by position, so after a shuffle each
+    ''' exercise takes its new position as its ExerciseIndex and each entry the answer now there.
+    ''' </summary>
+    Private Shared Sub PairAnswerBankWithShuffledItems(ByVal shuffledSet As ExerciseSet)
+        For position As Integer = 0 To shuffledSet.Items.Count - 1
+            Dim shuffledExercise As Items.Exercise = TryCast(shuffledSet.Items(position), Items.Exercise)
+            If shuffledExercise IsNot Nothing Then shuffledExercise.ExerciseIndex = position
+        Next
+        If shuffledSet.HasAnswerBank Then shuffledSet.AnswerBank.UpdateValues(shuffledSet.Items)
     End Sub
 
     Friend Sub ShuffleSets()
@@ -352,6 +365,7 @@ Partial Public Class Document
                     Dim activeSet As ExerciseSet = docElement
                     'generate the set
                     activeSet.Shuffle()
+                    PairAnswerBankWithShuffledItems(activeSet)
                 End If
 
             Next
@@ -660,6 +674,7 @@ Partial Public Class Document
             Return False
         End Try
 
+        Try
         Dim xmlD As New XmlDocument()
         ' With no resolver, loading fetches no external DTDs or entities.
         xmlD.XmlResolver = Nothing
@@ -689,10 +704,12 @@ Partial Public Class Document
 
         End If
 
-        'close the file
-        fs.Close()
-
         Return True
+
+        Finally
+            'close the file
+            fs.Close()
+        End Try
 
     End Function
 
@@ -743,6 +760,7 @@ Partial Public Class Document
             Return
         End Try
 
+        Try
         Dim xmlD As New XmlDocument()
         xmlD.XmlResolver = Nothing
 
@@ -769,8 +787,10 @@ Partial Public Class Document
 
         End If
 
-        'close the file
-        fs.Close()
+        Finally
+            'close the file
+            fs.Close()
+        End Try
 
     End Sub
 
