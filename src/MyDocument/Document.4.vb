@@ -402,6 +402,7 @@ DrawCurrentPage:
 
             Dim drawingRect As New Rectangle(left, top, width, height)
             graphics.DrawRectangle(sectionPen, drawingRect)
+            sectionPen.Dispose()
         Next
 
         sectionPen = New Pen(indicatorColor, 2)
