@@ -372,8 +372,8 @@ Partial Public Class Document
                             ' section after the first does not restart at the first letter.
                             letterForExerciseSet += 1
                             activeExerciseSet.Instructions.NumberingLetter = GetLetterForNumber(letterForExerciseSet) & numberingLetter
-                            ' A set of 9 exercises with Period style receives "10.".
-                            exerciseNumber = (activeExerciseSet.Items.Count + 1) & numberingLetter
+                            ' A set of 9 exercises with Period style receives "9.".
+                            exerciseNumber = activeExerciseSet.Items.Count & numberingLetter
                             activeExerciseSet.SetMaxExerciseNumber(exerciseNumber)
                         End If
                     Next
