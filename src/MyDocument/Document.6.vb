@@ -197,6 +197,7 @@ Namespace MyDocument
             imageSize.Width = imageWidthNew
             imageSize.Height = imageHeightNew
 
+            Dim oldImage As Drawing.Image = DocInterface.PicBoxDisplay.Image
             Try
                 DocInterface.PicBoxDisplay.Image = New Bitmap(imageSize.Width, imageSize.Height)
             Catch ex As ArgumentException
@@ -211,6 +212,12 @@ Namespace MyDocument
             DocInterface.ButtonBottomMargin.Top = DocInterface.PicBoxDisplay.Top + DocInterface.PicBoxDisplay.Height + 10
             DocInterface.ButtonBottomMargin.Left = DocInterface.PicBoxDisplay.Left + DocInterface.PicBoxDisplay.Width + 10
 
+            If m_myGraphics IsNot Nothing Then
+                m_myGraphics.Dispose()
+            End If
+            If oldImage IsNot Nothing AndAlso oldImage IsNot DocInterface.PicBoxDisplay.Image Then
+                oldImage.Dispose()
+            End If
             m_myGraphics = Graphics.FromImage(DocInterface.PicBoxDisplay.Image)
 
             m_myGraphics.Clear(Drawing.Color.White)
