@@ -43,6 +43,8 @@ Partial Public Class Document
             Utilities.ShowWarningMessage(My.Resources.MessageDocumentFileCannotBeOpened & " " & ex.Message & " " & ex.StackTrace)
             mrsfStream.Close()
             Return False
+        Finally
+            mrsfStream.Close()
         End Try
 
         Dim rootIterator As XPathNavigator = xmlDoc.CreateNavigator()
@@ -75,8 +77,8 @@ Partial Public Class Document
     End Function
 
     ''' <summary>
-    ''' Reads each child of Sections into a new section. dataSection is reassigned on each pass, so
-    ''' only the section built last is set up and inserted.
+    ''' Reads each child of Sections into a new section. Each section is set up and inserted on
+    ''' the pass that builds it.
     ''' </summary>
     Friend Sub ReadDesignGroupSection(ByVal iterator As XPathNodeIterator)
         Dim sectionName As String = String.Empty
@@ -95,8 +97,8 @@ Partial Public Class Document
                 Case "SectionAutoFlow", "AutoColumn"
                     dataSection = New AutoColumnSection()
                 Case Else
-                    ' An unrecognised name leaves the whole method, so nothing from this call is
-                    ' inserted, even sections read before it.
+                    ' An unrecognised name leaves the whole method, so no later section is read;
+                    ' sections read before it are already inserted.
                     Exit Sub
             End Select
 
@@ -107,12 +109,11 @@ Partial Public Class Document
             If elementIterator.Count > 0 Then
                 ReadElements(elementIterator, dataSection)
             End If
-        End While
 
-        ' This line runs only after at least one recognised section, because the caller passes a
-        ' non-empty iterator, so dataSection is set here.
-        SetupAfterDesignGroupOpen(dataSection)
-        LoadDesignGroupSection(dataSection)
+            ' Each recognised section is set up and inserted as soon as it is read.
+            SetupAfterDesignGroupOpen(dataSection)
+            LoadDesignGroupSection(dataSection)
+        End While
     End Sub
 
     Private Sub LoadDesignGroupSection(ByVal newSection As Section)
