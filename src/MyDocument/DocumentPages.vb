@@ -372,7 +372,7 @@ Public Class DocumentPages
         'of the two column segment. Since it is unknown how many pages back this rollback 
         'will be - save the contents of the rollback variables outlined at the beginning
         'of the class. This code keeps them current with the advance of the render.
-        Me.m_rollbackPageIndex = Me.m_currentPageIndex
+        Me.m_rollbackPageIndex = Me.Pages.Count - 1
         ' The page and segment where this section starts are saved before the forward pass can
         ' move on to later pages.
         Me.m_rollbackSectionSegmentIndex = Me.m_currentSectionSegment.Index
@@ -459,7 +459,7 @@ Public Class DocumentPages
 
                 End If
 
-                elementSegment2.AddItemRow(displayRow2, Me.m_currentPage.Index)
+                elementSegment2.AddItemRow(displayRow2, Me.m_rollbackPage.Index)
 
             Next
             Me.FinishRollbackElementSegment(elementSegment2)
