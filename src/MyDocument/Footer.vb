@@ -182,13 +182,18 @@ Public Class Footer
         Dim replacement As String = CStr(pageNumber)
         For Each captionLabel As XLabel In _labels
             Select Case index
-                Case 0 : If Field1.Contains(expression) Then captionLabel.Text = Regex.Replace(Field1, expression, replacement, RegexOptions.IgnoreCase)
-                Case 1 : If Field2.Contains(expression) Then captionLabel.Text = Regex.Replace(Field2, expression, replacement, RegexOptions.IgnoreCase)
-                Case 2 : If Field3.Contains(expression) Then captionLabel.Text = Regex.Replace(Field3, expression, replacement, RegexOptions.IgnoreCase)
+                Case 0 : If Field1.Contains(expression) Then captionLabel.Text = Regex.Replace(ReplaceDates(Field1), expression, replacement, RegexOptions.IgnoreCase)
+                Case 1 : If Field2.Contains(expression) Then captionLabel.Text = Regex.Replace(ReplaceDates(Field2), expression, replacement, RegexOptions.IgnoreCase)
+                Case 2 : If Field3.Contains(expression) Then captionLabel.Text = Regex.Replace(ReplaceDates(Field3), expression, replacement, RegexOptions.IgnoreCase)
             End Select
             index += 1
         Next
     End Sub
+
+    Private Shared Function ReplaceDates(ByVal text As String) As String
+        text = Regex.Replace(text, "<D>", Now.Date.ToString("D", Globalization.CultureInfo.CurrentCulture))
+        Return Regex.Replace(text, "<d>", Now.Date.ToString("d", Globalization.CultureInfo.CurrentCulture))
+    End Function
 
     Public Sub Draw(ByVal graphics As Drawing.Graphics, _
                     ByVal offsetLeft As Int32, _
