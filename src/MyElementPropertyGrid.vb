@@ -106,19 +106,21 @@ Public Class MyElementPropertyGrid
         CurrentObject.AddPropertyExpansionInfo(SaveGridExpansionInfo())
       End If
 
+      CurrentObject = Nothing
       Me.Clear()
       Me.Refresh()
       Exit Sub
     End If
 
     ' Saving before CurrentObject is reassigned makes the state belong to the object that was on
-    ' screen. With no previous object, it is stored on the incoming one.
+    ' screen. With no previous object, the incoming one keeps its own saved state; one that has
+    ' none gets the grid's state.
     If Not CurrentObject Is Nothing Then
       CurrentObject.AddPropertyExpansionInfo(SaveGridExpansionInfo())
       CurrentObject = docObject
     Else
       CurrentObject = docObject
-      CurrentObject.AddPropertyExpansionInfo(SaveGridExpansionInfo())
+      If CurrentObject.PropertyExpansionInfo Is Nothing Then CurrentObject.AddPropertyExpansionInfo(SaveGridExpansionInfo())
     End If
     Me.SuspendLayout()
 
@@ -154,6 +156,7 @@ Public Class MyElementPropertyGrid
         CurrentObject.AddPropertyExpansionInfo(SaveGridExpansionInfo())
       End If
 
+      CurrentObject = Nothing
       Me.Clear()
       Exit Sub
     End If
@@ -163,7 +166,7 @@ Public Class MyElementPropertyGrid
       CurrentObject = docObject
     Else
       CurrentObject = docObject
-      CurrentObject.AddPropertyExpansionInfo(SaveGridExpansionInfo())
+      If CurrentObject.PropertyExpansionInfo Is Nothing Then CurrentObject.AddPropertyExpansionInfo(SaveGridExpansionInfo())
     End If
     Me.SuspendLayout()
 
