@@ -129,7 +129,7 @@ Imports System.ComponentModel
             propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             propEnum.Property.Value.Look = New PropertyCheckboxLook
             propEnum.Property.Comment = "Determines whether numbers are rounded down to highest value. Example: 289 becomes 200."
-            propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
+            propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         End If
 
     End Sub
