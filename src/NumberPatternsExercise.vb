@@ -166,6 +166,7 @@ Public Class NumberPatternsExercise
 			edited = True
 		End If
 
+		editor.Dispose()
 		Return edited
 	End Function
 
@@ -183,7 +184,7 @@ Public Class NumberPatternsExercise
 	Public Overrides Sub ApplyFontColorChange(ByVal newColor As System.Drawing.Color)
 		Dim label As XLabel
 		For Each label In _labels
-			label.Color = newColor
+			If label.Key <> "solution" Then label.Color = newColor
 		Next
 
 		Dim xline As XLine
