@@ -73,6 +73,14 @@ Public Class CountingPatternsEditor
             Return False
         End If
 
+        If Not Integer.TryParse(TextBox2.Text.Trim, answerNumber) Then
+            MsgBox("Not a valid number.", MsgBoxStyle.Exclamation, Application.ProductName)
+            TextBox2.SelectionStart = 0
+            TextBox2.SelectionLength = 0
+            TextBox2.Focus()
+            Return False
+        End If
+
         Return True
 
     End Function

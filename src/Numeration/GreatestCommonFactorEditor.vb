@@ -38,7 +38,7 @@ Public Class GreatestCommonFactorEditor
     End Sub
 
     ''' <summary>
-    ''' Only TextBox1 is checked. Empty text or a value beyond Int32 range fails the parse.
+    ''' Empty text in TextBox1, or a value beyond Int32 range in either box, fails the parse.
     ''' </summary>
     Private Function IsValidEdit() As Boolean
         'Check that value 1 is a valid number
@@ -49,6 +49,15 @@ Public Class GreatestCommonFactorEditor
             TextBox1.SelectionStart = 0
             TextBox1.SelectionLength = 20
             TextBox1.Focus()
+            Return False
+        End If
+
+        ' An empty second box keeps the previous value, so only text is checked.
+        If TextBox2.Text <> String.Empty AndAlso Int32.TryParse(TextBox2.Text, _value1) = False Then
+            MsgBox("Not a valid number.", MsgBoxStyle.Exclamation, Application.ProductName)
+            TextBox2.SelectionStart = 0
+            TextBox2.SelectionLength = 20
+            TextBox2.Focus()
             Return False
         End If
 
