@@ -62,7 +62,7 @@ Public Class CountingPatternsExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim form As New CountingPatternsEditor
+        Using form As New CountingPatternsEditor
 
         form.GroupBox1.Text = ExerciseNumber.Text
         form.TextBox1.Text = CStr(_valueSet.CountFrom)
@@ -73,16 +73,19 @@ Public Class CountingPatternsExercise
 
         If result = Windows.Forms.DialogResult.OK Then
             ' Only the start-value box is checked for empty. The result is True only when OK is
-            ' pressed and that box has text.
-            If form.TextBox1.Text <> String.Empty Then
-                _valueSet.CountFrom = CInt(form.TextBox1.Text.Trim)
-                _valueSet.CountBy = CInt(form.TextBox2.Text.Trim)
+            ' pressed, that box has text and both the start and step boxes hold whole numbers.
+            Dim countFrom As Integer
+            Dim countBy As Integer
+            If form.TextBox1.Text <> String.Empty AndAlso Integer.TryParse(form.TextBox1.Text.Trim, countFrom) AndAlso Integer.TryParse(form.TextBox2.Text.Trim, countBy) Then
+                _valueSet.CountFrom = countFrom
+                _valueSet.CountBy = countBy
                 _valueSet.Instructions = form.TextBox3.Text.Trim
                 ' This runs after both the start and the step are stored.
                 _valueSet.CalculateSolution()
                 Return True
             End If
         End If
+        End Using
 
         Return False
     End Function
