@@ -379,6 +379,18 @@ Namespace Numeration
             Next
             newInstance._cells = newCells
 
+            ' Rows and columns share the cloned cells in _cells, as Build arranges them.
+            For Each row As Row In newRows
+                row.Cells = New TCollection(Of Cell)
+            Next
+            For Each column As Column In newColumns
+                column.Cells = New TCollection(Of Cell)
+            Next
+            For Each cell As Cell In newCells
+                newRows(cell.RowIndex).Cells.Add(cell)
+                newColumns(cell.ColumnIndex).Cells.Add(cell)
+            Next
+
             Return newInstance
 
         End Function
