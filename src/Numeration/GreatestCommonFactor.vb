@@ -423,6 +423,12 @@ Public Class GreatestCommonFactor : Inherits ExerciseSet
         For Each item In RejectedItems
             Items.Add(DirectCast(item.Clone, Exercise))
         Next
+
+        ' The exercises are built again on the shuffled value sets, so each one shows and edits
+        ' the pair in _valueSets.
+        CreateExercises()
+        CreateStructure()
+        RefreshStructure()
     End Sub
 
 #Region " XML "
