@@ -261,7 +261,7 @@ Public Class GreatestCommonFactorExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim editor As New GreatestCommonFactorEditor
+        Using editor As New GreatestCommonFactorEditor
         Dim result As DialogResult
 
         With editor
@@ -272,8 +272,8 @@ Public Class GreatestCommonFactorExercise
 
         result = editor.ShowDialog()
 
-        ' An empty box keeps the previous value, and non-numeric text makes CInt throw. On cancel
-        ' the function returns the default False. The labels keep their old text until
+        ' An empty box keeps the previous value; the editor lets only whole numbers through. On
+        ' cancel the function returns the default False. The labels keep their old text until
         ' RefreshStructureFormat runs again.
         If result = Windows.Forms.DialogResult.OK Then
             If editor.TextBox1.Text <> String.Empty Then
@@ -287,6 +287,7 @@ Public Class GreatestCommonFactorExercise
             _valueSet.CalculateSolution()
             Return True
         End If
+        End Using
     End Function
 
 #End Region
@@ -310,7 +311,9 @@ Public Class GreatestCommonFactorExercise
         Dim xLine As XLine
 
         For Each xLabel In _labels
-            xLabel.Color = newColor
+            If xLabel.Key <> "solution" AndAlso xLabel.Key <> "factors1" AndAlso xLabel.Key <> "factors2" Then
+                xLabel.Color = newColor
+            End If
         Next
 
         For Each xLine In _lines
