@@ -285,7 +285,7 @@ Public Class OrderingNumbers
                             dblValue = CDec(dblMin * decMultiplier)
 
                             If tcolValues.Count > 0 Then
-                                For intZ = 0 To intY - 1
+                                For intZ = 0 To tcolValues.Count - 1
                                     If dblValue = tcolValues(intZ) Then
                                         bolDuplicate = True
                                         Exit For
@@ -330,7 +330,7 @@ Public Class OrderingNumbers
                             dblValue = CDec(dblValue * decMultiplier)
 
                             If tcolValues.Count > 0 Then
-                                For intZ = 0 To intY - 1
+                                For intZ = 0 To tcolValues.Count - 1
                                     If dblValue = tcolValues(intZ) Then
                                         bolDuplicate = True
                                         Exit For
@@ -481,6 +481,11 @@ Public Class OrderingNumbers
         For Each ex As Exercise In item
             Me.Items.Add(CType(ex.Clone, Exercise))
         Next ex
+
+        ' Rebuild the exercises so each one wraps its entry in ValueSets.
+        Me.CreateExercises()
+        Me.CreateStructure()
+        Me.RefreshStructure()
     End Sub
 
 #End Region ' IExerciseSet Interface
