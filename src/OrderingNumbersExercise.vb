@@ -112,7 +112,7 @@ Public Class OrderingNumbersExercise
             End If
         Next ordered
 
-        _orderedColumnWidth = maxOrderedWidth
+        _orderedColumnWidth = maxWidth
         InnerWidth = maxOrderedWidth + 2 + maxWidth
         OuterWidth = maxOrderedWidth + 2 + maxWidth + ExerciseNumberingAreaWidth
     End Sub
@@ -138,7 +138,7 @@ Public Class OrderingNumbersExercise
 
     ''' <summary>
     ''' Right edges line up per column. For left 100, numbering area 20, InnerWidth 72 and first
-    ''' column width 40, a 25-wide number starts at 125 and ends at 150; the key column ends at 192.
+    ''' column width 40, a 25-wide number starts at 135 and ends at 160; the key column ends at 192.
     ''' </summary>
     Public Overrides Sub SetLocationLeft(ByVal left As Integer, ByVal columnWidth As Integer)
         MyBase.SetLocationLeft(left, columnWidth)
@@ -190,7 +190,7 @@ Public Class OrderingNumbersExercise
     ''' TextBoxArray.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim editor As New OrderingNumbersEditor
+        Using editor As New OrderingNumbersEditor
         Dim result As DialogResult
         Dim index As Integer
         Dim numeric As Decimal
@@ -218,6 +218,7 @@ Public Class OrderingNumbersExercise
             _valueSet.CalculateSolution()
             Return True
         End If
+        End Using
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String
