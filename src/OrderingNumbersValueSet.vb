@@ -108,7 +108,7 @@ Public Class OrderingNumbersValueSet
 
             Case OrderingNumbersOrderEnumeration.LeastToGreatest
                 For i As Integer = 0 To Numbers.Count - 1
-                    least = 9999999
+                    least = Decimal.MaxValue
                     For k As Integer = 0 To workingCopy.Count - 1
                         temp = workingCopy(k)
                         ' The test uses <= where the descending branch uses >. Both give the same
