@@ -549,6 +549,12 @@ Public Class PercentAdvanced
             Me.Items.Add(CType(itemShuffle.Clone, Items.Exercise))
         Next
 
+        ' Build the exercises again from the shuffled value sets so each exercise refers to the
+        ' value set it shows.
+        CreateExercises()
+        CreateStructure()
+        RefreshStructure()
+
     End Sub
 
     Public Overrides Function WriteElement(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
