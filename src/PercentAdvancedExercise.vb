@@ -172,7 +172,7 @@ Public Class PercentAdvancedExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim edt As New PercentAdvancedEditor
+        Using edt As New PercentAdvancedEditor
 
         ' set up the attributes
         edt.GroupBox1.Text = Me.ExerciseNumber.Text
@@ -199,6 +199,7 @@ Public Class PercentAdvancedExercise
             Return True
         End If
         Return False
+        End Using
     End Function
 
 
