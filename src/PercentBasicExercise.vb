@@ -164,7 +164,7 @@ Public Class PercentBasicExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim dialog As New PercentBasicEditor
+        Using dialog As New PercentBasicEditor
         Dim result As Windows.Forms.DialogResult
         dialog.GroupBox1.Text = Me.ExerciseNumber.Text
         dialog.TextBox1.Text = _valueSet.Percent
@@ -179,6 +179,7 @@ Public Class PercentBasicExercise
             _valueSet.CalculateSolution()
             Return True
         End If
+        End Using
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String
