@@ -157,7 +157,7 @@ Public Class PercentBasicValueSet
             iterator.Current.MoveToNextAttribute()
             Me.Percent = ZallaLor.MathResourceStudio.Math.Utilities.IntegerStringToInvariantInteger(iterator.Current.Value)
             iterator.Current.MoveToNextAttribute()
-            Me.Solution = ZallaLor.MathResourceStudio.Math.Utilities.IntegerStringToInvariantInteger(iterator.Current.Value)
+            Me.Solution = System.Double.Parse(iterator.Current.Value, System.Globalization.CultureInfo.InvariantCulture)
             iterator.Current.MoveToNextAttribute()
             Me.Currency = CType(iterator.Current.Value, Boolean)
             iterator.Current.MoveToNextAttribute()
