@@ -199,7 +199,7 @@ Public Class PlaceValueExercise
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Dim editForm As PlaceValueEditor = New PlaceValueEditor()
+        Using editForm As PlaceValueEditor = New PlaceValueEditor()
         Dim result As DialogResult
 
         editForm.GroupBox1.Text = ExerciseNumber.Text
@@ -221,6 +221,7 @@ Public Class PlaceValueExercise
             Me.CreateStructure()
             Return (True)
         End If
+        End Using
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String
