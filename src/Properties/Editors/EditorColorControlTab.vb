@@ -19,7 +19,9 @@ Public Class EditorColorControlTab
 
             ' DrawRectangle covers width + 1 pixels, so subtracting keeps the right and bottom
             ' edges inside the box.
-            g.DrawRectangle(New Pen(New SolidBrush(_borderHighlightColor)), 0, 0, standardColor.Width - 2, standardColor.Height - 2)
+            Using p = New Pen(_borderHighlightColor)
+                g.DrawRectangle(p, 0, 0, standardColor.Width - 2, standardColor.Height - 2)
+            End Using
 
 
             g.DrawImage(My.Resources.colorsHighlight, 3, 3, 291, standardColor.Height - 6)
@@ -32,8 +34,8 @@ Public Class EditorColorControlTab
             Using fb = New SolidBrush(Me.BackColor)
                 g.FillRectangle(fb, newRect)
             End Using
-            Using fb = New SolidBrush(Me.ForeColor)
-                g.DrawString(My.Resources.EditorColorControlTabStandardColors, New Font("Tahoma", 8.25), fb, 5, newRect.Top)
+            Using fb = New SolidBrush(Me.ForeColor), fnt = New Font("Tahoma", 8.25)
+                g.DrawString(My.Resources.EditorColorControlTabStandardColors, fnt, fb, 5, newRect.Top)
             End Using
         End If
     End Sub
@@ -47,7 +49,9 @@ Public Class EditorColorControlTab
 
             newBorderColor = Color.LightSteelBlue
 
-            g.DrawRectangle(New Pen(New SolidBrush(newBorderColor)), 0, 0, RecentColor.Width - 27, RecentColor.Height - 27)
+            Using p = New Pen(newBorderColor)
+                g.DrawRectangle(p, 0, 0, RecentColor.Width - 27, RecentColor.Height - 27)
+            End Using
 
             g.DrawImage(My.Resources.colorsHighlight, 3, 3, 273, 104)
 
@@ -60,8 +64,8 @@ Public Class EditorColorControlTab
             Using fb = New SolidBrush(newMeColor)
                 g.FillRectangle(fb, newRect)
             End Using
-            Using fb = New SolidBrush(Me.ForeColor)
-                g.DrawString(My.Resources.EditorColorControlTabRecentColors, New Font("Tahoma", 8.25), fb, 5, newRect.Top)
+            Using fb = New SolidBrush(Me.ForeColor), fnt = New Font("Tahoma", 8.25)
+                g.DrawString(My.Resources.EditorColorControlTabRecentColors, fnt, fb, 5, newRect.Top)
             End Using
         End If
 
@@ -77,7 +81,9 @@ Public Class EditorColorControlTab
 
             newBorderColor = Color.LightSteelBlue
 
-            g.DrawRectangle(New Pen(New SolidBrush(newBorderColor)), 0, 0, standardColor.Width - 2, standardColor.Height - 2)
+            Using p = New Pen(newBorderColor)
+                g.DrawRectangle(p, 0, 0, standardColor.Width - 2, standardColor.Height - 2)
+            End Using
 
             g.DrawImage(My.Resources.colorsHighlight, 3, 3, 273, 104)
 
@@ -88,8 +94,8 @@ Public Class EditorColorControlTab
             Using fb = New SolidBrush(newMeColor)
                 g.FillRectangle(fb, newRect)
             End Using
-            Using fb = New SolidBrush(Me.ForeColor)
-                g.DrawString(My.Resources.EditorColorControlTabCustomColors, New Font("Tahoma", 8.25), fb, 5, newRect.Top)
+            Using fb = New SolidBrush(Me.ForeColor), fnt = New Font("Tahoma", 8.25)
+                g.DrawString(My.Resources.EditorColorControlTabCustomColors, fnt, fb, 5, newRect.Top)
             End Using
         End If
 
