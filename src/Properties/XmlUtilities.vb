@@ -417,8 +417,9 @@ Public Module XmlUtilities
                         Case "Int64"
                             'Set the value
                             propertyInfo.SetValue(properties, CType(propertyValue, Int64), Nothing)
-                        ' This overload has no Decimal branch. Decimal properties fall to Case
-                        ' Else, are not enums, and keep their current value.
+                        Case "Decimal"
+                            'Set the value
+                            propertyInfo.SetValue(properties, CType(propertyValue, Decimal), Nothing)
                         Case "Boolean"
                             'Set the value
                             propertyInfo.SetValue(properties, CType(propertyValue, Boolean), Nothing)
@@ -511,7 +512,9 @@ Public Module XmlUtilities
                 memoryStream = New IO.MemoryStream(buffer)
 
                 'Convert stream to image
-                img = New Bitmap(memoryStream)
+                Using loaded As New Bitmap(memoryStream)
+                    img = New Bitmap(loaded)
+                End Using
 
                 Return img
             Catch ex As ArgumentNullException
