@@ -56,7 +56,7 @@ Namespace Puzzles
         End Function 'Edit
 
         Public Overrides Sub ApplyFontColorChange(ByVal newColor As System.Drawing.Color)
-            _table.ApplyFontColorChange(Color)
+            _table.ApplyFontColorChange(newColor)
         End Sub 'ApplyFontColorChange
 
         Public Overrides Sub AdjustLocationLeft(ByVal leftAdjustment As Integer)
