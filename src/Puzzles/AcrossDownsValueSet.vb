@@ -65,9 +65,13 @@ Public Class AcrossDownsValueSet
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
         Dim valueSet As AcrossDownsValueSet
-        ' MemberwiseClone is a shallow copy, so the clone shares the same _items collection and
-        ' items with the original.
-        valueSet = Me.MemberwiseClone
+        ' MemberwiseClone is a shallow copy, so the clone is given its own _items collection
+        ' holding the same items as the original.
+        valueSet = CType(Me.MemberwiseClone, AcrossDownsValueSet)
+        valueSet._items = New MyCollections.TCollection(Of AcrossDownItem)
+        For Each itm As AcrossDownItem In _items
+            valueSet._items.Add(itm)
+        Next
         Return valueSet
     End Function
 End Class
