@@ -392,7 +392,7 @@ Public Class SecretTrails
             Case 6
                 Return New Integer() {8, 12, 13, 14, 10, 6, 7, 11, 15, 19}
             Case 7
-                Return New Integer() {8, 9, 10, 6, 5, 9, 13, 14, 15, 19}
+                Return New Integer() {8, 4, 5, 6, 10, 9, 13, 14, 15, 19}
             Case 8
                 Return New Integer() {0, 4, 5, 9, 10, 14, 15, 19}
             Case 9
