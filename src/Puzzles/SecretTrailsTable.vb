@@ -813,6 +813,7 @@ Namespace Puzzles
     ' Draw the trail to the screen
     graphics.DrawPath(myPen, path)
     myPen.Dispose()
+    path.Dispose()
    End Sub
 
    ''' <summary>
