@@ -229,9 +229,7 @@ Public Class FormDesignGallery
 
         xi = nav.SelectDescendants("Info", "http://www.zallalor.com", True)
 
-        xi.MoveNext()
-
-        xi = xi.Current.SelectChildren(XPathNodeType.Element)
+        If xi.MoveNext() Then xi = xi.Current.SelectChildren(XPathNodeType.Element)
 
         ' An Info element with no children skips the version check, and the file is accepted.
         If xi.Count > 0 Then
@@ -245,9 +243,7 @@ Public Class FormDesignGallery
 
         xi = nav.SelectDescendants("Thumbnail", "http://www.zallalor.com", True)
 
-        xi.MoveNext()
-
-        xi = xi.Current.SelectChildren(XPathNodeType.Element)
+        If xi.MoveNext() Then xi = xi.Current.SelectChildren(XPathNodeType.Element)
 
         If xi.Count > 0 Then
 

@@ -150,8 +150,7 @@ Public Class QuickDocGallery
 
         'Application Info
         myXmlIterator = myXmlNavigator.SelectDescendants("Info", "http://www.zallalor.com", True)
-        myXmlIterator.MoveNext()
-        myXmlIterator = myXmlIterator.Current.SelectChildren(XPathNodeType.Element)
+        If myXmlIterator.MoveNext() Then myXmlIterator = myXmlIterator.Current.SelectChildren(XPathNodeType.Element)
         ' The version is checked only when Info has child elements. A file without any passes this
         ' check.
         If myXmlIterator.Count > 0 Then
@@ -163,8 +162,7 @@ Public Class QuickDocGallery
 
         'Thumbnail
         myXmlIterator = myXmlNavigator.SelectDescendants("Thumbnail", "http://www.zallalor.com", True)
-        myXmlIterator.MoveNext()
-        myXmlIterator = myXmlIterator.Current.SelectChildren(XPathNodeType.Element)
+        If myXmlIterator.MoveNext() Then myXmlIterator = myXmlIterator.Current.SelectChildren(XPathNodeType.Element)
         If myXmlIterator.Count > 0 Then
             ' If several child elements are present, the last one decoded wins.
             While myXmlIterator.MoveNext()
@@ -177,7 +175,7 @@ Public Class QuickDocGallery
     End Function
 
     ''' <summary>
-    ''' The number compared is the value of versionBuild; the other cases read nothing. If that
+    ''' The number compared is the value of versionMajor; the other cases read nothing. If that
     ''' element is absent, the value stays 0 and the file is rejected. For example, 1 returns False
     ''' and 2 returns True.
     ''' </summary>
@@ -187,9 +185,9 @@ Public Class QuickDocGallery
             Select Case iterator.Current.Name
                 Case "application"
                 Case "versionMajor"
+                    thumbnailMajorVersion = Utilities.IntegerStringToInvariantInteger(iterator.Current.Value)
                 Case "versionMinor"
                 Case "versionBuild"
-                    thumbnailMajorVersion = Utilities.IntegerStringToInvariantInteger(iterator.Current.Value)
                 Case "versionRevision"
             End Select
         End While
