@@ -44,7 +44,7 @@ Public Class QuickFactsEditor
     Private Function IsValidEdit() As Boolean
         Dim v As Integer
 
-        If Not Integer.TryParse(Me.TextBox1.Text.Trim, v) Then
+        If Not Integer.TryParse(Me.TextBox1.Text.Trim, v) OrElse v < 0 Then
             MsgBox("Not a valid number.", MsgBoxStyle.Exclamation, Application.ProductName)
             Me.TextBox1.SelectionStart = 0
             Me.TextBox1.SelectionLength = 0
@@ -52,7 +52,7 @@ Public Class QuickFactsEditor
             Return False
         End If
 
-        If Not Integer.TryParse(Me.TextBox2.Text.Trim, v) Then
+        If Not Integer.TryParse(Me.TextBox2.Text.Trim, v) OrElse v < 0 Then
             MsgBox("Not a valid number.", MsgBoxStyle.Exclamation, Application.ProductName)
             Me.TextBox2.SelectionStart = 0
             Me.TextBox2.SelectionLength = 0
