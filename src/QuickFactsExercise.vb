@@ -177,8 +177,7 @@ Public Class QuickFactsExercise
 
 #Region "Dimensions"
     ''' <summary>
-    ''' The vertical division branch ignores VerticalDivisionFormat, so both division layouts get
-    ''' the same inner size.
+    ''' The vertical division width follows VerticalDivisionFormat, as SetLocationLeft does.
     ''' </summary>
     Public Overrides Sub CalculateDimensions()
         If Me.Orientation = Enums.OrientationEnumeration.Vertical Then
@@ -212,14 +211,24 @@ Public Class QuickFactsExercise
     Private Sub CalculateInnerWidthVerticalDivision()
         Dim width As Integer = 0
 
-        ' The wider of divisor row value2 and answer, plus value1 and a gap of 4. With value2 20,
-        ' answer 14 and value1 12, the width is 36.
-        If _labels("value2").Width >= _labels("answer").Width Then
-            width = _labels("value2").Width
-        Else
-            width = _labels("answer").Width
+        If ApplicationSettings.VerticalDivisionFormat = 0 Then      'Standard (MRS3)
+            ' The wider of value1 and the answer stacked over it, plus divisor value2 and a gap of 4.
+            ' With value1 20, answer 14 and value2 12, the width is 36.
+            If _labels("value1").Width >= _labels("answer").Width Then
+                width = _labels("value1").Width
+            Else
+                width = _labels("answer").Width
+            End If
+            width = width + (_labels("value2").Width + 4)
+        Else                                                        'Nonstandard
+            ' The wider of value2 and the answer under it, plus value1 and a gap of 4.
+            If _labels("value2").Width >= _labels("answer").Width Then
+                width = _labels("value2").Width
+            Else
+                width = _labels("answer").Width
+            End If
+            width = width + (_labels("value1").Width + 4)
         End If
-        width = width + (_labels("value1").Width + 4)
 
         Me.InnerWidth = width                                              'Set value
         Me.OuterWidth = width + ExerciseNumberingAreaWidth     'Outer width
@@ -520,8 +529,8 @@ Public Class QuickFactsExercise
 
 #Region "Edit"
     ''' <summary>
-    ''' Returns True only when OK is pressed and the first box is not empty. CInt throws on text
-    ''' that isn't a number. The labels keep their old text until RefreshStructureFormat runs again.
+    ''' Returns True only when OK is pressed, the first box is not empty and both boxes hold numbers.
+    ''' Text that isn't a number is rejected. The labels keep their old text until RefreshStructureFormat runs again.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
         Dim result As Boolean
@@ -538,11 +547,17 @@ Public Class QuickFactsExercise
         'Adjust exercise object
         If dlgResult = Windows.Forms.DialogResult.OK Then
             If editor.TextBox1.Text <> String.Empty Then
-                _valueSet.FirstValue = CInt(editor.TextBox1.Text.Trim)
-                _valueSet.SecondValue = CInt(editor.TextBox2.Text.Trim)
-                'Recalculate solution
-                _valueSet.CalculateSolution()
-                result = True
+                Try
+                    Dim firstValue As Integer = CInt(editor.TextBox1.Text.Trim)
+                    Dim secondValue As Integer = CInt(editor.TextBox2.Text.Trim)
+                    _valueSet.FirstValue = firstValue
+                    _valueSet.SecondValue = secondValue
+                    'Recalculate solution
+                    _valueSet.CalculateSolution()
+                    result = True
+                Catch ex As InvalidCastException
+                    result = False
+                End Try
             End If
         End If
 
