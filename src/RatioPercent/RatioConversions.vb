@@ -291,10 +291,11 @@ Public Class RatioConversions
                         If oneXYValue = False Then
                             oneXYValue = True
                         Else
-                            ' This cancels the increment at the bottom of the loop, so a rejected
-                            ' x = y draw does not count toward the 1000-try limit.
-                            loopCounter -= 1
-                            xyRejected = True
+                            ' A rejected x = y draw counts toward the 1000-try limit, and on the
+                            ' last try it goes on to the duplicate test like any other draw.
+                            If loopCounter < 1000 Then
+                                xyRejected = True
+                            End If
                         End If
                     End If
 
@@ -408,8 +409,8 @@ Public Class RatioConversions
             ' i paired with value set i, and it relies on Items and ValueSets having equal counts.
             valueSetCopy.Add(CType(Me.ValueSets(scrambledIndexes(exCount)).Clone, _
                                 RatioConversionsValueSet))
-            ' Exercise clones carry their own value set clones, so after a shuffle the items no
-            ' longer share objects with ValueSets.
+            ' Exercise clones carry their own value set clones, so the items are rebuilt from
+            ' ValueSets below to share objects with it again.
             itemCopy.Add(CType(Me.Items(scrambledIndexes(exCount)).Clone, Items.Exercise))
         Next
 
@@ -424,6 +425,9 @@ Public Class RatioConversions
         For Each exercise As Items.Exercise In itemCopy
             Me.Items.Add(CType(exercise.Clone, Items.Exercise))
         Next
+        Me.CreateExercises()
+        Me.CreateStructure()
+        Me.RefreshStructure()
     End Sub
 
 #End Region
