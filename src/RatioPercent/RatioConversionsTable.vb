@@ -896,7 +896,8 @@ Public Class RatioConversionsTable
 	End Sub 'DrawBorder
 
 	Public Function Clone() As Object Implements ICloneable.Clone
-		' Columns, rows and the flat cell list are each cloned separately into new collections.
+		' Columns, rows and the flat cell list are cloned into new collections that share the cloned
+		' cells.
 		Dim table As RatioConversionsTable = CType(Me.MemberwiseClone, RatioConversionsTable)
 
 		Dim cloneColumns As New TCollection(Of Column)
@@ -915,10 +916,20 @@ Public Class RatioConversionsTable
 
 		table._rows = cloneRows
 
+		For Each column As Column In cloneColumns
+			column.Cells.Clear()
+		Next column
+		For Each row As Row In cloneRows
+			row.Cells.Clear()
+		Next row
+
 		Dim cloneCells As New TCollection(Of Cell)
 
 		For Each cell As Cell In Me._cells
-			cloneCells.Add(CType(cell.Clone, Cell))
+			Dim cellCopy As Cell = CType(cell.Clone, Cell)
+			cloneCells.Add(cellCopy)
+			cloneRows(cell.RowIndex).Cells.Add(cellCopy)
+			cloneColumns(cell.ColumnIndex).Cells.Add(cellCopy)
 		Next cell
 
 		table._cells = cloneCells
