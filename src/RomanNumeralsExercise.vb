@@ -162,7 +162,7 @@ Public Class RomanNumeralsExercise : Inherits GeneralExercise
   End Sub
 
   Public Overrides Function Edit() As Boolean
-    Dim myEditor As New RomanNumeralsEditor
+    Using myEditor As New RomanNumeralsEditor
     myEditor.GroupBox1.Text = ExerciseNumber.Text
     ' The box always shows the Arabic number, even for Roman-to-Arabic items. Label1 tells which
     ' direction the exercise is asked in.
@@ -190,6 +190,7 @@ Public Class RomanNumeralsExercise : Inherits GeneralExercise
 
       Return True
     End If
+    End Using
 
   End Function
 
