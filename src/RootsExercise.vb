@@ -116,8 +116,6 @@ Public Class RootsExercise
             label.CalculateDimensions()
         Next label
 
-        newFont.Dispose()
-
         'rootSymbol
         _rootSymbol.Color = color
         ' The symbol is measured with the full-size font, not the smaller index font.
@@ -260,13 +258,15 @@ Public Class RootsExercise
         Dim dlgResult As DialogResult = editor.ShowDialog()
 
         'get the value set from the user entry
-        If dlgResult = Windows.Forms.DialogResult.OK AndAlso editor.TextBox1.Text <> String.Empty Then
+        If dlgResult = Windows.Forms.DialogResult.OK AndAlso editor.TextBox1.Text <> String.Empty AndAlso IsNumeric(editor.TextBox1.Text) AndAlso IsNumeric(editor.TextBox2.Text) Then
             _valueSet.Root = editor.TextBox1.Text
             _valueSet.NumericValue = editor.TextBox2.Text
             _valueSet.CalculateSolution()
 
             isChanged = True
         End If
+
+        editor.Dispose()
 
         Return isChanged
 
