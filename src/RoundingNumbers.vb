@@ -787,11 +787,13 @@ Public Class RoundingNumbers
                     Me.RoundToCollection(i).Active = False
                 End If
             Next
+            roundToSelector.Dispose()
             ' Changing round-to places regenerates every number, matching the
             ' ExerciseSetGenerate tag on the Round To property.
             ExerciseSetGenerate()
             Return True
         End If
+        roundToSelector.Dispose()
 
     End Function
 
@@ -801,6 +803,7 @@ Public Class RoundingNumbers
         ' The copy gets its own value-set collection from ValueSets.Clone instead of the
         ' reference that MemberwiseClone would share with the original.
         roundingNumber._valueSets = CType(Me.ValueSets.Clone, TCollection(Of RoundingNumbersValueSet))
+        roundingNumber._roundToCollection = CType(Me.RoundToCollection.Clone, TCollection(Of PatternItem))
         roundingNumber = CType(Me.Clone(roundingNumber), RoundingNumbers)
         Return roundingNumber
 
