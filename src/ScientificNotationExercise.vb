@@ -112,7 +112,6 @@ Public Class ScientificNotationExercise
             ' on both.
             label.CalculateDimensions()
         Next
-        exponentFont.Dispose()
 
         ' The answer labels get the key colour. For NotationToNumber the answer is the number;
         ' otherwise it is the coefficient, "× 10" and exponent.
