@@ -104,7 +104,7 @@ Public Structure ApplyFormatChange
         If obj Is Nothing OrElse Not Me.GetType() Is obj.GetType() Then
             Return False
         End If
-        Return True
+        Return Me = DirectCast(obj, ApplyFormatChange)
     End Function
 
     Public Overrides Function GetHashCode() As Integer
