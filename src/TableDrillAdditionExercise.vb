@@ -96,6 +96,7 @@ Public Class TableDrillAdditionExercise
         ' Cancel or closing the dialog returns False and leaves the exercise as it was.
         If result = DialogResult.OK Then
             Me.MyValuesTable = editor.UpdateValuesTable
+            editor.Dispose()
 
             'Make sure edits went OK
             If Me.MyValuesTable Is Nothing Then
@@ -107,6 +108,8 @@ Public Class TableDrillAdditionExercise
 
             Return True
         End If
+
+        editor.Dispose()
     End Function
 
     'CLONE
