@@ -64,19 +64,21 @@ Public Class TableDrillDivisionExercise
   End Function
 
   Public Overrides Function Edit() As Boolean
-    Dim editor As New TableDrillDivisionEditor(MyValuesTable)
+    Using editor As New TableDrillDivisionEditor(MyValuesTable)
     editor.GroupBox1.Text = ExerciseNumber.Text
 
     Dim result As DialogResult = editor.ShowDialog()
     If (result = DialogResult.OK) Then
-      Me.MyValuesTable = editor.UpdateValuesTable()
+      Dim updated As ValuesTable = editor.UpdateValuesTable()
       ' UpdateValuesTable returns Nothing when reading the grid fails, and the edit then reports
       ' no change.
-      If (Me.MyValuesTable Is Nothing) Then Return False
+      If (updated Is Nothing) Then Return False
+      Me.MyValuesTable = updated
       ' The solution is recomputed from the edited operands. A cancelled dialog returns False.
       Me.CalculateSolution()
       Return True
     End If
+    End Using
   End Function
 
   Public Overrides Function Clone() As Object
