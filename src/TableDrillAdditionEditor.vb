@@ -119,7 +119,7 @@ Public Class TableDrillAdditionEditor
         Next
 
         'FIRST ROW
-        For j As Integer = 1 To Me.tblLayout.ColumnCount
+        For j As Integer = 1 To Me.tblLayout.ColumnCount - 1
             myTextBox = TryCast(Me.tblLayout.Controls.Item(j), Global.ZallaLor.MathResourceStudio.TableDrillTextBox)
 
             If Not myTextBox Is Nothing Then

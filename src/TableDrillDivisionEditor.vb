@@ -85,9 +85,7 @@ Partial Public Class TableDrillDivisionEditor
       End If
     Next
 
-    ' This loop runs to ColumnCount inclusive, and that last index is the first divisor cell
-    ' already enabled above.
-    For column As Integer = 1 To tblLayout.ColumnCount
+    For column As Integer = 1 To tblLayout.ColumnCount - 1
       myTextBox = TryCast(tblLayout.Controls(column), TableDrillTextBox)
       If Not (myTextBox Is Nothing) Then
         myTextBox.ReadOnly = False

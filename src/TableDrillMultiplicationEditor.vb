@@ -118,7 +118,7 @@ Public Class TableDrillMultiplicationEditor
             End If
         Next
 
-        For j = 1 To tblLayout.ColumnCount
+        For j = 1 To tblLayout.ColumnCount - 1
             myTextBox = TryCast(tblLayout.Controls(j), TableDrillTextBox)
             If myTextBox IsNot Nothing Then
                 myTextBox.ReadOnly = False
