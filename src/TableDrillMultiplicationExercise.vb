@@ -76,20 +76,22 @@ Public Class TableDrillMultiplicationExercise
     ''' the default False.
     ''' </summary>
     Public Overrides Function Edit() As Boolean
-        Dim myTableDrillMultiplicationEditor As New TableDrillMultiplicationEditor(MyValuesTable)
+        Using myTableDrillMultiplicationEditor As New TableDrillMultiplicationEditor(MyValuesTable)
         myTableDrillMultiplicationEditor.GroupBox1.Text = ExerciseNumber.Text
 
         Dim result As DialogResult = myTableDrillMultiplicationEditor.ShowDialog()
         If result = DialogResult.OK Then
             'Update the answer values.
-            MyValuesTable = myTableDrillMultiplicationEditor.UpdateValuesTable()
-            If MyValuesTable Is Nothing Then
+            Dim updatedValuesTable As Math.ValuesTable = myTableDrillMultiplicationEditor.UpdateValuesTable()
+            If updatedValuesTable Is Nothing Then
                 Return False
             Else
+                MyValuesTable = updatedValuesTable
                 CalculateSolution()
                 Return True
             End If
         End If
+        End Using
     End Function
 
 #End Region
