@@ -139,7 +139,7 @@ Public Class TableDrillSubtractionEditor
         Next rowItem
 
         'Make row one fields editable.
-        For colItem = 1 To Me.tblLayout.ColumnCount Step 1
+        For colItem = 1 To (Me.tblLayout.ColumnCount - 1) Step 1
             textbox = TryCast(Me.tblLayout.Controls.Item(colItem), TableDrillTextBox)
             If textbox IsNot Nothing Then
                 textbox.ReadOnly = False
