@@ -106,12 +106,15 @@ Public Class TableDrillSubtractionExercise
         'Take action based on clicked button.
         If result = DialogResult.OK Then
             'Update our values table from the editor.
-            Me.MyValuesTable = editor.UpdateValuesTable()
+            Dim updated As ValuesTable = editor.UpdateValuesTable()
+            editor.Dispose()
             ' Nothing here means the editor hit an index mismatch while copying cells.
-            If Me.MyValuesTable Is Nothing Then Return False
+            If updated Is Nothing Then Return False
+            Me.MyValuesTable = updated
             Me.CalculateSolution()
             Return True
         Else
+            editor.Dispose()
             Return False 'No change.
         End If
 
