@@ -182,4 +182,59 @@ Public Class ExerciseSetTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub NoRegroupingOnTheTensHoldsAfterACarryFromTheOnes()
+        Dim document As New Document()
+        document.AddSetElement("Basic Addition and Regrouping", True)
+        Dim exerciseSet As BasicAdditionRegrouping = CType(document.DocumentData.Sections(0).DataElements(0), BasicAdditionRegrouping)
+        exerciseSet.Regrouping.Regrouping1 = Enums.RegroupingEnumeration.Random
+        exerciseSet.Regrouping.Regrouping10 = Enums.RegroupingEnumeration.No
+
+        For run As Integer = 1 To 20
+            exerciseSet.ExerciseSetGenerate()
+            For Each exercise As BasicAdditionRegroupingExercise In exerciseSet.Items
+                Dim first As Long = exercise.NumberGroup.Numbers(0).GeneratedValue
+                Dim second As Long = exercise.NumberGroup.Numbers(1).GeneratedValue
+                Assert.True(first Mod 100 + second Mod 100 < 100, first & "+" & second)
+            Next
+        Next
+    End Sub
+
+    <Theory>
+    <InlineData("2^3(4)", "32")>
+    <InlineData("(1+2)3(4)", "36")>
+    <InlineData("2^3[1+1]", "16")>
+    Public Sub MultipleOperationsImpliesMultiplicationAfterAPowerAndAfterAnImpliedFactor(ByVal typed As String, ByVal solution As String)
+        Dim expression As New AdvancedOps.MultipleOperationsExpression()
+        expression.AddParseComponents(AdvancedOps.MultipleOperationsEditor.LoadParseComponents(typed))
+
+        expression.Process()
+
+        Assert.Equal(solution, expression.Solution)
+    End Sub
+
+    ''' <summary>
+    ''' An edited exercise replaces the bank entry whose ExerciseIndex is its own, so that entry must
+    ''' hold its answer after a shuffle and after a later update.
+    ''' </summary>
+    <Theory>
+    <InlineData("Pre-Algebra Equations (One Side)")>
+    Public Sub AfterAShuffleEachExercisesBankEntryHoldsItsAnswer(ByVal listName As String)
+        Dim document As New Document()
+        document.AddSetElement(listName, True)
+        Dim exerciseSet As ExerciseSet = CType(document.DocumentData.Sections(0).DataElements(0), ExerciseSet)
+
+        document.ShuffleSets()
+        AssertEachBankEntryHoldsItsExercisesAnswer(exerciseSet)
+        exerciseSet.ExerciseSetUpdate()
+        AssertEachBankEntryHoldsItsExercisesAnswer(exerciseSet)
+    End Sub
+
+    Private Shared Sub AssertEachBankEntryHoldsItsExercisesAnswer(ByVal exerciseSet As ExerciseSet)
+        For Each exercise As Exercise In exerciseSet.Items
+            Dim entry As AnswerBankItem = exerciseSet.AnswerBank.Items.Cast(Of AnswerBankItem)().First(Function(bankItem) bankItem.ExerciseIndex = exercise.ExerciseIndex)
+            Assert.Equal(exercise.AcquireFormattedSolution(), entry.FormattedValue)
+        Next
+    End Sub
+
 End Class
