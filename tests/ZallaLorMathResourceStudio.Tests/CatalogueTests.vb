@@ -108,4 +108,19 @@ Public Class CatalogueTests
         Assert.Equal(answers, Enumerable.Range(0, 10).Select(Function(i) exercise.ValueSet.AcquireSolution(i)))
     End Sub
 
+    <Fact>
+    Public Sub TableDrillMultiplication_PastedCopyShowsTheHintsChosenForIt()
+        Dim document As New Document()
+        document.SetupNewDocument()
+        document.AddSetElement("Table Drill Multiplication", True)
+        Dim original As TableActivity = Assert.IsAssignableFrom(Of TableActivity)(document.AcquireActiveDataSection().AcquireActiveDataElement())
+        ' A copied and pasted set is a clone; the user then sets its hints to 100%.
+        Dim copy As TableActivity = DirectCast(original.Clone(), TableActivity)
+        copy.Hints = Enums.HintsEnumeration.Hundred
+        copy.ExerciseSetUpdate()
+        For Each exercise As TableExercise In copy.Items
+            Assert.All(exercise.MyFlexTable.Cells.Where(Function(cell) cell.RowIndex > 0 AndAlso cell.ColumnIndex > 0), Sub(cell) Assert.False(cell.Answer))
+        Next
+    End Sub
+
 End Class
