@@ -140,4 +140,54 @@ Public Class NewSetTypesTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' With "and" between hundreds and tens, a whole number of hundreds reads without a dangling
+    ''' "and".
+    ''' </summary>
+    <Fact>
+    Public Sub MoneyInWordsWithTheConjunctionReadsWholeHundredsWithoutADanglingAnd()
+        Dim values As New Money.MoneyInWordsValueSet With {.ConjunctionHundreds = True, .Currency = Money.MoneyInWordsCurrencyEnumeration.Dollar}
+        values.Number = 300D
+        values.CalculateSolution()
+        Assert.Equal("three hundred dollars zero cents", values.Words)
+        values.Number = 1305D
+        values.CalculateSolution()
+        Assert.Equal("one thousand three hundred and five dollars zero cents", values.Words)
+    End Sub
+
+    ''' <summary>
+    ''' Prices rounded to a step above the low price, such as 1.00 for French fries at 0.75 to
+    ''' 1.50, go up to the step and never come out below the low price or free.
+    ''' </summary>
+    <Fact>
+    Public Sub ShoppingItemPriceNeverFallsBelowItsLowPrice()
+        For Each item As Money.ShoppingItem In Money.ShoppingUtilitiesModule.GetDefaultShoppingItems()
+            For Each roundTo As String In {"0.25", "0.50", "1.00"}
+                For i As Integer = 1 To 30
+                    item.SetUnitPrice(roundTo)
+                    Assert.True(item.UnitPrice >= item.LowPrice, item.Singular & " " & roundTo & ": " & item.UnitPrice)
+                Next
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A copy of a set, as the undo stack keeps one, keeps its own choice of units and shapes when
+    ''' the set's choice changes.
+    ''' </summary>
+    <Fact>
+    Public Sub CopiedSetKeepsItsOwnChoiceOfUnitsAndShapes()
+        Dim metric As MetricMeasure = DirectCast(NewSet("Metric Weights and Measures"), MetricMeasure)
+        Dim metricCopy As MetricMeasure = DirectCast(metric.Clone(), MetricMeasure)
+        metric.Measures(0).Units(0).Checked = Not metric.Measures(0).Units(0).Checked
+        metric.Measures(1).Checked = Not metric.Measures(1).Checked
+        Assert.NotEqual(metric.Measures(0).Units(0).Checked, metricCopy.Measures(0).Units(0).Checked)
+        Assert.NotEqual(metric.Measures(1).Checked, metricCopy.Measures(1).Checked)
+
+        Dim polygons As Geometry.Polygons = DirectCast(NewSet("Polygons"), Geometry.Polygons)
+        Dim polygonsCopy As Geometry.Polygons = DirectCast(polygons.Clone(), Geometry.Polygons)
+        polygons.PolygonItems(0).Active = Not polygons.PolygonItems(0).Active
+        Assert.NotEqual(polygons.PolygonItems(0).Active, polygonsCopy.PolygonItems(0).Active)
+    End Sub
+
 End Class
