@@ -91,4 +91,37 @@ Public Class DocumentFileTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ShuffledSetChangedAfterwards_ShowsTheAnswersThatAreSaved()
+        Dim document As New Document()
+        document.SetupNewDocument()
+        Dim reference As SetReference = New SetReferences().Items.First(Function(r) r.ListName = "Percent of Numbers - Advanced")
+        Dim percentSet As PercentAdvanced = DirectCast(ZallaLor.MathResourceStudio.Math.Utilities.CreateInstance("ZallaLor.MathResourceStudio." & reference.ClassName), PercentAdvanced)
+        percentSet.BlockMessages = True
+        percentSet.ExerciseSetGenerate()
+        document.ProcessNewElement(percentSet)
+
+        ' Shuffle, then hide the percent instead of the answer.
+        document.ShuffleSet()
+        percentSet.HiddenValue = PercentAdvancedHiddenValueType.Percent
+        document.UpdateSet()
+        Dim shown As List(Of String) = Solutions(percentSet)
+        Assert.NotEmpty(shown)
+
+        Dim filePath As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), System.IO.Path.GetRandomFileName() & ".mrd")
+        Try
+            document.FilePath = filePath
+            Assert.True(document.Save())
+
+            Dim opened As New Document()
+            Assert.True(opened.Open(filePath, False))
+            opened.SetupAfterOpenFromFile()
+
+            Dim reopened As Element = opened.DocumentData.Sections.Cast(Of Section)().SelectMany(Function(s) s.DataElements.Cast(Of Element)()).Single()
+            Assert.Equal(shown, Solutions(reopened))
+        Finally
+            System.IO.File.Delete(filePath)
+        End Try
+    End Sub
+
 End Class
