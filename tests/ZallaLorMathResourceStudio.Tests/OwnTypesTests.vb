@@ -94,4 +94,33 @@ Public Class OwnTypesTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub RoundToPlacesChangedOnAPastedCopyLeaveTheOriginalSet()
+        Dim original As New RoundingNumbers()
+        Dim before As List(Of Boolean) = original.RoundToCollection.Select(Function(place) place.Active).ToList()
+
+        ' Copy and paste make the pasted set with Clone.
+        Dim pasted As RoundingNumbers = DirectCast(original.Clone(), RoundingNumbers)
+        For Each place As PatternItem In pasted.RoundToCollection
+            place.Active = Not place.Active
+        Next
+
+        Assert.Equal(before, original.RoundToCollection.Select(Function(place) place.Active).ToList())
+    End Sub
+
+    <Fact>
+    Public Sub RatioConversionsWithOneValueInTheRangeFillsEveryRow()
+        Dim ratioSet As New RatioPercent.RatioConversions()
+        ratioSet.RangeLow = 1
+        ratioSet.RangeHigh = 1
+        ratioSet.NumberOfExercises = 1
+        ratioSet.NumberOfConversions = 3
+
+        ' Only 1/1 can be drawn, and only one x = y ratio is wanted per table.
+        Dim generate As Threading.Tasks.Task = Threading.Tasks.Task.Run(Sub() ratioSet.GenerateNewData())
+
+        Assert.True(generate.Wait(TimeSpan.FromSeconds(30)))
+        Assert.Equal(3, ratioSet.ValueSets(0).RatioValues.Count)
+    End Sub
+
 End Class
