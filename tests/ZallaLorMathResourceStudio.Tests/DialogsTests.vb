@@ -203,4 +203,47 @@ Public Class DialogsTests
         Assert.Equal({"Show your working.", "Each correct answer scores 2 points."}, lines)
     End Sub
 
+    <Theory>
+    <InlineData("Fractions Division", "txtDen2", "00")>
+    <InlineData("Fractions Multiplication", "txtDen1", "00")>
+    <InlineData("Simplifying Fractions", "txtDen1", "00")>
+    <InlineData("Fractions and Decimals", "txtDen1", "00")>
+    <InlineData("Comparing Fractions", "txtDen2", "00")>
+    <InlineData("Equivalent Fractions", "txtDen1", "00")>
+    <InlineData("Mixed Operations with Fractions", "txtDen1", "00")>
+    <InlineData("Multiplication with Whole Numbers", "txtDen", "00")>
+    <InlineData("Division with Whole Numbers", "txtDen", "00")>
+    <InlineData("Division with Whole Numbers", "txtWhl", "12345678901")>
+    <InlineData("Fractions Division", "txtWhl1", "12345678901")>
+    Public Sub FractionEditors_RefuseAZeroDenominatorOrAnOversizedNumber(ByVal listName As String, ByVal boxName As String, ByVal typed As String)
+        Dim document As New Document()
+        document.AddSetElement(listName, True)
+        Dim exerciseSet As ExerciseSet = CType(document.DocumentData.Sections(0).DataElements(0), ExerciseSet)
+        Dim exercise As Items.Exercise = CType(exerciseSet.Items(0), Items.Exercise)
+        Dim answer As String = exercise.AcquireFormattedSolution()
+        ' The user types the text and presses OK; the editor stays open with a message, which is
+        ' closed, and the user then presses Cancel.
+        Dim okPressed As Boolean
+        Using user As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler user.Tick, Sub()
+                                      For Each form As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).ToList()
+                                          Dim boxes As Control() = form.Controls.Find(boxName, True)
+                                          If boxes.Length = 0 Then
+                                              form.Close()
+                                          ElseIf okPressed Then
+                                              DirectCast(form.Controls.Find("ButtonCancel", True)(0), Button).PerformClick()
+                                          Else
+                                              boxes(0).Text = typed
+                                              form.BeginInvoke(New MethodInvoker(AddressOf DirectCast(form.Controls.Find("ButtonOk", True)(0), Button).PerformClick))
+                                              okPressed = True
+                                          End If
+                                      Next
+                                  End Sub
+            user.Start()
+            Assert.False(exerciseSet.EditItem(exercise))
+        End Using
+        Assert.True(okPressed)
+        Assert.Equal(answer, exercise.AcquireFormattedSolution())
+    End Sub
+
 End Class
