@@ -64,12 +64,11 @@ Public Class FractionsAdditionEditor
     ''' Numerators and denominators must be non-empty and non-zero. Whole-number boxes may be blank.
     ''' </summary>
     Private Function IsValidEdit() As Boolean
-        For Each box As TextBox In New TextBox() {txtWhl1, txtNum1, txtDen1, txtWhl2, txtNum2, txtDen2}
-            If box.Text <> "" AndAlso Not Integer.TryParse(box.Text, Nothing) Then
-                InvalidMessage(box)
-                Return False
-            End If
-        Next
+        Dim nonIntegerBox As TextBox = Math.Utilities.FindNonIntegerBox(txtWhl1, txtNum1, txtDen1, txtWhl2, txtNum2, txtDen2)
+        If nonIntegerBox IsNot Nothing Then
+            InvalidMessage(nonIntegerBox)
+            Return False
+        End If
         'First let's check for a number
         If Me.txtNum1.Text = "" OrElse Me.txtNum1.Text = 0 Then
             InvalidMessage(Me.txtNum1)

@@ -70,8 +70,6 @@ Public Class FractionsSubtractionEditor
     ''' Numerators and denominators must be filled and not 0; whole-number boxes may stay empty.
     ''' </summary>
     Private Function IsValidEdit() As Boolean
-        Dim wholeValue As Integer
-
         If Not IsPositiveInteger(Me.txtNum1.Text) Then
             InvalidMessage(Me.txtNum1)
             Return False
@@ -92,13 +90,9 @@ Public Class FractionsSubtractionEditor
             Return False
         End If
 
-        If Me.txtWhl1.Text <> "" AndAlso Not Integer.TryParse(Me.txtWhl1.Text, wholeValue) Then
-            InvalidMessage(Me.txtWhl1)
-            Return False
-        End If
-
-        If Me.txtWhl2.Text <> "" AndAlso Not Integer.TryParse(Me.txtWhl2.Text, wholeValue) Then
-            InvalidMessage(Me.txtWhl2)
+        Dim nonIntegerBox As TextBox = Math.Utilities.FindNonIntegerBox(Me.txtWhl1, Me.txtWhl2)
+        If nonIntegerBox IsNot Nothing Then
+            InvalidMessage(nonIntegerBox)
             Return False
         End If
 

@@ -58,32 +58,28 @@ Public Class ComparingFractionsEditor
     Private Function IsValidEdit() As Boolean
 
         ' An empty whole-number box is allowed, because it stands for zero.
-        If (txtWhl1.Text <> "") AndAlso Not IsValidInteger(txtWhl1.Text, True) Then
-            InvalidMessage(txtWhl1)
+        Dim nonIntegerBox As TextBox = Math.Utilities.FindNonIntegerBox(txtWhl1, txtWhl2)
+        If nonIntegerBox IsNot Nothing Then
+            InvalidMessage(nonIntegerBox)
             Return False
         End If
 
-        If (txtWhl2.Text <> "") AndAlso Not IsValidInteger(txtWhl2.Text, True) Then
-            InvalidMessage(txtWhl2)
-            Return False
-        End If
-
-        If Not IsValidInteger(txtNum1.Text, False) Then
+        If Not IsValidInteger(txtNum1.Text) Then
             InvalidMessage(txtNum1)
             Return False
         End If
 
-        If Not IsValidInteger(txtDen1.Text, False) Then
+        If Not IsValidInteger(txtDen1.Text) Then
             InvalidMessage(txtDen1)
             Return False
         End If
 
-        If Not IsValidInteger(txtNum2.Text, False) Then
+        If Not IsValidInteger(txtNum2.Text) Then
             InvalidMessage(txtNum2)
             Return False
         End If
 
-        If Not IsValidInteger(txtDen2.Text, False) Then
+        If Not IsValidInteger(txtDen2.Text) Then
             InvalidMessage(txtDen2)
             Return False
         End If
@@ -92,10 +88,10 @@ Public Class ComparingFractionsEditor
 
     End Function
 
-    Private Shared Function IsValidInteger(ByVal text As String, ByVal allowZero As Boolean) As Boolean
+    Private Shared Function IsValidInteger(ByVal text As String) As Boolean
 
         Dim value As Integer
-        Return Integer.TryParse(text, value) AndAlso (allowZero OrElse value <> 0)
+        Return Integer.TryParse(text, value) AndAlso value <> 0
 
     End Function
 

@@ -40,12 +40,11 @@ Public Class EquivalentFractionsEditor
 
     Private Function IsValidEdit() As Boolean
 
-        For Each box As TextBox In New TextBox() {txtNum1, txtDen1}
-            If box.Text <> "" AndAlso Not Integer.TryParse(box.Text, Nothing) Then
-                InvalidMessage(box)
-                Return False
-            End If
-        Next
+        Dim nonIntegerBox As TextBox = Math.Utilities.FindNonIntegerBox(txtNum1, txtDen1)
+        If nonIntegerBox IsNot Nothing Then
+            InvalidMessage(nonIntegerBox)
+            Return False
+        End If
 
         ' Empty and "0" are rejected, so AcquireEditedValues never converts an empty string.
         If txtNum1.Text = "" Or txtNum1.Text = CStr(0) Then

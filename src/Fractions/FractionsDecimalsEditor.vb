@@ -54,12 +54,11 @@ Public Class FractionsDecimalsEditor
 
   Private Function IsValidEdit() As Boolean
 
-    For Each box As TextBox In New TextBox() {txtWhl1, txtNum1, txtDen1}
-      If box.Text <> "" AndAlso Not Integer.TryParse(box.Text, Nothing) Then
-        InvalidMessage(box)
-        Return False
-      End If
-    Next
+    Dim nonIntegerBox As TextBox = Math.Utilities.FindNonIntegerBox(txtWhl1, txtNum1, txtDen1)
+    If nonIntegerBox IsNot Nothing Then
+      InvalidMessage(nonIntegerBox)
+      Return False
+    End If
 
     'Numerator cannot be empty or zero.
     If txtNum1.Text = "" Or txtNum1.Text = CStr(0) Then

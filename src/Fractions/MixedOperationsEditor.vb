@@ -69,12 +69,11 @@ Public Class MixedOperationsEditor
     ''' </summary>
     Private Function IsValidEdit() As Boolean
 
-        For Each box As TextBox In New TextBox() {txtWhl1, txtNum1, txtDen1, txtWhl2, txtNum2, txtDen2}
-            If box.Text <> "" AndAlso Not Integer.TryParse(box.Text, Nothing) Then
-                InvalidMessage(box)
-                Return False
-            End If
-        Next
+        Dim nonIntegerBox As TextBox = Math.Utilities.FindNonIntegerBox(txtWhl1, txtNum1, txtDen1, txtWhl2, txtNum2, txtDen2)
+        If nonIntegerBox IsNot Nothing Then
+            InvalidMessage(nonIntegerBox)
+            Return False
+        End If
 
         'check text boxes for invalid (zero) values for numerator and denomiator
         If txtNum1.Text = "" Or txtNum1.Text = CStr(0) Then

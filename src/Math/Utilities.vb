@@ -1122,6 +1122,17 @@ Friend Module Utilities
     End Function
 
     ''' <summary>
+    ''' The first box whose text is neither blank nor an Integer, which CInt would throw on; Nothing
+    ''' when every box can be read.
+    ''' </summary>
+    Public Function FindNonIntegerBox(ByVal ParamArray boxes() As TextBox) As TextBox
+        For Each box As TextBox In boxes
+            If box.Text <> "" AndAlso Not Integer.TryParse(box.Text, Nothing) Then Return box
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
     ''' Given a numeric value, return true if the value is fractional
     ''' </summary>
     Public Function IsFractional(ByVal value As Decimal) As Boolean

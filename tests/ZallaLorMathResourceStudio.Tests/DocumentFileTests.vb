@@ -76,19 +76,7 @@ Public Class DocumentFileTests
         Assert.Contains("    Addition practice", expected)
         Assert.Contains(expected, Function(line) line.StartsWith("    = "))
 
-        Dim filePath As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), System.IO.Path.GetRandomFileName() & ".mrd")
-        Try
-            document.FilePath = filePath
-            Assert.True(document.Save())
-
-            Dim opened As New Document()
-            Assert.True(opened.Open(filePath, False))
-            opened.SetupAfterOpenFromFile()
-
-            Assert.Equal(expected, Describe(opened))
-        Finally
-            System.IO.File.Delete(filePath)
-        End Try
+        Assert.Equal(expected, Describe(SavedAndOpened(document)))
     End Sub
 
     <Fact>
@@ -108,6 +96,12 @@ Public Class DocumentFileTests
         Dim shown As List(Of String) = Solutions(percentSet)
         Assert.NotEmpty(shown)
 
+        Dim opened As Document = SavedAndOpened(document)
+        Dim reopened As Element = opened.DocumentData.Sections.Cast(Of Section)().SelectMany(Function(s) s.DataElements.Cast(Of Element)()).Single()
+        Assert.Equal(shown, Solutions(reopened))
+    End Sub
+
+    Private Shared Function SavedAndOpened(ByVal document As Document) As Document
         Dim filePath As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), System.IO.Path.GetRandomFileName() & ".mrd")
         Try
             document.FilePath = filePath
@@ -116,12 +110,10 @@ Public Class DocumentFileTests
             Dim opened As New Document()
             Assert.True(opened.Open(filePath, False))
             opened.SetupAfterOpenFromFile()
-
-            Dim reopened As Element = opened.DocumentData.Sections.Cast(Of Section)().SelectMany(Function(s) s.DataElements.Cast(Of Element)()).Single()
-            Assert.Equal(shown, Solutions(reopened))
+            Return opened
         Finally
             System.IO.File.Delete(filePath)
         End Try
-    End Sub
+    End Function
 
 End Class
