@@ -120,18 +120,8 @@ Public Class Footer
             index += 1
         Next
 
-        ' The default Regex match is case-sensitive, so "<D>" gives the long date and "<d>" gives
-        ' the short date, both in the current culture.
-        Dim expression As String = "<D>"
-        Dim replacement As String = Now.Date.ToString("D", Globalization.CultureInfo.CurrentCulture)
         For Each captionLabel As XLabel In _labels
-            captionLabel.Text = Regex.Replace(captionLabel.Text, expression, replacement)
-        Next
-
-        expression = "<d>"
-        replacement = Now.Date.ToString("d", Globalization.CultureInfo.CurrentCulture)
-        For Each captionLabel As XLabel In _labels
-            captionLabel.Text = Regex.Replace(captionLabel.Text, expression, replacement)
+            captionLabel.Text = ReplaceDates(captionLabel.Text)
         Next
 
         Dim hasText As Boolean
@@ -173,7 +163,7 @@ Public Class Footer
     End Sub
 
     ''' <summary>
-    ''' Page numbers are filled in from the raw field text. Fields without "&lt;p&gt;" keep the text
+    ''' Page numbers are filled in from the field text with its dates. Fields without "&lt;p&gt;" keep the text
     ''' set by Build. StartPage is not added here.
     ''' </summary>
     Public Sub ResetPageNumber(ByVal pageNumber As Int32)
@@ -190,6 +180,10 @@ Public Class Footer
         Next
     End Sub
 
+    ''' <summary>
+    ''' The default Regex match is case-sensitive, so "&lt;D&gt;" gives the long date and "&lt;d&gt;" gives
+    ''' the short date, both in the current culture.
+    ''' </summary>
     Private Shared Function ReplaceDates(ByVal text As String) As String
         text = Regex.Replace(text, "<D>", Now.Date.ToString("D", Globalization.CultureInfo.CurrentCulture))
         Return Regex.Replace(text, "<d>", Now.Date.ToString("d", Globalization.CultureInfo.CurrentCulture))
