@@ -283,19 +283,19 @@ Public Class ComparingNumbers : Inherits GeneralOperations
 		randomIndex = Math.Utilities.GetScrambledIntegers(ValueSets.Count)
 
 		For i As Integer = 0 To ValueSets.Count - 1
-			shuffledValueSets.Add(CType(ValueSets(randomIndex(i)).Clone(), ComparingNumbersValueSet))
-			exercises.Add(CType(Me.Items(randomIndex(i)).Clone(), Exercise))
+			shuffledValueSets.Add(ValueSets(randomIndex(i)))
+			exercises.Add(CType(Me.Items(randomIndex(i)), Exercise))
 		Next i
 
 		ValueSets.Clear()
 		Me.Items.Clear()
 
 		For Each valueSet As ComparingNumbersValueSet In shuffledValueSets
-			ValueSets.Add(CType(valueSet.Clone(), ComparingNumbersValueSet))
+			ValueSets.Add(valueSet)
 		Next valueSet
 
 		For Each shuffledExercise As Exercise In exercises
-			Me.Items.Add(CType(shuffledExercise.Clone(), Exercise))
+			Me.Items.Add(shuffledExercise)
 		Next shuffledExercise
 
 	End Sub

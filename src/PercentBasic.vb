@@ -403,16 +403,16 @@ Public Class PercentBasic : Inherits ExerciseSet
         newItems = New ItemCollection
         scrambled = Utilities.GetScrambledIntegers(ValueSets.Count)
         For ctr As Integer = 0 To ValueSets.Count - 1
-            newValueSets.Add(DirectCast(ValueSets(scrambled(ctr)).Clone(), PercentBasicValueSet))
-            newItems.Add(DirectCast(Me.Items(scrambled(ctr)).Clone(), Exercise))
+            newValueSets.Add(ValueSets(scrambled(ctr)))
+            newItems.Add(DirectCast(Me.Items(scrambled(ctr)), Exercise))
         Next
         ValueSets.Clear()
         Me.Items.Clear()
         For Each valueSet As PercentBasicValueSet In newValueSets
-            ValueSets.Add(DirectCast(valueSet.Clone(), PercentBasicValueSet))
+            ValueSets.Add(valueSet)
         Next
         For Each exerciseItem As Exercise In newItems
-            Me.Items.Add(DirectCast(exerciseItem.Clone(), Exercise))
+            Me.Items.Add(exerciseItem)
         Next
     End Sub
 #End Region

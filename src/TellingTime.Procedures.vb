@@ -252,8 +252,8 @@ Partial Public Class TellingTime
         '   Fill newValueSets with ValueSets and new Exercises
         list = GetScrambledIntegers(ValueSets.Count)
         For i1 As Integer = 0 To ValueSets.Count - 1
-            newValueSets.Add(CType(ValueSets(list(i1)).Clone, TellingTimeValueSet))
-            newExercises.Add(CType(Items(list(i1)).Clone, Exercise))
+            newValueSets.Add(ValueSets(list(i1)))
+            newExercises.Add(CType(Items(list(i1)), Exercise))
         Next
 
         '   Clear Values and Exercises
@@ -262,12 +262,12 @@ Partial Public Class TellingTime
 
         '   Replace Values
         For Each v As TellingTimeValueSet In newValueSets
-            ValueSets.Add(CType(v.Clone, TellingTimeValueSet))
+            ValueSets.Add(v)
         Next
 
         '   Replace Exercises
         For Each e As Exercise In newExercises
-            Items.Add(CType(e.Clone, Exercise))
+            Items.Add(e)
         Next
     End Sub
 

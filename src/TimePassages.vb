@@ -467,18 +467,18 @@ Public Class TimePassages
         Dim rndCol As TCollection(Of Integer) = GetScrambledIntegers(ValueSets.Count)
 
         For i As Integer = 0 To ValueSets.Count - 1
-            tmpVSCol.Add(CType(ValueSets(rndCol(i)).Clone(), TimePassagesValueSet))
-            tmpExCol.Add(CType(Me.Items(rndCol(i)).Clone(), Exercise))
+            tmpVSCol.Add(ValueSets(rndCol(i)))
+            tmpExCol.Add(CType(Me.Items(rndCol(i)), Exercise))
         Next
 
         ValueSets.Clear()
         Me.Items.Clear()
 
         For Each vs As TimePassagesValueSet In tmpVSCol
-            ValueSets.Add(CType(vs.Clone(), TimePassagesValueSet))
+            ValueSets.Add(vs)
         Next
         For Each ex As Exercise In tmpExCol
-            Me.Items.Add(CType(ex.Clone(), Exercise))
+            Me.Items.Add(ex)
         Next
     End Sub
 

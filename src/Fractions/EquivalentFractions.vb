@@ -331,8 +331,8 @@ Public Class EquivalentFractions
         '  Shuffles the questions
         Dim x As Integer
         For x = 0 To ValueSets.Count - 1
-            vs.Add(ValueSets(randomOrder(x)).Clone)
-            newItemsCollection.Add(Me.Items(randomOrder(x)).Clone)
+            vs.Add(ValueSets(randomOrder(x)))
+            newItemsCollection.Add(Me.Items(randomOrder(x)))
         Next
 
         ValueSets.Clear()
@@ -340,12 +340,12 @@ Public Class EquivalentFractions
 
         Dim newVS As EquivalentFractionsValueSet
         For Each newVS In vs
-            ValueSets.Add(newVS.Clone)
+            ValueSets.Add(newVS)
         Next
 
         Dim item As Exercise
         For Each item In newItemsCollection
-            Me.Items.Add(item.Clone)
+            Me.Items.Add(item)
         Next
 
     End Sub

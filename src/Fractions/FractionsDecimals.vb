@@ -320,19 +320,19 @@ Namespace Fractions
       Dim exercise As Exercise
 
       For i As Integer = 0 To ValueSets.Count - 1
-        scrambledValueSets.Add(CType(ValueSets.Item(scrambledInteger.Item(i)).Clone(), FractionsDecimalsValueSet))
-        scrambledExercises.Add(CType(Items.Item(scrambledInteger(i)).Clone(), Exercise))
+        scrambledValueSets.Add(ValueSets.Item(scrambledInteger.Item(i)))
+        scrambledExercises.Add(CType(Items.Item(scrambledInteger(i)), Exercise))
       Next
 
       ValueSets.Clear()
       Me.Items.Clear()
 
       For Each valueset In scrambledValueSets
-        ValueSets.Add(CType(valueset.Clone(), FractionsDecimalsValueSet))
+        ValueSets.Add(valueset)
       Next
 
       For Each exercise In scrambledExercises
-        Me.Items.Add(CType(exercise.Clone(), Exercise))
+        Me.Items.Add(exercise)
       Next
 
     End Sub

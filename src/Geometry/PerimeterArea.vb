@@ -509,8 +509,8 @@ Public Class PerimeterArea
 
     'Reposition according to the array.
     For i As Integer = 0 To ValueSets.Count - 1
-      shuffledValueSets.Add(DirectCast(ValueSets(arraySequence(i)).Clone, PerimeterAreaValueSet))
-      shuffledExercises.Add(DirectCast(Items(arraySequence(i)).Clone, Exercise))
+      shuffledValueSets.Add(ValueSets(arraySequence(i)))
+      shuffledExercises.Add(DirectCast(Items(arraySequence(i)), Exercise))
     Next
 
     'Clear current data and initialize to re-associate with answer bank.
@@ -518,11 +518,11 @@ Public Class PerimeterArea
     Items.Clear()
 
     For Each valueSet As PerimeterAreaValueSet In shuffledValueSets
-      ValueSets.Add(DirectCast(valueSet.Clone, PerimeterAreaValueSet))
+      ValueSets.Add(valueSet)
     Next
 
     For Each objExercise As Exercise In shuffledExercises
-      Items.Add(DirectCast(objExercise.Clone, Exercise))
+      Items.Add(objExercise)
     Next
 
   End Sub
