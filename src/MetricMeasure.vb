@@ -884,29 +884,30 @@ Public Class MetricMeasure
     End Function
 
     Public Overrides Function EditItem(ByVal propertyId As PropertyIdEnumeration) As Boolean
-        Dim selector As New MetricMeasuresSelector(Measures)
-        Dim result As DialogResult
-        result = selector.ShowDialog()
-        If result = Windows.Forms.DialogResult.OK Then
-            Dim category As TreeNode
-            Dim unit As TreeNode
-            ' Tree nodes are mapped to Measures and Units by position, so the selector's tree
-            ' must list them in the same order. propertyId is not used, and cancelling returns
-            ' the default False with no change.
-            For i As Integer = 0 To selector.TreeView1.Nodes.Count - 1
-                category = selector.TreeView1.Nodes(i)
-                Measures(i).Checked = category.Checked
-                Measures(i).IsExpanded = category.IsExpanded
-                For j As Integer = 0 To category.Nodes.Count - 1
-                    unit = category.Nodes(j)
-                    Measures(i).Units(j).Checked = unit.Checked
+        Using selector As New MetricMeasuresSelector(Measures)
+            Dim result As DialogResult
+            result = selector.ShowDialog()
+            If result = Windows.Forms.DialogResult.OK Then
+                Dim category As TreeNode
+                Dim unit As TreeNode
+                ' Tree nodes are mapped to Measures and Units by position, so the selector's tree
+                ' must list them in the same order. propertyId is not used, and cancelling returns
+                ' the default False with no change.
+                For i As Integer = 0 To selector.TreeView1.Nodes.Count - 1
+                    category = selector.TreeView1.Nodes(i)
+                    Measures(i).Checked = category.Checked
+                    Measures(i).IsExpanded = category.IsExpanded
+                    For j As Integer = 0 To category.Nodes.Count - 1
+                        unit = category.Nodes(j)
+                        Measures(i).Units(j).Checked = unit.Checked
+                    Next
                 Next
-            Next
-            ' Any confirmed selection regenerates the whole set, replacing all current
-            ' exercises.
-            ExerciseSetGenerate()
-            Return True
-        End If
+                ' Any confirmed selection regenerates the whole set, replacing all current
+                ' exercises.
+                ExerciseSetGenerate()
+                Return True
+            End If
+        End Using
     End Function
 
     Public Overrides Function Clone() As Object

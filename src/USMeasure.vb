@@ -606,6 +606,7 @@ Public Class USMeasure
     ' Get No Remainder value
     Private Shared Function GetNoRemainderValue(ByVal firstUnit As String, ByVal secondUnit As String, ByVal value As Decimal) As Decimal
         Dim remainder, answer As Decimal
+        answer = value
 
         ' Makes a small-to-large exercise come out in whole larger units. The remainder and any
         ' fraction are dropped, and the whole part that is left is multiplied by the pair's
@@ -1581,23 +1582,24 @@ Public Class USMeasure
     ''' </summary>
     Public Overrides Function EditItem(ByVal propertyId As PropertyIdEnumeration) As Boolean
         ' Create New Dialog
-        Dim dlg As New MeasuresSelector(Me.Measures)
-        Dim result As DialogResult
-        result = dlg.ShowDialog()
-        ' Retrieve data
-        If result = DialogResult.OK Then
-            For i As Integer = 0 To dlg.TreeView1.Nodes.Count - 1
-                Dim localCategoryNode As TreeNode = dlg.TreeView1.Nodes.Item(i)
-                Measures(i).Checked = localCategoryNode.Checked
-                Measures(i).IsExpanded = localCategoryNode.IsExpanded
-                For j As Integer = 0 To localCategoryNode.Nodes.Count - 1
-                    Dim localNode As TreeNode = localCategoryNode.Nodes.Item(j)
-                    Me.Measures(i).Units.Item(j).Checked = localNode.Checked
+        Using dlg As New MeasuresSelector(Me.Measures)
+            Dim result As DialogResult
+            result = dlg.ShowDialog()
+            ' Retrieve data
+            If result = DialogResult.OK Then
+                For i As Integer = 0 To dlg.TreeView1.Nodes.Count - 1
+                    Dim localCategoryNode As TreeNode = dlg.TreeView1.Nodes.Item(i)
+                    Measures(i).Checked = localCategoryNode.Checked
+                    Measures(i).IsExpanded = localCategoryNode.IsExpanded
+                    For j As Integer = 0 To localCategoryNode.Nodes.Count - 1
+                        Dim localNode As TreeNode = localCategoryNode.Nodes.Item(j)
+                        Me.Measures(i).Units.Item(j).Checked = localNode.Checked
+                    Next
                 Next
-            Next
-            Me.ExerciseSetGenerate()
-            Return True
-        End If
+                Me.ExerciseSetGenerate()
+                Return True
+            End If
+        End Using
     End Function
 #End Region
 
