@@ -37,8 +37,8 @@ Public Class USMeasureEditor
     Private Function IsValidEdit() As Boolean
 
         Dim newValue As Decimal
-        ' This check must come first: it rejects empty or blank text, which the Substring(0, 1)
-        ' call below would throw on.
+        ' This check must come first: it rejects empty or blank text and sets newValue, which
+        ' the sign check below reads.
         If Decimal.TryParse(TextBox1.Text.Trim, newValue) = False Then
             MsgBox("Not a valid number.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, Application.ProductName)
             TextBox1.SelectionStart = 0
@@ -47,7 +47,7 @@ Public Class USMeasureEditor
             Return False
         End If
 
-        If TextBox1.Text.Substring(0, 1) = "-" Then
+        If newValue < 0 Then
             MsgBox("Value cannot be negative.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, Application.ProductName)
             TextBox1.SelectionStart = 0
             TextBox1.SelectionLength = 0
