@@ -270,8 +270,7 @@ Partial Module Utilities
     Public Function GetStringWidth(ByVal [text] As String, ByVal objFont As Font) As Integer
         If objFont Is Nothing Then Return 0
         Dim stringWidth As Integer
-        Dim objStringFormat As New StringFormat
-        objStringFormat = StringFormat.GenericDefault
+        Dim objStringFormat As StringFormat = StringFormat.GenericDefault
         objStringFormat.Alignment = StringAlignment.Near
         objStringFormat.LineAlignment = StringAlignment.Near
         MyGraphics.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
@@ -297,8 +296,7 @@ Partial Module Utilities
     End Function
     Public Function GetStringWidthNoBuffer(ByVal [text] As String, ByVal objFont As Font) As Integer
         If objFont Is Nothing Then Return 0
-        Dim objStringFormat As New StringFormat
-        objStringFormat = StringFormat.GenericDefault
+        Dim objStringFormat As StringFormat = StringFormat.GenericDefault
         objStringFormat.FormatFlags = StringFormatFlags.NoClip
         MyGraphics.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
 
@@ -318,7 +316,7 @@ Partial Module Utilities
     End Function
     Public Function GetStringWidthExact(ByVal [text] As String, ByVal objFont As Font) As Integer
         If objFont Is Nothing Then Return 0
-        Dim objStringFormat As New StringFormat
+        Dim objStringFormat As StringFormat
         ' GenericTypographic leaves out the extra spacing that GenericDefault adds around the
         ' text, so this width is usually smaller than the width from the two functions above.
         objStringFormat = StringFormat.GenericTypographic
@@ -431,6 +429,7 @@ Partial Module Utilities
             If objTestFont Is Nothing Then
                 objTestFont = Nothing
             End If
+            objTestFont.Dispose()
         Catch exArgNull As ArgumentNullException
         Catch exArg As ArgumentException
         End Try
@@ -659,6 +658,7 @@ Partial Module Utilities
         End If
         ' If the family offers none of the tried styles, safeStyle is still 0, which is
         ' Regular.
+        objFontFamily.Dispose()
         objFont = New Font(fontName, size, safeStyle)
         Return objFont
     End Function
@@ -792,7 +792,7 @@ Partial Module Utilities
                 ReDim Preserve objFileNames(i)
 
                 'Put file.FileName into array
-                objFileNames(i) = objFile.Name.Substring(0, objFile.Name.Length - 4) & extension
+                objFileNames(i) = objFile.Name.Substring(0, objFile.Name.Length - objFile.Extension.Length) & extension
 
                 'Increment file name counter
                 i = i + 1
@@ -864,9 +864,9 @@ Partial Module Utilities
                 ' the length of the line that the carriage return ends.
                 findPos = i - 1
                 Try
-                    ' A line of zero or one character before a carriage return is stored as an
+                    ' An empty line before a carriage return is stored as an
                     ' empty string.
-                    If (findPos - lineStart) > 1 Then
+                    If (findPos - lineStart) > 0 Then
                         text2 = objLineBuilder.ToString.Substring(lineStart, findPos)
                     Else
                         text2 = String.Empty
@@ -930,7 +930,10 @@ Partial Module Utilities
                     lastSpace = findPos
 
                     'If no space found, then break word
-                    If lastSpace < 0 Then lastSpace = lineStart + 1
+                    If lastSpace < 0 Then
+                        lastSpace = System.Math.Max(i - 1, lineStart + 1)
+                        stringWidth = i - lastSpace + 1
+                    End If
 
                     maxLines = maxLines + 1
                     ReDim Preserve lines(maxLines)
@@ -1078,6 +1081,7 @@ Partial Module Utilities
 
         'Ensure printer can be accessed
         Try
+            prnDoc.PrinterSettings.PrinterName = objPrinterName
             ' Reading the page bounds forces a query of the printer behind prnDoc. If that
             ' query fails with either of the exceptions below, the stored name becomes empty.
             If prnDoc.DefaultPageSettings.Bounds.Height = 0 Then
@@ -1449,6 +1453,7 @@ Partial Module Utilities
 
             'Draw thumbnail vertically centered on new bitmap with 150 x 150 pixels
             imageSource = New Bitmap(150, 150)
+            gr.Dispose()
             gr = Graphics.FromImage(imageSource)
             gr.Clear(Color.White)
             Dim yDestination As Integer = 0
@@ -1505,7 +1510,6 @@ Partial Module Utilities
             gr.Clear(Color.White)
 
             'Initialize graphic settings
-            objStringFormat = New StringFormat
             objStringFormat = StringFormat.GenericDefault
             objStringFormat.FormatFlags = StringFormatFlags.NoClip
             gr.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
@@ -1537,6 +1541,7 @@ Partial Module Utilities
 
             'Draw thumbnail centered on new bitmap with 120 x 150 pixels
             result = New Bitmap(120, 150)
+            gr.Dispose()
             gr = Graphics.FromImage(result)
             gr.Clear(Color.White)
             Dim yDestination As Integer = 0
