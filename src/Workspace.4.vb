@@ -62,8 +62,9 @@ Partial Friend Class Workspace
     End Sub
 
     Private Sub MenuHelpIntroduction_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuHelpIntroduction.Click
-        Dim introductionForm As New Introduction
-        introductionForm.ShowDialog()
+        Using introductionForm As New Introduction
+            introductionForm.ShowDialog()
+        End Using
     End Sub
 
     ''' <summary>
@@ -805,6 +806,7 @@ Partial Friend Class Workspace
         Dim myBrush As New SolidBrush(PanelDocumentItemsHidden.ForeColor)
         e.Graphics.DrawString(My.Resources.LabelExerciseSets, myFont, myBrush, 18.0F, -17.0F)
         myBrush.Dispose()
+        myFont.Dispose()
     End Sub
 
 #End Region

@@ -56,8 +56,9 @@ Partial Friend Class Workspace
         If ApplicationSettings.IntroductionShown Then Return
         ' Set first, so the introduction is shown only once even if it is closed early.
         ApplicationSettings.IntroductionShown = True
-        Dim introductionForm As New Introduction
-        introductionForm.ShowDialog(Me)
+        Using introductionForm As New Introduction
+            introductionForm.ShowDialog(Me)
+        End Using
     End Sub
 
     ''' <summary>
