@@ -211,24 +211,17 @@ Public Class QuickFactsExercise
     Private Sub CalculateInnerWidthVerticalDivision()
         Dim width As Integer = 0
 
-        If ApplicationSettings.VerticalDivisionFormat = 0 Then      'Standard (MRS3)
-            ' The wider of value1 and the answer stacked over it, plus divisor value2 and a gap of 4.
-            ' With value1 20, answer 14 and value2 12, the width is 36.
-            If _labels("value1").Width >= _labels("answer").Width Then
-                width = _labels("value1").Width
-            Else
-                width = _labels("answer").Width
-            End If
-            width = width + (_labels("value2").Width + 4)
-        Else                                                        'Nonstandard
-            ' The wider of value2 and the answer under it, plus value1 and a gap of 4.
-            If _labels("value2").Width >= _labels("answer").Width Then
-                width = _labels("value2").Width
-            Else
-                width = _labels("answer").Width
-            End If
-            width = width + (_labels("value1").Width + 4)
+        ' The answer stacks over value1 beside divisor value2 in the standard layout (MRS3), and
+        ' under value2 beside value1 in the nonstandard one. The width is the wider of the stacked
+        ' value and the answer, plus the value beside them and a gap of 4. With value1 20, answer 14
+        ' and value2 12 in the standard layout, the width is 36.
+        Dim stacked As String = "value2"
+        Dim beside As String = "value1"
+        If ApplicationSettings.VerticalDivisionFormat = 0 Then
+            stacked = "value1"
+            beside = "value2"
         End If
+        width = System.Math.Max(_labels(stacked).Width, _labels("answer").Width) + _labels(beside).Width + 4
 
         Me.InnerWidth = width                                              'Set value
         Me.OuterWidth = width + ExerciseNumberingAreaWidth     'Outer width
