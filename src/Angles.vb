@@ -6,9 +6,7 @@ Imports ZallaLor.MathResourceStudio.Properties
 Imports ZallaLor.MathResourceStudio.Enums
 Imports ZallaLor.MathResourceStudio.Items
 Imports ZallaLor.MathResourceStudio.Structures
-Imports ZallaLor.MathResourceStudio.Presentation
 Imports ZallaLor.MathResourceStudio.MyCollections
-Imports ZallaLor.MathResourceStudio.Drawing
 Imports ZallaLor.MathResourceStudio.DocData
 
 Public Class Angles

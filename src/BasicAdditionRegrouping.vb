@@ -2,7 +2,6 @@ Imports System.Globalization
 Imports System.Xml
 Imports System.Xml.XPath
 Imports ZallaLor.MathResourceStudio.Components
-Imports ZallaLor.MathResourceStudio.Containers
 Imports ZallaLor.MathResourceStudio.Enums
 Imports ZallaLor.MathResourceStudio.Items
 Imports ZallaLor.MathResourceStudio.Math

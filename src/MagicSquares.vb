@@ -9,7 +9,6 @@ Imports ZallaLor.MathResourceStudio.Enums
 Imports ZallaLor.MathResourceStudio.Items
 
 Imports VisualHint.SmartPropertyGrid
-Imports ZallaLor.MathResourceStudio.UserInterface
 Imports ZallaLor.MathResourceStudio.Properties
 
 Public Class MagicSquares

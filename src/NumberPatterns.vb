@@ -2,7 +2,6 @@ Option Strict On
 Option Explicit On
 
 Imports ZallaLor.MathResourceStudio.Math.Utilities
-Imports ZallaLor.MathResourceStudio.Drawing.Utilities
 Imports ZallaLor.MathResourceStudio.MyCollections
 Imports ZallaLor.MathResourceStudio.Items
 Imports ZallaLor.MathResourceStudio.Properties

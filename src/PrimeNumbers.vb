@@ -1,7 +1,6 @@
 Imports ZallaLor.MathResourceStudio.MyCollections
 Imports ZallaLor.MathResourceStudio.Math
 Imports ZallaLor.MathResourceStudio.Items
-Imports Keyoti.RapidSpell
 Imports ZallaLor.MathResourceStudio.Properties.XmlUtilities
 Imports System.ComponentModel
 Imports System.Xml

@@ -1,5 +1,4 @@
 Imports VisualHint.SmartPropertyGrid
-Imports VisualHint.SmartPropertyGrid.PropertyGridUtils
 
 Public Class QuickFactsEditor
 

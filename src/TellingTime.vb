@@ -3,7 +3,6 @@ Imports ZallaLor.MathResourceStudio.DocData
 Imports ZallaLor.MathResourceStudio.Enums
 Imports ZallaLor.MathResourceStudio.MyCollections
 Imports ZallaLor.MathResourceStudio.Items
-imports ZallaLor.MathResourceStudio.GraphicSupport
 imports ZallaLor.MathResourceStudio.Math
 
 ''' <summary>

@@ -4,7 +4,6 @@ Imports System.Math
 Imports System.Drawing.Drawing2D
 Imports System.ComponentModel
 Imports System.Drawing.Printing
-Imports ZallaLor.MathResourceStudio.Utilities
 
 #End Region    ' Imports directives
 

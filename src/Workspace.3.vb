@@ -2,11 +2,8 @@ Imports System.ComponentModel
 Imports System.Threading
 Imports System.Drawing.Printing
 Imports Crownwood.DotNetMagic.Controls
-Imports Crownwood.DotNetMagic.Docking
 Imports Crownwood.DotNetMagic.Common
-Imports Keyoti.RapidSpell
 Imports ZallaLor.MathResourceStudio.MyDocument
-Imports SmartPropertyGrid
 Imports System.Windows.Forms
 
 

@@ -1,11 +1,8 @@
 Imports System.Drawing.Printing
 Imports System.ComponentModel
 Imports System.Globalization
-Imports ZallaLor.MathResourceStudio.Styles
 Imports ZallaLor.MathResourceStudio.Enums
 Imports ZallaLor.MathResourceStudio.Items
-Imports ZallaLor.MathResourceStudio.Data
-Imports ZallaLor.MathResourceStudio.Codes
 Imports ZallaLor.MathResourceStudio.EventArgs
 
 Partial Friend Class Workspace

@@ -1,6 +1,5 @@
 Imports System.ComponentModel
 Imports Timer = System.Windows.Forms.Timer
-Imports NumberingStyle = ZallaLor.MathResourceStudio.DocData.Section.NumberingStyle
 Imports System.Runtime.InteropServices
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _

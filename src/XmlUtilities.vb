@@ -4,8 +4,6 @@ Option Strict On
 Imports System.IO
 Imports System.Xml
 Imports System.Xml.XPath
-Imports ZallaLor.MathResourceStudio.UI.Dialogs
-Imports ZallaLor.MathResourceStudio.UI.Logging
 
 ' Part of Properties.XmlUtilities: as a root module of the same name it hid that one from every caller.
 Namespace Properties

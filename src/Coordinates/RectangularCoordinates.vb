@@ -1,7 +1,6 @@
 Imports ZallaLor.MathResourceStudio.Enums
 Imports ZallaLor.MathResourceStudio.Items
 Imports ZallaLor.MathResourceStudio.Components
-Imports Keyoti.RapidSpell
 Imports VisualHint.SmartPropertyGrid
 Imports System.Xml
 Imports System.Xml.XPath

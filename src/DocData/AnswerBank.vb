@@ -1,6 +1,5 @@
 Imports System.Drawing.Design
 Imports ZallaLor.MathResourceStudio.DocData
-Imports ZallaLor.MathResourceStudio.DocData.DisplayFormatting.Diagnostics
 
 Namespace DocData
 #Region "AnswerBank Class"

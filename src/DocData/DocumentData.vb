@@ -1,4 +1,3 @@
-Imports ZallaLor.MathResourceStudio.Utilities
 Imports System.ComponentModel
 
 Namespace DocData

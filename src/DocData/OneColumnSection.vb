@@ -7,7 +7,6 @@ Imports ZallaLor.MathResourceStudio.Properties
 Imports VisualHint.SmartPropertyGrid
 Imports System.Xml
 Imports System.Xml.XPath
-Imports VisualHint.SmartPropertyGrid.MultiSelectedObject
 
 Namespace DocData
 ''' <summary>

@@ -1,7 +1,6 @@
 Imports System.Xml.XPath
 
 Imports ZallaLor.MathResourceStudio.Enums
-Imports ZallaLor.MathResourceStudio.DocData.DisplayFormatting.Diagnostics
 Imports VisualHint.SmartPropertyGrid
 Imports ZallaLor.MathResourceStudio.Items
 

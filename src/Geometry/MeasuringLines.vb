@@ -3,7 +3,6 @@ Imports VisualHint.SmartPropertyGrid
 Imports System.Xml
 Imports System.Xml.XPath
 Imports System.ComponentModel
-Imports ZallaLor.MathResourceStudio.Utilities
 Imports ZallaLor.MathResourceStudio.DocData
 Imports ZallaLor.MathResourceStudio.Items
 Imports ZallaLor.MathResourceStudio.Enums
@@ -11,7 +10,6 @@ Imports ZallaLor.MathResourceStudio.MyCollections
 Imports ZallaLor.MathResourceStudio.Properties
 Imports ZallaLor.MathResourceStudio.Math
 Imports ZallaLor.MathResourceStudio.Components
-Imports ZallaLor.MathResourceStudio.Graphic
 Imports ZallaLor
 
 

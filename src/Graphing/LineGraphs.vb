@@ -11,7 +11,6 @@ Imports ZallaLor.MathResourceStudio.Enums
 Imports ZallaLor.MathResourceStudio.Components
 Imports ZallaLor.MathResourceStudio.Graphing
 Imports ZallaLor.MathResourceStudio.Items
-Imports ZallaLor.MathResourceStudio.Controls
 Imports ZallaLor.MathResourceStudio.DocData
 Imports VisualHint.SmartPropertyGrid
 

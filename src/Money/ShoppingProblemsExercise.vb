@@ -5,7 +5,6 @@ Imports System.Drawing.Drawing2D
 Imports System.Drawing.Font
 Imports System.Drawing
 Imports System.Drawing.Printing
-Imports BugzScoutDotNet
 
 
 Namespace Money

@@ -6,19 +6,9 @@ Imports System.Globalization
 Imports System.Windows.Forms
 
 Imports ZallaLor.MathResourceStudio.Enums
-Imports ZallaLor.MathResourceStudio.Utilities
-Imports ZallaLor.MathResourceStudio.BarCodes
 Imports ZallaLor.MathResourceStudio.GlobalSettings
 Imports ZallaLor.MathResourceStudio.DocData
-Imports ZallaLor.MathResourceStudio.MyDocument.Elements
-Imports ZallaLor.MathResourceStudio.MyDocument.Elements.Base
-Imports ZallaLor.MathResourceStudio.MyDocument.Pages
-Imports ZallaLor.MathResourceStudio.BuildWorksheet
-Imports ZallaLor.MathResourceStudio.AnswerKey
 Imports ZallaLor.MathResourceStudio.EventArgs
-Imports ZallaLor.MathResourceStudio.Clipboard
-Imports ZallaLor.MathResourceStudio.MyDocument.Elements.Base.Generic
-Imports ZallaLor.MathResourceStudio.BugTracker
 Imports System.Diagnostics
 
 Namespace MyDocument

@@ -6,12 +6,9 @@ Imports System.IO
 Imports System.Runtime.InteropServices
 Imports System.Text
 Imports System.Xml
-Imports Keyoti.RapidSpell
 Imports ZallaLor.MathResourceStudio.DocData
-Imports ZallaLor.MathResourceStudio.DataItems
 Imports ZallaLor.MathResourceStudio.My.Resources
 Imports ZallaLor.MathResourceStudio.EventArgs
-Imports ZallaLor.MathResourceStudio.Utilities
 Imports ZallaLor.MathResourceStudio.Properties
 
 Namespace MyDocument

@@ -3,9 +3,7 @@ Option Explicit On
 Imports System.IO
 Imports System.Xml
 Imports System.Xml.XPath
-Imports bcParser.NET
 Imports ZallaLor.MathResourceStudio.DocData
-Imports ZallaLor.MathResourceStudio.Clipboard
 Imports System.Drawing.Printing
 Namespace MyDocument
 Partial Public Class Document

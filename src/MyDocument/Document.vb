@@ -5,7 +5,6 @@ Imports System.Drawing.Printing
 Imports System.Xml
 Imports System.Xml.XPath
 Imports ZallaLor.MathResourceStudio.DocData
-Imports ZallaLor.MathResourceStudio.DocPages
 Imports ZallaLor.MathResourceStudio.Properties.XmlUtilities
 
 Namespace MyDocument

@@ -5,7 +5,6 @@ Imports System.ComponentModel
 Imports System.Xml
 Imports System.Xml.XPath
 Imports ZallaLor.MathResourceStudio.Math
-Imports ZallaLor.MathResourceStudio.Printing
 Imports VisualHint.SmartPropertyGrid
 Imports ZallaLor.MathResourceStudio.Properties
 

@@ -3,11 +3,8 @@ Imports System.Text
 Imports System.Globalization
 Imports System.Windows.Forms
 Imports ZallaLor.MathResourceStudio.Math
-Imports ZallaLor.MathResourceStudio.Common
 Imports ZallaLor.MathResourceStudio.Items
 Imports ZallaLor.MathResourceStudio.Components
-Imports ZallaLor.MathResourceStudio.Localization.Translator
-Imports bcLanguage.Parsing
 Imports System.Xml
 Imports System.Xml.XPath
 
