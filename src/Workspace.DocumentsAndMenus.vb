@@ -5,7 +5,7 @@ Imports ZallaLor.MathResourceStudio.Enums
 ''' <summary>
 ''' The main window's start and close, the exercise-sets tree, the document tabs with the start
 ''' page, and the File, Edit, View, Tools and Help commands. The handlers here only reach the
-''' Document methods and the button routines of Workspace.4.vb.
+''' Document methods and the button routines of Workspace.ButtonStatesZoomAndNavigation.vb.
 ''' </summary>
 Partial Friend Class Workspace
     Inherits Form

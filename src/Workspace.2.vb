@@ -1,6 +1,0 @@
-Imports System.Drawing.Printing
-
-Partial Class Workspace
-    Inherits System.Windows.Forms.Form
-
-End Class
