@@ -1,5 +1,5 @@
 ' Replacement for the Crownwood.DotNetMagic library, written for this program from its callers
-' (Workspace.vb, Workspace.Designer.vb, Workspace.4.vb): the document tab control TabDocuments,
+' (Workspace.vb, Workspace.Designer.vb, Workspace.ButtonStatesZoomAndNavigation.vb): the document tab control TabDocuments,
 ' its pages and their collection.
 Imports System.Collections.ObjectModel
 Imports Crownwood.DotNetMagic.Common
