@@ -97,7 +97,7 @@ Partial Friend Class Workspace
         End If
         ' The start page is recognised only by its title text. Renaming it changes this test and
         ' the matching tests in SetZoom and SetDocumentNumbering.
-        If TabDocuments.SelectedTab.Title = "Start Page" Then
+        If TabDocuments.SelectedTab.Title = StartPageTitle Then
             DisableAllButtons()
             Exit Sub
         End If
@@ -655,7 +655,7 @@ Partial Friend Class Workspace
         ' The tab count is checked before SelectedTab is read, and the start page has nothing to
         ' zoom.
         If TabDocuments.TabPages.Count = 0 Then Exit Sub
-        If TabDocuments.SelectedTab.Title = "Start Page" Then Exit Sub
+        If TabDocuments.SelectedTab.Title = StartPageTitle Then Exit Sub
         If ActiveDocument.DocumentPages Is Nothing Then Exit Sub
 
         Dim currentZoom As Decimal = ApplicationSettings.Zoom
@@ -675,7 +675,7 @@ Partial Friend Class Workspace
     Private Sub SetDocumentNumbering()
         If ActiveDocument Is Nothing Then Return
         'Toggles the radio button for the numbering type (None, Exercise Set, Exercise Set Letter, Document)
-        If TabDocuments.TabPages.Count <= 0 OrElse TabDocuments.SelectedTab.Title = "Start Page" Then Exit Sub
+        If TabDocuments.TabPages.Count <= 0 OrElse TabDocuments.SelectedTab.Title = StartPageTitle Then Exit Sub
         ' The four items act as a radio group, so exactly one is checked.
         MenuFormatNumSysExerciseSetLetter.Checked = False
         Select Case ActiveDocument.DocumentData.Properties.Numbering
