@@ -1,5 +1,5 @@
 Public Partial Class FormAbout
-    Private Sub SplashAbout_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FormAbout_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         LabelApplicationName.Font = Utilities.GetSafeInterfaceFont("Georgia", 18.0!, FontStyle.Regular)
         LabelVersion.Font = Utilities.GetSafeInterfaceFont("Georgia", 9.0!, FontStyle.Regular)

@@ -273,7 +273,7 @@ Partial Friend Class Workspace
             Case "cntxtGenerateAll"
                 MenuToolsGenerateAll_Click(sender, e)
             Case "cntxtAnswerKey"
-                MenuViewKey_Click(sender, e)
+                MenuViewAnswerKey_Click(sender, e)
             Case "cntxtCutObject"
                 MenuEditCut_Click(sender, e)
             Case "cntxtCopyObject"
@@ -289,7 +289,7 @@ Partial Friend Class Workspace
             Case "cntxtSaveAs"
                 MenuFileSaveAs_Click(sender, e)
             Case "cntxtSaveAsQuickDoc"
-                tsmenuSaveAsQuickDoc_Click(sender, e)
+                MenuFileSaveAsQuickDoc_Click(sender, e)
             Case "cntxtPrint"
                 MenuFilePrint_Click(sender, e)
             Case "cntxtClose"
@@ -794,7 +794,7 @@ Partial Friend Class Workspace
         Me.ResumeLayout()
     End Sub
 
-    Private Sub PanelExerciseSetsHidden_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) _
+    Private Sub PanelDocumentItemsHidden_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) _
     Handles PanelDocumentItemsHidden.Paint
         ' The 90 degree rotation makes the label run down the narrow strip. A point (x, y) is
         ' drawn at (-y, x), so (18, -17) lands 17 pixels from the left and 18 from the top.

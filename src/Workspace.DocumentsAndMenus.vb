@@ -671,7 +671,7 @@ Partial Friend Class Workspace
         UpdateDocumentTab(ActiveDocument)
     End Sub
 
-    Private Sub tsmenuSaveAsQuickDoc_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuFileSaveAsQuickDoc.Click
+    Private Sub MenuFileSaveAsQuickDoc_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuFileSaveAsQuickDoc.Click
         If ActiveDocument Is Nothing Then Return
         ActiveDocument.SaveAsQuickDocument()
     End Sub
@@ -747,7 +747,7 @@ Partial Friend Class Workspace
 
 #Region "View Menu"
 
-    Private Sub MenuViewKey_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuViewAnswerKey.Click, ButtonAnswerKey.Click
+    Private Sub MenuViewAnswerKey_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuViewAnswerKey.Click, ButtonAnswerKey.Click
         If ActiveDocument Is Nothing Then Return
         ActiveDocument.ShowKey()
     End Sub

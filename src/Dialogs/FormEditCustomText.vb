@@ -114,7 +114,7 @@ Public Class FormEditCustomText
         Next
     End Sub
 
-    Private Sub CustomTextEditor_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub FormEditCustomText_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Any close, including the OK button and File Close, goes through the save prompt here.
         If OkToClose() Then
             e.Cancel = False
