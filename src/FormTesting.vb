@@ -10,8 +10,7 @@ Public Class FormTesting
     End Sub
 
     Private Sub TextBoxDesignElements_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBoxGenerateAll.KeyPress, TextBoxDocuments.KeyPress, TextBoxSections.KeyPress, TextBoxDesignElements.KeyPress, TextBoxExerciseSets.KeyPress
-        Dim boolPass As Boolean = True
-        Select Case boolPass
+        Select Case True
             ' Select Case True takes the first case that is True, so digits and control keys such
             ' as backspace go through and every other key is swallowed.
             Case Char.IsNumber(e.KeyChar) 'is numberic key

@@ -350,8 +350,7 @@ Public Class FormEditCustomText
         'add items to the datagrid
         Do While iterator2.MoveNext
             listCount = listCount + 1
-            Dim word As String = iterator2.Current.Value.ToString()
-            DataGridView.Rows.Add(word)
+            DataGridView.Rows.Add(iterator2.Current.Value.ToString())
         Loop
 
 
@@ -487,8 +486,7 @@ Public Class FormEditCustomText
                 For counter As Integer = 0 To (listCount - 1)
                     'don't import empties
                     If getItems(counter) = String.Empty Then Continue For
-                    Dim word As String = getItems(counter)
-                    DataGridView.Rows.Add(word)
+                    DataGridView.Rows.Add(getItems(counter))
                 Next
 
                 'reset the controls

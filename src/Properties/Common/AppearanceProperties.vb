@@ -24,8 +24,7 @@ Public Class AppearanceProperties
     ''' original. Changing clone.Padding.Left also changes the original.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim clonedProperties As AppearanceProperties = DirectCast(Me.MemberwiseClone(), AppearanceProperties)
-        Return clonedProperties
+        Return DirectCast(Me.MemberwiseClone(), AppearanceProperties)
     End Function
 
     ''' <summary>

@@ -23,8 +23,7 @@ Public Class BorderProperties
     ''' Every field is a value type, so the memberwise copy is fully independent of the original.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim clonedProperties As BorderProperties = DirectCast(Me.MemberwiseClone(), BorderProperties)
-        Return clonedProperties
+        Return DirectCast(Me.MemberwiseClone(), BorderProperties)
     End Function
 
     <Browsable(True), PropertyValueDisplayedAs("", "")> _

@@ -20,8 +20,7 @@ Public Class NumberingProperties
     ''' reference.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim clonedProperties As NumberingProperties = DirectCast(Me.MemberwiseClone(), NumberingProperties)
-        Return clonedProperties
+        Return DirectCast(Me.MemberwiseClone(), NumberingProperties)
     End Function
 
     <Browsable(True)> _

@@ -21,8 +21,7 @@ Public Class PaddingProperties
     ''' All four fields are Integers, so the clone shares nothing with the original.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim clonedProperties As PaddingProperties = DirectCast(Me.MemberwiseClone(), PaddingProperties)
-        Return clonedProperties
+        Return DirectCast(Me.MemberwiseClone(), PaddingProperties)
     End Function
 
     ''' <summary>

@@ -51,8 +51,7 @@ Public Class PropertyExpansionInfoItem
     ''' A shallow copy is enough here: every field is a value type or an immutable String.
     ''' </summary>
     Public Function Clone() As Object
-        Dim p As PropertyExpansionInfoItem = CType(Me.MemberwiseClone(), PropertyExpansionInfoItem)
-        Return p
+        Return CType(Me.MemberwiseClone(), PropertyExpansionInfoItem)
     End Function
 End Class
 End Namespace
