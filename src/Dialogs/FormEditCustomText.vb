@@ -560,10 +560,10 @@ Public Class FormEditCustomText
         End If
         'Check that there are items
         Dim good As Boolean
-        For Each senseRow As DataGridViewRow In DataGridView.Rows
+        For Each dataGridRow As DataGridViewRow In DataGridView.Rows
             ' CStr turns a Nothing value into String.Empty, so the placeholder row and blank cells
             ' never count as data.
-            If CStr(senseRow.Cells(0).Value) <> String.Empty Then
+            If CStr(dataGridRow.Cells(0).Value) <> String.Empty Then
                 good = True
                 Exit For
             End If
