@@ -173,7 +173,7 @@ Partial Friend Class Workspace
         If dimensions.Width <= 0 OrElse dimensions.Height <= 0 Then Return
         Me.StartPosition = FormStartPosition.Manual
         Me.Bounds = New Rectangle(dimensions.Left, dimensions.Top, dimensions.Width, dimensions.Height)
-        If CType(dimensions.WindowState, FormWindowState) = FormWindowState.Maximized Then
+        If dimensions.WindowState = FormWindowState.Maximized Then
             Me.WindowState = FormWindowState.Maximized
         Else
             Me.WindowState = FormWindowState.Normal
