@@ -183,10 +183,8 @@ Namespace Components
 	''' </summary>
 	Public Sub Refresh(ByVal font As Drawing.Font, ByVal color As Drawing.Color, ByVal keyColor As Drawing.Color, ByVal cellSize As Integer, ByVal instructions As String)
 		Dim cellWidth As Integer
-		Dim columnWidth As Integer
 
 		Dim cellHeight As Integer
-		Dim rowHeight As Integer
 
 		MyColor = color
 		Me.TableHeight = Rows.Count * cellSize

@@ -122,8 +122,6 @@ Public Class NumberLineItem
         Dim nextPosition As Single
         Dim unitLine As Components.XLine
         Dim unitLabel As Components.XLabel
-        Dim textWidth As Integer
-        Dim textHeight As Integer
         Dim unitLineHeight As Integer = 6
         Dim maxValueText As String
         Dim maxValueTextWidth As Integer
