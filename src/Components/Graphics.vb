@@ -107,10 +107,10 @@ Namespace Components
 
             ' The offset is subtracted after scaling. For example, Left 100, zoom 1.5 and
             ' offsetLeft 20 give 100 * 1.5 - 20 = 130.
-            Dim rectZoomedLeft As Single = CSng(Left * zoom - offsetLeft)
-            Dim rectZoomedTop As Single = CSng(Top * zoom - offsetTop)
-            Dim rectZoomedWidth As Single = CSng(Width * zoom)
-            Dim rectZoomedHeight As Single = CSng(Height * zoom)
+            Dim rectZoomedLeft As Single = Left * zoom - offsetLeft
+            Dim rectZoomedTop As Single = Top * zoom - offsetTop
+            Dim rectZoomedWidth As Single = Width * zoom
+            Dim rectZoomedHeight As Single = Height * zoom
 
             target = New System.Drawing.RectangleF(rectZoomedLeft, rectZoomedTop, rectZoomedWidth, rectZoomedHeight)
 

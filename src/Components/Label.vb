@@ -289,7 +289,7 @@ Public Class XLabel
     Public Sub ChangeFontToUnderlineStyle()
         Dim underlineStyle As FontStyle
         ' A new Font is created because Font.Style cannot be changed on an existing font.
-        underlineStyle = CType(Font.Style Or FontStyle.Underline, FontStyle)
+        underlineStyle = Font.Style Or FontStyle.Underline
 
         Dim newFont As Font = New Font(Font.Name, Font.Size, underlineStyle)
         Me.Font = newFont
@@ -587,7 +587,7 @@ Public Class XLabelCollection
         Dim newObject As XLabelCollection = New XLabelCollection
 
         For i = 0 To Count - 1
-            Dim item As XLabel = DirectCast(Items(i), XLabel)
+            Dim item As XLabel = Items(i)
             newObject.Add(DirectCast(item.Clone, XLabel))
         Next
 

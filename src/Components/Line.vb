@@ -284,7 +284,7 @@ Public Class XLineCollection
         Dim newObject As XLineCollection = New XLineCollection
 
         For i = 0 To Count - 1
-            Dim item As XLine = DirectCast(Items(i), XLine)
+            Dim item As XLine = Items(i)
             newObject.Add(DirectCast(item.Clone, XLine))
         Next
 

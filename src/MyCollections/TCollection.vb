@@ -41,7 +41,7 @@ Public Class TCollection(Of TGenericType)
         Dim iClone As ICloneable
         Dim iFace As System.Type
         For Each coll In Me
-            iFace = CType(coll.GetType.GetInterface("ICloneable", True), System.Type)
+            iFace = coll.GetType.GetInterface("ICloneable", True)
             'clone only if object has implemented this interface
             If Not iFace Is Nothing Then
                 iClone = CType(coll, ICloneable)

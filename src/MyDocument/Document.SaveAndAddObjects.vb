@@ -292,7 +292,7 @@ Namespace MyDocument
             ' Returns Nothing when the document has no sections. Callers that dereference the
             ' result must ensure that at least one section exists.
             If DocumentData.Sections.Count < 1 Then Return Nothing
-            Return DocumentData.Sections.Item(CType(DocumentData.ActiveDataSectionIndex, Integer))
+            Return DocumentData.Sections.Item(DocumentData.ActiveDataSectionIndex)
         End Function
 
         Public Sub AddSetElement(ByVal listName As String, ByVal blockMessages As Boolean)
