@@ -130,8 +130,7 @@ Namespace Components
         Public Overridable Function Clone() As Object Implements System.ICloneable.Clone
             ' The shallow copy shares the same Image object with the original, so disposing the
             ' image through either one affects both.
-            Dim cloned As XPicture = DirectCast(Me.MemberwiseClone(), Components.XPicture)
-            Return cloned
+            Return DirectCast(Me.MemberwiseClone(), Components.XPicture)
         End Function
     End Class
 
@@ -232,8 +231,7 @@ Namespace Components
         '----------------------------------------------------------------------------------------
 
         Public Overridable Function Clone() As Object Implements System.ICloneable.Clone
-            Dim cloned As XRectangle = DirectCast(Me.MemberwiseClone(), Components.XRectangle)
-            Return cloned
+            Return DirectCast(Me.MemberwiseClone(), Components.XRectangle)
         End Function
     End Class
 
@@ -452,8 +450,7 @@ Namespace Components
         Public Overridable Function Clone() As Object Implements System.ICloneable.Clone
             ' Every field is a value type, an enumeration or an immutable string, so the copy does
             ' not share any mutable state with the original.
-            Dim cloned As XSymbol = DirectCast(Me.MemberwiseClone(), Components.XSymbol)
-            Return cloned
+            Return DirectCast(Me.MemberwiseClone(), Components.XSymbol)
         End Function
     End Class
 End Namespace

@@ -556,9 +556,7 @@ Public Class XLabel
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
 
-        Dim newObject As XLabel = DirectCast(Me.MemberwiseClone, XLabel)
-
-        Return newObject
+        Return DirectCast(Me.MemberwiseClone, XLabel)
 
     End Function
 

@@ -256,9 +256,7 @@ Public Class XLine
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
 
-        Dim newObject As XLine = DirectCast(Me.MemberwiseClone, XLine)
-
-        Return newObject
+        Return DirectCast(Me.MemberwiseClone, XLine)
 
     End Function
 

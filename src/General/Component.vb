@@ -173,8 +173,7 @@ Public Class Component
     ''' The copy is shallow: both copies share the same Font object, so disposing it affects both.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim component As Component = CType(MemberwiseClone(), Component)
-        Return component
+        Return CType(MemberwiseClone(), Component)
     End Function
 #End Region
 

@@ -140,9 +140,7 @@ Public Class LineItem
     ''' source.
     ''' </summary>
     Public Overrides Function Clone() As Object
-        Dim clonedObject As LineItem
-        clonedObject = Me.MemberwiseClone()
-        Return clonedObject
+        Return Me.MemberwiseClone()
     End Function
 
     Public Overrides Sub Draw(ByVal graphics As drawing.Graphics,

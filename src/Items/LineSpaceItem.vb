@@ -56,9 +56,7 @@ Public Class LineSpaceItem
 
 #Region "Public Methods"
     Public Overrides Function Clone() As Object
-        Dim clonedObject As LineSpaceItem
-        clonedObject = Me.MemberwiseClone()
-        Return clonedObject
+        Return Me.MemberwiseClone()
     End Function
 
     Public Overrides Sub Draw(ByVal graphics As drawing.Graphics,

@@ -225,9 +225,7 @@ Public Class NumberLineItem
     End Sub
 
     Public Overrides Function Clone() As Object
-        Dim clonedObject As NumberLineItem
-        clonedObject = Me.MemberwiseClone()
-        Return clonedObject
+        Return Me.MemberwiseClone()
     End Function
 
     Public Overrides Sub Draw(ByVal graphics As drawing.Graphics, ByVal offsetLeft As Integer, ByVal offsetTop As Integer, ByVal zoom As Single, ByVal stringFormat As Drawing.StringFormat, ByVal drawKey As Boolean)

@@ -110,9 +110,7 @@ Public Class TextLineItem
     ''' The Font is a reference type, so the copy uses the same Font object as the source.
     ''' </summary>
     Public Overrides Function Clone() As Object
-        Dim clonedObject As TextLineItem
-        clonedObject = Me.MemberwiseClone()
-        Return clonedObject
+        Return Me.MemberwiseClone()
     End Function
 
     Public Overrides Sub Draw(ByVal graphics As drawing.Graphics,

@@ -393,12 +393,9 @@ Namespace MyDocument
 
         Public Function Clone() As Object Implements System.ICloneable.Clone
 
-            Dim source As FooterFieldProperties = Me
             ' MemberwiseClone shares the Font object with the source. Strings are immutable, so
             ' sharing them is harmless.
-            Dim result As FooterFieldProperties = DirectCast(source.MemberwiseClone(), FooterFieldProperties)
-
-            Return result
+            Return DirectCast(Me.MemberwiseClone(), FooterFieldProperties)
 
         End Function
 
@@ -448,10 +445,7 @@ Namespace MyDocument
         ''' </summary>
         Public Function Clone() As Object Implements System.ICloneable.Clone
 
-            Dim source As FooterLineProperties = Me
-            Dim result As FooterLineProperties = DirectCast(source.MemberwiseClone(), FooterLineProperties)
-
-            Return result
+            Return DirectCast(Me.MemberwiseClone(), FooterLineProperties)
 
         End Function
 
@@ -620,10 +614,7 @@ Namespace MyDocument
 
         Public Function Clone() As Object Implements System.ICloneable.Clone
 
-            Dim source As HeaderFieldProperties = Me
-            Dim result As HeaderFieldProperties = DirectCast(source.MemberwiseClone(), HeaderFieldProperties)
-
-            Return result
+            Return DirectCast(Me.MemberwiseClone(), HeaderFieldProperties)
 
         End Function
 
@@ -670,10 +661,7 @@ Namespace MyDocument
 
         Public Function Clone() As Object Implements System.ICloneable.Clone
 
-            Dim source As HeaderLineProperties = Me
-            Dim result As HeaderLineProperties = DirectCast(source.MemberwiseClone(), HeaderLineProperties)
-
-            Return result
+            Return DirectCast(Me.MemberwiseClone(), HeaderLineProperties)
 
         End Function
 

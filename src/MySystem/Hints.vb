@@ -155,8 +155,7 @@ Public Class Hint
     ''' A shallow copy is complete because the only field is a Boolean.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim new_ As Hint = CType(Me.MemberwiseClone, Hint)
-        Return new_
+        Return CType(Me.MemberwiseClone, Hint)
     End Function
 
 End Class
