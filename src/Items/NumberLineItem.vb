@@ -118,7 +118,7 @@ Public Class NumberLineItem
         Dim topMargin As Integer = 12
         Dim unitWidth As Single
         Dim currentNumber As Integer
-        Dim nubmerText As String
+        Dim numberText As String
         Dim nextPosition As Single
         Dim unitLine As Components.XLine
         Dim unitLabel As Components.XLabel
@@ -170,7 +170,7 @@ Public Class NumberLineItem
         Next
 
         currentNumber = startPoint
-        nubmerText = String.Empty
+        numberText = String.Empty
         ' Reset to the first tick so each label lines up with its tick.
         nextPosition = left + maxValueTextWidth / 2
 
@@ -179,8 +179,8 @@ Public Class NumberLineItem
         ' only.
         If Not showUnitNumbers = False Then
             For index As Integer = 0 To units
-                nubmerText = currentNumber.ToString("n0", System.Globalization.CultureInfo.CurrentCulture)
-                unitLabel = New Components.XLabel(nubmerText, font, Me.NumberColor)
+                numberText = currentNumber.ToString("n0", System.Globalization.CultureInfo.CurrentCulture)
+                unitLabel = New Components.XLabel(numberText, font, Me.NumberColor)
                 unitLabel.Alignment = Drawing.StringAlignment.Center
                 currentNumber += increment
                 ' Centres the label on its tick; CInt rounds to the nearest whole unit.

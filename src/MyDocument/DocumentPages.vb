@@ -357,7 +357,7 @@ Public Class DocumentPages
 
         'Flags that assist in getting to the correct column to add the new element
         Dim elementSegment As PageElementSegment
-        Dim addedElementHieght As Int32
+        Dim addedElementHeight As Int32
         Dim columnShortFlag As Int32
         Dim columnLongFlag As Int32
         If firstColumn.Height >= secondColumn.Height Then
@@ -386,10 +386,10 @@ Public Class DocumentPages
 
             'Go through the rows of each element adding each
             For Each displayRow In displayElement.Rows
-                addedElementHieght = displayRow.Height + _
+                addedElementHeight = displayRow.Height + _
                     displayElement.Padding.Bottom + displayElement.Border.LineWidth
 
-                If elementSegment.SpaceRemaining < addedElementHieght Then
+                If elementSegment.SpaceRemaining < addedElementHeight Then
                     Me.FinishTwoColumnElementSegment(elementSegment)
                     elementSegment = Me.GetNewTwoColumnElementSegment(displayElement, displaySection, columnShortFlag)
                 End If
@@ -447,10 +447,10 @@ Public Class DocumentPages
         For Each displayElement2 In displaySection.Columns(columnLongFlag).Elements
             elementSegment2 = Me.GetNewTwoColumnRollBackElementSegment(displayElement2, columnLongFlag)
             For Each displayRow2 In displayElement2.Rows
-                addedElementHieght = displayRow2.Height + _
+                addedElementHeight = displayRow2.Height + _
                 displayElement2.Padding.Bottom + displayElement2.Border.LineWidth
 
-                If elementSegment2.SpaceRemaining < addedElementHieght Then
+                If elementSegment2.SpaceRemaining < addedElementHeight Then
                     Me.FinishRollbackElementSegment(elementSegment2)
                     ' The rollback segment is finished after each split, so its height includes
                     ' the rolled-back content before the pass moves to the next page.
@@ -668,7 +668,7 @@ Public Class DocumentPages
             Me.SetColumnSoftSpaceRemaining(remainingContentHeight)
 
         Dim elementSegment As PageElementSegment
-        Dim addedElementHieght As Int32
+        Dim addedElementHeight As Int32
         Dim displayElement As DisplayElement
         Dim displayRow As DisplayRow
         For Each displayElement In myColumn.Elements
@@ -681,12 +681,12 @@ Public Class DocumentPages
                 'Remark: The index of the complete display row is only registred ones (1 or 2 earlier).
                 'The code below inspects the current row height to see if inserting it will be too much.
                 'And if so, the complete element is to go into the next column.
-                addedElementHieght = displayRow.Height + _
+                addedElementHeight = displayRow.Height + _
                 displayElement.Padding.Bottom + displayElement.Border.LineWidth
 
                 ' The test uses SoftSpaceRemaining rather than SpaceRemaining, so the split
                 ' happens at the balance point instead of the column bottom.
-                If elementSegment.SoftSpaceRemaining < addedElementHieght Then
+                If elementSegment.SoftSpaceRemaining < addedElementHeight Then
                     Me.FinishElementSegment(elementSegment)
                     ' Each finished segment is subtracted from the remaining content, so any later
                     ' soft limit balances only the content still to be placed.
