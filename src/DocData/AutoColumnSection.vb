@@ -34,7 +34,7 @@ Public Class AutoColumnSection
 
         ' The up-down step in MyElementPropertyGrid is chosen by property Id. This Id must equal
         ' PropertyIdEnumeration.ColumnSpacing to get the 1-unit step.
-        p = propGrid.AppendProperty(root, 5, "Column Spacing", Me, "ColumnSpacing", "")
+        p = propGrid.AppendProperty(root, PropertyIdEnumeration.ColumnSpacing, "Column Spacing", Me, "ColumnSpacing", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         ' The DocumentRefresh tag makes the grid raise OnDocumentRefresh whenever this value
         ' changes.
@@ -42,7 +42,7 @@ Public Class AutoColumnSection
         ' Units are hundredths of an inch, so 100 = 1 inch and 40 = 0.4 inch, about 1 cm.
         p.Property.Comment = "Sets the spacing between columns in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid range is 0 to 100."
 
-        p = propGrid.AppendProperty(root, 1, "Background Color", Me, "BackgroundColor", "")
+        p = propGrid.AppendProperty(root, PropertyIdEnumeration.General, "Background Color", Me, "BackgroundColor", "")
         p.Property.Tag = PropertyTagEnumeration.DocumentRefresh
         p.Property.Comment = "The color used to display the section background. Press the ellipsis button to display the color selection dialog."
 

@@ -130,7 +130,7 @@ Namespace DocData
 
             Dim property1 As VisualHint.SmartPropertyGrid.PropertyEnumerator = Nothing
 
-            property1 = propGrid.AppendProperty(child, 12, "Text", Me, "Text", "")
+            property1 = propGrid.AppendProperty(child, Enums.PropertyIdEnumeration.ButtonEditElement, "Text", Me, "Text", "")
             property1.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
             property1.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
             property1.Property.Comment = "Sets the custom text. Maximum length is 1000 characters. Press the ellipsis button to display" _
@@ -138,7 +138,7 @@ Namespace DocData
 
             ' Only Name, Size, Bold, Italic and Underline stay visible for the font. The hidden
             ' sub-properties keep whatever the font already has.
-            property1 = propGrid.AppendProperty(child, 1, "Font", Me, "MyFont", "", New System.Attribute() _
+            property1 = propGrid.AppendProperty(child, Enums.PropertyIdEnumeration.General, "Font", Me, "MyFont", "", New System.Attribute() _
             {
                 New VisualHint.SmartPropertyGrid.PropertyHideAttribute("GdiCharSet"),
                 New VisualHint.SmartPropertyGrid.PropertyHideAttribute("Unit"),
@@ -147,19 +147,19 @@ Namespace DocData
             property1.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
             property1.Property.Comment = "The font used to display the quote. Press the ellipsis button to display the font selection dialog. Maximum font size is 144 points."
 
-            property1 = propGrid.AppendProperty(child, 1, "Color", Me, "MyColor", "")
+            property1 = propGrid.AppendProperty(child, Enums.PropertyIdEnumeration.General, "Color", Me, "MyColor", "")
             property1.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
             property1.Property.Comment = "The color used to display the quote text. Press the ellipsis button to display the color selection dialog."
 
-            property1 = propGrid.AppendProperty(child, 1, "Background Color", Me, "MyBackgroundColor", "")
+            property1 = propGrid.AppendProperty(child, Enums.PropertyIdEnumeration.General, "Background Color", Me, "MyBackgroundColor", "")
             property1.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
             property1.Property.Comment = "The color used to display the background. Press the ellipsis button to display the color selection dialog."
 
-            property1 = propGrid.AppendProperty(child, 1, "Text Alignment", Me, "TextAlignment", "")
+            property1 = propGrid.AppendProperty(child, Enums.PropertyIdEnumeration.General, "Text Alignment", Me, "TextAlignment", "")
             property1.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
             property1.Property.Comment = "Determines the alignment for the text."
 
-            property1 = propGrid.AppendProperty(child, 11, "Edit Border", Me, "EditBorder", "")
+            property1 = propGrid.AppendProperty(child, Enums.PropertyIdEnumeration.ButtonEditBorder, "Edit Border", Me, "EditBorder", "")
             property1.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
             property1.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
             property1.Property.Comment = "Sets the border visibility, color, style, and line width."

@@ -626,7 +626,7 @@ Namespace DocData
             category.Property.Tag = PropertyTagEnumeration.Category
 
             Dim propEnum As PropertyEnumerator
-            propEnum = propGrid.AppendProperty(category, 4, "Number of Exercises", Me, "NumberOfExercises", "")
+            propEnum = propGrid.AppendProperty(category, PropertyIdEnumeration.UpDownButton1, "Number of Exercises", Me, "NumberOfExercises", "")
             propEnum.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             propEnum.Property.Comment = "Sets the number of exercises in the set. Valid values: 1 to 100"

@@ -66,7 +66,7 @@ Namespace DocData
             Dim enumProperty As PropertyEnumerator = Nothing
 
             'picture
-            enumProperty = propGrid.AppendProperty(enumGeneral, 12, "Picture", _
+            enumProperty = propGrid.AppendProperty(enumGeneral, PropertyIdEnumeration.ButtonEditElement, "Picture", _
                                                    Me, "MyPicture", "")
             ' The edit button opens the picture editor through EditItem. The value shown is only
             ' the text of MyPicture, while the image itself is kept in CurrentImage.
@@ -78,7 +78,7 @@ Namespace DocData
                                             "click the ellipsis button to display the Picture Editor."
 
             'size mode
-            enumProperty = propGrid.AppendProperty(enumGeneral, 1, "Size Mode", _
+            enumProperty = propGrid.AppendProperty(enumGeneral, PropertyIdEnumeration.General, "Size Mode", _
                                                    Me, "SizeMode", "")
             enumProperty.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             enumProperty.Property.Comment = "Determines how the picture is sized. " + _
@@ -86,7 +86,7 @@ Namespace DocData
                                             "In Stretch Mode, the width of the picture is stretched to fill the picture frame."
 
             '100's of an inch
-            enumProperty = propGrid.AppendProperty(enumGeneral, 5, "Picture Size", _
+            enumProperty = propGrid.AppendProperty(enumGeneral, PropertyIdEnumeration.UpDownButton5, "Picture Size", _
                                                    Me, "FrameHeight", "")
             enumProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             enumProperty.Property.Tag = PropertyTagEnumeration.DocumentRefresh
@@ -96,14 +96,14 @@ Namespace DocData
                                              "aspect ratio. Valid range is 10 to 800."
 
             'alignment
-            enumProperty = propGrid.AppendProperty(enumGeneral, 1, "Alignment", _
+            enumProperty = propGrid.AppendProperty(enumGeneral, PropertyIdEnumeration.General, "Alignment", _
                                                    Me, "PictureAlign", "")
             enumProperty.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             enumProperty.Property.Comment = "Determines the alignment for " + _
                                             "the image within the picture frame."
 
             'border
-            enumProperty = propGrid.AppendProperty(enumGeneral, 11, "Edit Border", _
+            enumProperty = propGrid.AppendProperty(enumGeneral, PropertyIdEnumeration.ButtonEditBorder, "Edit Border", _
                                                    Me, "EditBorder", "")
             enumProperty.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
             enumProperty.Property.Tag = PropertyTagEnumeration.DocumentRefresh

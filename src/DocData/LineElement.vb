@@ -50,14 +50,14 @@ Namespace DocData
             Dim enumProperty As PropertyEnumerator = Nothing
 
             'color
-            enumProperty = propGrid.AppendProperty(enumGeneral, 1, "Color", _
+            enumProperty = propGrid.AppendProperty(enumGeneral, PropertyIdEnumeration.General, "Color", _
                                                    Me, "MyColor", "")
             enumProperty.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             enumProperty.Property.Comment = "The color used to display the line. " + _
                                              "Press the ellipsis button to display the color selection dialog."
 
             'line width
-            enumProperty = propGrid.AppendProperty(enumGeneral, 4, "Line Width", _
+            enumProperty = propGrid.AppendProperty(enumGeneral, PropertyIdEnumeration.UpDownButton1, "Line Width", _
                                                    Me, "LineWidth", "")
             enumProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             enumProperty.Property.Tag = PropertyTagEnumeration.DocumentRefresh

@@ -48,7 +48,7 @@ Namespace DocData
             Dim enumProperty As PropertyEnumerator = Nothing
 
             'height
-            enumProperty = propGrid.AppendProperty(enumGeneral, 5, "Height", _
+            enumProperty = propGrid.AppendProperty(enumGeneral, PropertyIdEnumeration.UpDownButton5, "Height", _
                                                    Me, "MyHeight", "")
             enumProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             enumProperty.Property.Tag = PropertyTagEnumeration.DocumentRefresh

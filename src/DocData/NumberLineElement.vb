@@ -156,24 +156,24 @@ Namespace DocData
             Dim propEnum As PropertyEnumerator = Nothing
 
             ' Units
-            propEnum = propGrid.AppendProperty(pane, 1, "Units", Me, "Units", "")
+            propEnum = propGrid.AppendProperty(pane, PropertyIdEnumeration.General, "Units", Me, "Units", "")
             ' These comment texts quote the validator ranges on the properties, so change both
             ' together.
             propEnum.Property.Comment = "Sets the number of units shown on the number line. Valid range: 1 to 20"
             propEnum.Property.Tag = PropertyTagEnumeration.DocumentRefresh
 
             ' StartPoint
-            propEnum = propGrid.AppendProperty(pane, 1, "Start Point", Me, "StartPoint", "")
+            propEnum = propGrid.AppendProperty(pane, PropertyIdEnumeration.General, "Start Point", Me, "StartPoint", "")
             propEnum.Property.Comment = "Sets the first point on the number line. Valid range: -10000 to 10000"
             propEnum.Property.Tag = PropertyTagEnumeration.DocumentRefresh
 
             ' Increment
-            propEnum = propGrid.AppendProperty(pane, 1, "Increment", Me, "Increment", "")
+            propEnum = propGrid.AppendProperty(pane, PropertyIdEnumeration.General, "Increment", Me, "Increment", "")
             propEnum.Property.Comment = "Sets the amount by which the number line is incremented. Valid range: 1 to 1000"
             propEnum.Property.Tag = PropertyTagEnumeration.DocumentRefresh
 
             ' Show Numbers
-            propEnum = propGrid.AppendProperty(pane, 2, "Show Unit Numbers", Me, "ShowUnitNumbers", "")
+            propEnum = propGrid.AppendProperty(pane, PropertyIdEnumeration.CheckBox, "Show Unit Numbers", Me, "ShowUnitNumbers", "")
             ' A Boolean row gets the checkbox feel and look instead of plain value editing.
             propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             propEnum.Property.Value.Look = New PropertyCheckboxLook()
@@ -181,24 +181,24 @@ Namespace DocData
             propEnum.Property.Comment = "Sets whether the unit numbers are shown on the number line."
 
             'Font
-            propEnum = propGrid.AppendProperty(pane, 1, "Font", Me, "MyFont", "", _
+            propEnum = propGrid.AppendProperty(pane, PropertyIdEnumeration.General, "Font", Me, "MyFont", "", _
                 New PropertyHideAttribute("GdiCharSet"), New PropertyHideAttribute("GdiVerticalFont"), _
                 New PropertyHideAttribute("Strikeout"), New PropertyHideAttribute("Unit"))
             propEnum.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             propEnum.Property.Comment = "The font used to display the number line units. Press the ellipsis button to display the font selection dialog."
 
             ' Number Color
-            propEnum = propGrid.AppendProperty(pane, 1, "Number Color", Me, "NumberColor", "")
+            propEnum = propGrid.AppendProperty(pane, PropertyIdEnumeration.General, "Number Color", Me, "NumberColor", "")
             propEnum.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             propEnum.Property.Comment = "The color used to display the numbers. Press the ellipsis button to display the color selection dialog."
 
             ' Line Color
-            propEnum = propGrid.AppendProperty(pane, 1, "Line Color", Me, "LineColor", "")
+            propEnum = propGrid.AppendProperty(pane, PropertyIdEnumeration.General, "Line Color", Me, "LineColor", "")
             propEnum.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             propEnum.Property.Comment = "The color used to display the line. Press the ellipsis button to display the color selection dialog."
 
             ' Line Width
-            propEnum = propGrid.AppendProperty(pane, 4, "Line Width", Me, "LineWidth", "")
+            propEnum = propGrid.AppendProperty(pane, PropertyIdEnumeration.UpDownButton1, "Line Width", Me, "LineWidth", "")
             ' The up/down feel only steps the value; the 1 to 4 limit still comes from the
             ' validator attribute on LineWidth.
             propEnum.Property.Feel = propGrid.GetRegisteredFeel("editupdown")

@@ -34,7 +34,7 @@ Public Class OneColumnSection
         Dim wPrp As PropertyEnumerator = Nothing
 
         '-------------- General
-        wPrp = propGrid.AppendProperty(prpEnum, 1, "Background Color", Me, "BackgroundColor", "")
+        wPrp = propGrid.AppendProperty(prpEnum, PropertyIdEnumeration.General, "Background Color", Me, "BackgroundColor", "")
         wPrp.Property.Tag = PropertyTagEnumeration.DocumentRefresh
         wPrp.Property.Comment = "The color used to display the section background. Press the ellipsis button to display the color selection dialog."
 

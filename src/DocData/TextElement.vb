@@ -135,36 +135,36 @@ Namespace DocData
             Dim propEnum As PropertyEnumerator = Nothing
 
             'Text
-            propEnum = propGrid.AppendProperty(pane, 1, "Text", Me, "Text", "")
+            propEnum = propGrid.AppendProperty(pane, PropertyIdEnumeration.General, "Text", Me, "Text", "")
             propEnum.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             ' The comment texts quote the limits enforced by the Text and MyFont setters, so
             ' change them together.
             propEnum.Property.Comment = "Sets the text for the title. Maximum length is 5000 characters."
 
             'Font
-            propEnum = propGrid.AppendProperty(pane, 1, "Font", Me, "MyFont", "", _
+            propEnum = propGrid.AppendProperty(pane, PropertyIdEnumeration.General, "Font", Me, "MyFont", "", _
                 New PropertyHideAttribute("GdiCharSet"), New PropertyHideAttribute("GdiVerticalFont"), _
                 New PropertyHideAttribute("Strikeout"), New PropertyHideAttribute("Unit"))
             propEnum.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             propEnum.Property.Comment = "The font used to display the title. Press the ellipsis button to display the font selection dialog. Maximum font size is 144 points."
 
             ' Color
-            propEnum = propGrid.AppendProperty(pane, 1, "Color", Me, "MyColor", "")
+            propEnum = propGrid.AppendProperty(pane, PropertyIdEnumeration.General, "Color", Me, "MyColor", "")
             propEnum.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             propEnum.Property.Comment = "The color used to display the title text. Press the ellipsis button to display the color selection dialog."
 
             ' Background Color
-            propEnum = propGrid.AppendProperty(pane, 1, "Background Color", Me, "MyBackgroundColor", "")
+            propEnum = propGrid.AppendProperty(pane, PropertyIdEnumeration.General, "Background Color", Me, "MyBackgroundColor", "")
             propEnum.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             propEnum.Property.Comment = "The color used to display the background. Press the ellipsis button to display the color selection dialog."
 
             ' Alignment
-            propEnum = propGrid.AppendProperty(pane, 1, "Text Alignment", Me, "TextAlignment", "")
+            propEnum = propGrid.AppendProperty(pane, PropertyIdEnumeration.General, "Text Alignment", Me, "TextAlignment", "")
             propEnum.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             propEnum.Property.Comment = "Determines the alignment for the text."
 
             ' Edit Border
-            propEnum = propGrid.AppendProperty(pane, 11, "Edit Border", Me, "EditBorder", "")
+            propEnum = propGrid.AppendProperty(pane, PropertyIdEnumeration.ButtonEditBorder, "Edit Border", Me, "EditBorder", "")
             propEnum.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
             propEnum.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             propEnum.Property.Comment = "Sets the border visibility, color, style, and line width."

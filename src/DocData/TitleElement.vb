@@ -121,25 +121,25 @@ Namespace DocData
             Dim cate As PropertyEnumerator = propGrid.AppendRootCategory(1, "General")
             cate.Property.Tag = PropertyTagEnumeration.Category
             Dim propTitleText As PropertyEnumerator = Nothing
-            propTitleText = propGrid.AppendProperty(cate, 1, "Text", Me, "Text", "")
+            propTitleText = propGrid.AppendProperty(cate, PropertyIdEnumeration.General, "Text", Me, "Text", "")
             propTitleText.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             propTitleText.Property.Comment = "Sets the text for the title. Maximum length is 1000 characters."
             ' The GDI character set, vertical font, strikeout and unit settings are hidden,
             ' leaving name, size, bold, italic and underline to edit.
-            propTitleText = propGrid.AppendProperty(cate, 1, "Font", Me, "MyFont", "", New PropertyHideAttribute("GdiCharSet"), New PropertyHideAttribute("GdiVerticalFont"), New PropertyHideAttribute("Strikeout"), New PropertyHideAttribute("Unit"))
+            propTitleText = propGrid.AppendProperty(cate, PropertyIdEnumeration.General, "Font", Me, "MyFont", "", New PropertyHideAttribute("GdiCharSet"), New PropertyHideAttribute("GdiVerticalFont"), New PropertyHideAttribute("Strikeout"), New PropertyHideAttribute("Unit"))
             propTitleText.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             propTitleText.Property.Comment = "The font used to display the title. Press the ellipsis button to display the font selection dialog. Maximum font size is 144 points."
-            propTitleText = propGrid.AppendProperty(cate, 1, "Color", Me, "MyColor", "")
+            propTitleText = propGrid.AppendProperty(cate, PropertyIdEnumeration.General, "Color", Me, "MyColor", "")
             propTitleText.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             propTitleText.Property.Comment = "The color used to display the title text. Press the ellipsis button to display the color selection dialog."
-            propTitleText = propGrid.AppendProperty(cate, 1, "Background Color", Me, "MyBackgroundColor", "")
+            propTitleText = propGrid.AppendProperty(cate, PropertyIdEnumeration.General, "Background Color", Me, "MyBackgroundColor", "")
             propTitleText.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             propTitleText.Property.Comment = "The color used to display the background. Press the ellipsis button to display the color selection dialog."
-            propTitleText = propGrid.AppendProperty(cate, 1, "Text Alignment", Me, "TextAlignment", "")
+            propTitleText = propGrid.AppendProperty(cate, PropertyIdEnumeration.General, "Text Alignment", Me, "TextAlignment", "")
             propTitleText.Property.Value.ForeColor = Color.MidnightBlue
             propTitleText.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             propTitleText.Property.Comment = "Determines the alignment for the text."
-            propTitleText = propGrid.AppendProperty(cate, 11, "Edit Border", Me, "EditBorder", "")
+            propTitleText = propGrid.AppendProperty(cate, PropertyIdEnumeration.ButtonEditBorder, "Edit Border", Me, "EditBorder", "")
             propTitleText.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
             propTitleText.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             propTitleText.Property.Comment = "Sets the border visibility, color, style, and line width."

@@ -30,7 +30,7 @@ Public Class TwoColumnSection
         Dim wPrp As PropertyEnumerator = Nothing
 
         '-------------- General
-        wPrp = propGrid.AppendProperty(prpEnum, 5, "Column Spacing", Me, "ColumnSpacing", "")
+        wPrp = propGrid.AppendProperty(prpEnum, PropertyIdEnumeration.ColumnSpacing, "Column Spacing", Me, "ColumnSpacing", "")
         ' The up/down editor steps the value, and the ColumnSpacing validator keeps it within 0 to
         ' 100.
         wPrp.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
@@ -38,14 +38,14 @@ Public Class TwoColumnSection
         ' Units are hundredths of an inch, so the default 16 is 0.16 inch.
         wPrp.Property.Comment = "Sets the spacing between columns in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid range is 0 to 100."
 
-        wPrp = propGrid.AppendProperty(prpEnum, 5, "Column Width Percent", Me, "ColumnWidth", "")
+        wPrp = propGrid.AppendProperty(prpEnum, PropertyIdEnumeration.UpDownButton5, "Column Width Percent", Me, "ColumnWidth", "")
         wPrp.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         wPrp.Property.Tag = PropertyTagEnumeration.DocumentRefresh
         ' Per this text, with a page 750 wide and spacing 16, a ColumnWidth of 60 gives the first
         ' column (750 - 16) x 0.6 = 440.4 and the second 293.6.
         wPrp.Property.Comment = "Sets the width of the first column as a percentage of the page width less the column spacing. The second column is sized accordingly. Valid range is 20% to 80%."
 
-        wPrp = propGrid.AppendProperty(prpEnum, 1, "Background Color", Me, "BackgroundColor", "")
+        wPrp = propGrid.AppendProperty(prpEnum, PropertyIdEnumeration.General, "Background Color", Me, "BackgroundColor", "")
         wPrp.Property.Tag = PropertyTagEnumeration.DocumentRefresh
         wPrp.Property.Comment = "The color used to display the section background. Press the ellipsis button to display the color selection dialog."
 
