@@ -26,7 +26,7 @@ Public Class Hints
     ''' ThirtyThree gives 8.
     ''' </summary>
     Public Sub GetRandomHints(ByVal itemCount As Integer, ByVal hints As Enums.HintsEnumeration)
-        Dim rule As Hint
+        Dim newHint As Hint
         Dim hintsCount As Integer
         ' An enum value not listed here leaves hintsCount at 0, so no hint is activated.
         Select Case hints
@@ -53,8 +53,8 @@ Public Class Hints
         Dim i As Integer
         ' Every item must exist before the loop below indexes into Items.
         For i = 0 To itemCount - 1
-            rule = New Hint()
-            Me.Items.Add(rule)
+            newHint = New Hint()
+            Me.Items.Add(newHint)
         Next i
 
         ' None skips marking, so the itemCount assigned to hintsCount for it is never used.
@@ -78,15 +78,15 @@ Public Class Hints
         Try
             If Not writer Is Nothing Then
                 writer.WriteStartElement("Hints")
-                For Each we As Hint In Me.Items
+                For Each hint As Hint In Me.Items
                     'write node start tag
                     writer.WriteStartElement("hint")
                     writer.WriteAttributeString("index", CStr(i))
-                    writer.WriteAttributeString("value", CStr(we.Active))
+                    writer.WriteAttributeString("value", CStr(hint.Active))
                     'write node end tag 
                     writer.WriteEndElement()
                     i += 1
-                Next we
+                Next hint
                 'write node end tag 
                 writer.WriteEndElement()
             End If
@@ -109,17 +109,17 @@ Public Class Hints
         If Not iterator Is Nothing Then
             If iterator.Count > 0 Then
                 While iterator.MoveNext()
-                    Dim rule As Hint
+                    Dim newHint As Hint
                     Dim i_ As XPathNodeIterator = iterator.Current.SelectChildren(XPathNodeType.Element)
                     ' The value comes from the second attribute, so this depends on WriteDataToXml
                     ' writing index before value.
                     i_.Current.MoveToFirstAttribute()
                     i_.Current.MoveToNextAttribute()
-                    rule = New Hint()
+                    newHint = New Hint()
                     ' CBool accepts the "True"/"False" text that CStr writes. Other text throws
                     ' InvalidCastException.
-                    rule.Active = CBool(i_.Current.Value)
-                    Me.Items.Add(rule)
+                    newHint.Active = CBool(i_.Current.Value)
+                    Me.Items.Add(newHint)
                 End While
             End If
         End If
