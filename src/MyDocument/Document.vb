@@ -843,8 +843,6 @@ Partial Public Class Document
     ''' Turns a tag name into an exercise set instance by its full class name.
     ''' </summary>
     Private Shared Function GetExerciseSet(ByVal className As String) As Element
-        Dim de As Element
-
         ' Example: a tag "MultipleOperations" becomes
         ' "ZallaLor.MathResourceStudio.MultipleOperations", and HandleClassNameChanges then maps
         ' it to "ZallaLor.MathResourceStudio.AdvancedOps.MultipleOperations".
@@ -855,8 +853,7 @@ Partial Public Class Document
 
         ' CType throws InvalidCastException if the created object is not an Element. A Nothing
         ' result stays Nothing, and ReadElements then skips that element.
-        de = CType(CreateInstance(classPathName), Element)
-        Return de
+        Return CType(CreateInstance(classPathName), Element)
     End Function
 
     'Every time the name of an ExerciseSet class changes this function must updated
