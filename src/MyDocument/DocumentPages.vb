@@ -355,17 +355,17 @@ Public Class DocumentPages
         Me.AddNewSectionSegment(displaySection, 0) 'Remark: the second parameter = 0 makes it retrofit
         Me.m_currentSectionColumn = Me.m_currentSectionSegment.Columns(0)
 
-        'Flags that assist in getting to the correct column to add the new element
+        'Column indexes that assist in getting to the correct column to add the new element
         Dim elementSegment As PageElementSegment
         Dim addedElementHeight As Int32
-        Dim columnShortFlag As Int32
-        Dim columnLongFlag As Int32
+        Dim shortColumnIndex As Int32
+        Dim longColumnIndex As Int32
         If firstColumn.Height >= secondColumn.Height Then
-            columnShortFlag = 0
-            columnLongFlag = 1
+            shortColumnIndex = 0
+            longColumnIndex = 1
         Else
-            columnShortFlag = 1
-            columnLongFlag = 0
+            shortColumnIndex = 1
+            longColumnIndex = 0
         End If
 
         'Rollback information is needed to rollback the render segments from the beginning
@@ -381,8 +381,8 @@ Public Class DocumentPages
         'AddColumn elements
         Dim displayElement As DisplayElement
         Dim displayRow As DisplayRow
-        For Each displayElement In displaySection.Columns(columnShortFlag).Elements
-            elementSegment = Me.GetInitialTwoColumnElementSegment(displayElement, displaySection, columnShortFlag)
+        For Each displayElement In displaySection.Columns(shortColumnIndex).Elements
+            elementSegment = Me.GetInitialTwoColumnElementSegment(displayElement, displaySection, shortColumnIndex)
 
             'Go through the rows of each element adding each
             For Each displayRow In displayElement.Rows
@@ -391,7 +391,7 @@ Public Class DocumentPages
 
                 If elementSegment.SpaceRemaining < addedElementHeight Then
                     Me.FinishTwoColumnElementSegment(elementSegment)
-                    elementSegment = Me.GetNewTwoColumnElementSegment(displayElement, displaySection, columnShortFlag)
+                    elementSegment = Me.GetNewTwoColumnElementSegment(displayElement, displaySection, shortColumnIndex)
                 End If
 
                 elementSegment.AddItemRow(displayRow, Me.m_currentPage.Index)
@@ -427,14 +427,14 @@ Public Class DocumentPages
         End If
         Me.m_rollbackSectionSegment = Me.m_rollbackPage.SectionSegments(Me.m_rollbackSectionSegmentIndex)
 
-        If columnLongFlag < 0 Then
-            columnLongFlag = 0
+        If longColumnIndex < 0 Then
+            longColumnIndex = 0
         End If
 
-        If columnLongFlag > Me.m_rollbackSectionSegment.Columns.Count - 1 Then
-            columnLongFlag = Me.m_rollbackSectionSegment.Columns.Count - 1
+        If longColumnIndex > Me.m_rollbackSectionSegment.Columns.Count - 1 Then
+            longColumnIndex = Me.m_rollbackSectionSegment.Columns.Count - 1
         End If
-        Me.m_rollbackSectionColumn = Me.m_rollbackSectionSegment.Columns(columnLongFlag)
+        Me.m_rollbackSectionColumn = Me.m_rollbackSectionSegment.Columns(longColumnIndex)
 
         'Rebuild the second column
         Dim elementSegment2 As PageElementSegment
@@ -444,8 +444,8 @@ Public Class DocumentPages
         ' The rollback pass writes into segments the forward pass already created, and it never
         ' adds pages. When a column runs out of space, it continues in the segment on the next
         ' existing page.
-        For Each displayElement2 In displaySection.Columns(columnLongFlag).Elements
-            elementSegment2 = Me.GetNewTwoColumnRollBackElementSegment(displayElement2, columnLongFlag)
+        For Each displayElement2 In displaySection.Columns(longColumnIndex).Elements
+            elementSegment2 = Me.GetNewTwoColumnRollBackElementSegment(displayElement2, longColumnIndex)
             For Each displayRow2 In displayElement2.Rows
                 addedElementHeight = displayRow2.Height + _
                 displayElement2.Padding.Bottom + displayElement2.Border.LineWidth
@@ -455,7 +455,7 @@ Public Class DocumentPages
                     ' The rollback segment is finished after each split, so its height includes
                     ' the rolled-back content before the pass moves to the next page.
                     Me.m_rollbackSectionSegment.Finish()
-                    elementSegment2 = Me.GetNewTwoColumnRollBackElementSegment(displayElement2, columnLongFlag)
+                    elementSegment2 = Me.GetNewTwoColumnRollBackElementSegment(displayElement2, longColumnIndex)
 
                 End If
 
