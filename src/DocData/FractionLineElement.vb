@@ -98,25 +98,25 @@ Public Class FractionLineElement : Inherits DesignElement
     Public Overrides Sub GetProperties(ByVal propGrid As VisualHint.SmartPropertyGrid.PropertyGrid)
         If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
 
-        Dim cateId1 As VisualHint.SmartPropertyGrid.PropertyEnumerator
+        Dim category As VisualHint.SmartPropertyGrid.PropertyEnumerator
         Dim prop1 As VisualHint.SmartPropertyGrid.PropertyEnumerator = Nothing
-        cateId1 = propGrid.AppendRootCategory(1, "General")
-        cateId1.Property.Tag = Enums.PropertyTagEnumeration.Category
+        category = propGrid.AppendRootCategory(1, "General")
+        category.Property.Tag = Enums.PropertyTagEnumeration.Category
 
         ' The fifth argument must match the public property name exactly, because the grid binds
         ' to the property by that name.
-        prop1 = propGrid.AppendProperty(cateId1, Enums.PropertyIdEnumeration.General, "Units", Me, "Units", "")
+        prop1 = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.General, "Units", Me, "Units", "")
         prop1.Property.Comment = "Sets the number of units shown on the fraction line. Valid range: 1 to 10"
         ' Every property in this category is tagged DocumentRefresh, because each one changes how
         ' the line is laid out.
         prop1.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
-        prop1 = propGrid.AppendProperty(cateId1, Enums.PropertyIdEnumeration.General, "Start Point", Me, "StartPoint", "")
+        prop1 = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.General, "Start Point", Me, "StartPoint", "")
         prop1.Property.Comment = "Sets the first point on the fraction line. Valid range: 1000 to +1000"
         prop1.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
-        prop1 = propGrid.AppendProperty(cateId1, Enums.PropertyIdEnumeration.General, "Fraction", Me, "Fraction", "")
+        prop1 = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.General, "Fraction", Me, "Fraction", "")
         prop1.Property.Comment = "Sets the unit fraction. Valid range: 1 to 12"
         prop1.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
-        prop1 = propGrid.AppendProperty(cateId1, Enums.PropertyIdEnumeration.CheckBox, "Show Unit Numbers", Me, "ShowUnitNumbers", "")
+        prop1 = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.CheckBox, "Show Unit Numbers", Me, "ShowUnitNumbers", "")
         ' The checkbox feel and look make the Boolean a tick box rather than a value list.
         prop1.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         prop1.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
@@ -124,13 +124,13 @@ Public Class FractionLineElement : Inherits DesignElement
         prop1.Property.Comment = "Sets whether the unit numbers are shown on the fraction line."
         ' GdiCharSet, GdiVerticalFont, Strikeout and Unit are hidden, leaving name, size, bold,
         ' italic and underline editable.
-        prop1 = propGrid.AppendProperty(cateId1, Enums.PropertyIdEnumeration.General, "Font", Me, "MyFont", "", New VisualHint.SmartPropertyGrid.PropertyHideAttribute("GdiCharSet"), New VisualHint.SmartPropertyGrid.PropertyHideAttribute("GdiVerticalFont"), New VisualHint.SmartPropertyGrid.PropertyHideAttribute("Strikeout"), New VisualHint.SmartPropertyGrid.PropertyHideAttribute("Unit"))
+        prop1 = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.General, "Font", Me, "MyFont", "", New VisualHint.SmartPropertyGrid.PropertyHideAttribute("GdiCharSet"), New VisualHint.SmartPropertyGrid.PropertyHideAttribute("GdiVerticalFont"), New VisualHint.SmartPropertyGrid.PropertyHideAttribute("Strikeout"), New VisualHint.SmartPropertyGrid.PropertyHideAttribute("Unit"))
         prop1.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         prop1.Property.Comment = "The font used to display the fraction line units. Press the ellipsis button to display the font selection dialog."
-        prop1 = propGrid.AppendProperty(cateId1, Enums.PropertyIdEnumeration.General, "Color", Me, "MyColor", "")
+        prop1 = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.General, "Color", Me, "MyColor", "")
         prop1.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         prop1.Property.Comment = "The color used to display the line. Press the ellipsis button to display the color selection dialog."
-        prop1 = propGrid.AppendProperty(cateId1, Enums.PropertyIdEnumeration.UpDownButton1, "Line Width", Me, "LineWidth", "")
+        prop1 = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.UpDownButton1, "Line Width", Me, "LineWidth", "")
         prop1.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         prop1.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         prop1.Property.Comment = "Determines the width of the line. Valid values: 1 to 4."
