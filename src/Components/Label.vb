@@ -484,7 +484,7 @@ Public Class XLabel
 
         ' When HiddenValue is 2, the marker spans HiddenValueX1 to HiddenValueX2, which are
         ' unzoomed like Left, instead of the label's own box.
-        If _HiddenValue = 2 Then
+        If _HiddenValue = HiddenValueEnumeration.Answer Then
             Dim newHiddenValueX1 As Integer = CInt(_HiddenValueX1 * zoom - offsetLeft)
             Dim newHiddenValueX2 As Integer = CInt(_HiddenValueX2 * zoom - offsetLeft)
             Dim newHiddenValueTop As Integer = CInt(Me.Top * zoom - offsetTop)
@@ -493,11 +493,11 @@ Public Class XLabel
 
             Select Case hiddenValueStyle
 
-                Case 0
+                Case Enums.HiddenValueDisplayStyleEnumeration.Line
                     graphics.DrawLine(pen, newHiddenValueX1, newHiddenValueBottom, newHiddenValueX2, newHiddenValueBottom)
                     pen.Dispose()
 
-                Case 1
+                Case Enums.HiddenValueDisplayStyleEnumeration.Box
                     graphics.DrawRectangle(pen, rect)
                     pen.Dispose()
 
@@ -514,11 +514,11 @@ Public Class XLabel
 
             Select Case hiddenValueStyle
 
-                Case 0
+                Case Enums.HiddenValueDisplayStyleEnumeration.Line
                     graphics.DrawLine(pen, newLeft, newTop + newHeight, newLeft + newWidth, newTop + newHeight)
                     pen.Dispose()
 
-                Case 1
+                Case Enums.HiddenValueDisplayStyleEnumeration.Box
                     graphics.DrawRectangle(pen, newLeft, newTop, newWidth, newHeight)
                     pen.Dispose()
 
