@@ -463,7 +463,7 @@ Public Class AdvancedMultiplicationExercise
       label.Left = thisLeft
       ' Each label starts 2 pixels after the previous one ends, the same gap
       ' CalculateInnerWidthHorizontal counts.
-      thisLeft = CInt(thisLeft + (label.Width + 2))
+      thisLeft = thisLeft + (label.Width + 2)
     Next
 
     Me.Lines("answerLine").X1 = Me.Labels("answer").Left

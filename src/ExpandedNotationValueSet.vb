@@ -409,85 +409,85 @@ Public Class ExpandedNotationValueSet
                     integerPart = CType(Fix(number / 1000000000000), Integer)
                     number -= (integerPart * 1000000000000)
                     ' A digit of 1 takes the singular name; any other digit takes the plural.
-                    placeValueName = CType(If(integerPart = 1, "trillion", "trillions"), String)
+                    placeValueName = If(integerPart = 1, "trillion", "trillions")
 
                 Case Is >= 100000000000
                     integerPart = CType(Fix(number / 100000000000), Integer)
                     number -= (integerPart * 100000000000)
-                    placeValueName = CType(If(integerPart = 1, "hundred " & "billion", "hundred " & "billions"), String)
+                    placeValueName = If(integerPart = 1, "hundred " & "billion", "hundred " & "billions")
 
                 Case Is >= 10000000000
                     integerPart = CType(Fix(number / 10000000000), Integer)
                     number -= (integerPart * 10000000000)
-                    placeValueName = CType(If(integerPart = 1, "ten " & "billion", "ten " & "billions"), String)
+                    placeValueName = If(integerPart = 1, "ten " & "billion", "ten " & "billions")
 
                 Case Is >= 1000000000
                     integerPart = CType(Fix(number / 1000000000), Integer)
                     number -= (integerPart * 1000000000)
-                    placeValueName = CType(If(integerPart = 1, "billion", "billions"), String)
+                    placeValueName = If(integerPart = 1, "billion", "billions")
 
                 Case Is >= 100000000
                     integerPart = CType(Fix(number / 100000000), Integer)
                     number -= (integerPart * 100000000)
-                    placeValueName = CType(If(integerPart = 1, "hundred " & "million", "hundred " & "millions"), String)
+                    placeValueName = If(integerPart = 1, "hundred " & "million", "hundred " & "millions")
 
                 Case Is >= 10000000
                     integerPart = CType(Fix(number / 10000000), Integer)
                     number -= (integerPart * 10000000)
-                    placeValueName = CType(If(integerPart = 1, "ten " & "million", "ten " & "millions"), String)
+                    placeValueName = If(integerPart = 1, "ten " & "million", "ten " & "millions")
 
                 Case Is >= 1000000
                     integerPart = CType(Fix(number / 1000000), Integer)
                     number -= (integerPart * 1000000)
-                    placeValueName = CType(If(integerPart = 1, "million", "millions"), String)
+                    placeValueName = If(integerPart = 1, "million", "millions")
 
                 Case Is >= 100000
                     integerPart = CType(Fix(number / 100000), Integer)
                     number -= (integerPart * 100000)
-                    placeValueName = CType(If(integerPart = 1, "hundred " & "thousand", "hundred " & "thousands"), String)
+                    placeValueName = If(integerPart = 1, "hundred " & "thousand", "hundred " & "thousands")
 
                 Case Is >= 10000
                     integerPart = CType(Fix(number / 10000), Integer)
                     number -= (integerPart * 10000)
-                    placeValueName = CType(If(integerPart = 1, "ten " & "thousand", "ten " & "thousands"), String)
+                    placeValueName = If(integerPart = 1, "ten " & "thousand", "ten " & "thousands")
 
                 Case Is >= 1000
                     integerPart = CType(Fix(number / 1000), Integer)
                     number -= (integerPart * 1000)
-                    placeValueName = CType(If(integerPart = 1, "thousand", "thousands"), String)
+                    placeValueName = If(integerPart = 1, "thousand", "thousands")
 
                 Case Is >= 100
                     integerPart = CType(Fix(number / 100), Integer)
                     number -= (integerPart * 100)
-                    placeValueName = CType(If(integerPart = 1, "hundred", "hundreds"), String)
+                    placeValueName = If(integerPart = 1, "hundred", "hundreds")
 
                 Case Is >= 10
                     integerPart = CType(Fix(number / 10), Integer)
                     number -= (integerPart * 10)
-                    placeValueName = CType(If(integerPart = 1, "ten", "tens"), String)
+                    placeValueName = If(integerPart = 1, "ten", "tens")
 
                 Case Is >= 1
                     integerPart = CType(Fix(number), Integer)
                     number -= integerPart
-                    placeValueName = CType(If(integerPart = 1, "one", "ones"), String)
+                    placeValueName = If(integerPart = 1, "one", "ones")
 
                 Case Is >= 0.1D
                     Dim temp As Decimal = number * 10
                     integerPart = CType(Fix(temp), Integer)
                     number -= CType(integerPart * 0.1, Decimal)
-                    placeValueName = CType(If(integerPart = 1, "tenth", "tenths"), String)
+                    placeValueName = If(integerPart = 1, "tenth", "tenths")
 
                 Case Is >= 0.01D
                     Dim temp As Decimal = number * 100
                     integerPart = CType(Fix(temp), Integer)
                     number -= CType(integerPart * 0.01, Decimal)
-                    placeValueName = CType(If(integerPart = 1, "hundredth", "hundredths"), String)
+                    placeValueName = If(integerPart = 1, "hundredth", "hundredths")
 
                 Case Is >= 0.001D
                     Dim temp As Decimal = number * 1000
                     integerPart = CType(Fix(temp), Integer)
                     number -= CType(integerPart * 0.001, Decimal)
-                    placeValueName = CType(If(integerPart = 1, "thousandth", "thousandths"), String)
+                    placeValueName = If(integerPart = 1, "thousandth", "thousandths")
 
                 ' Resetting the digit to zero keeps the last place from being appended again once
                 ' nothing at or above a thousandth remains.
