@@ -551,14 +551,14 @@ Public Class AdvancedDivision
 
             If item.ItemType = Enums.ItemTypeEnumeration.Exercise Then
 
-                Dim addItem As AdvancedDivisionExercise = DirectCast(item, AdvancedDivisionExercise)
+                Dim exercise As AdvancedDivisionExercise = DirectCast(item, AdvancedDivisionExercise)
 
                 ' Only after a confirmed edit is the answer bank entry at ExerciseIndex
                 ' replaced with the exercise's current formatted solution.
-                If addItem.Edit() Then
+                If exercise.Edit() Then
 
                     'Update answer bank
-                    Me.AnswerBank.ChangeAnswerBank(addItem.ExerciseIndex, addItem.NumberGroup.Solution.FormattedValue)
+                    Me.AnswerBank.ChangeAnswerBank(exercise.ExerciseIndex, exercise.NumberGroup.Solution.FormattedValue)
                     Return True
 
                 End If

@@ -86,7 +86,7 @@ Public Class AdvancedDivisionNoRemainders
             Me.Dividend.Distribution
         Dim distributionRight As Enums.DistributionEnumeration = _
             Me.Divisor.Distribution
-        Dim best As Integer
+        Dim groupIndex As Integer
         Dim pt1, pt2 As Number
 
         Me.DuplicateCount = 0
@@ -118,9 +118,9 @@ Public Class AdvancedDivisionNoRemainders
                 If pt1.GeneratedValue = 0 Then pt1.GeneratedValue = 1
                 If pt2.GeneratedValue = 0 Then pt2.GeneratedValue = 1
 
-                ' best equals the index of this group, since it starts at 0 and rises once per
+                ' groupIndex equals the index of this group, since it starts at 0 and rises once per
                 ' group.
-                If Not NumberSet.CheckForDuplicates(best, grp) Then
+                If Not NumberSet.CheckForDuplicates(groupIndex, grp) Then
                     Exit Do
                 End If
                 If counter = 1000 Then
@@ -130,7 +130,7 @@ Public Class AdvancedDivisionNoRemainders
                 counter += 1
             Loop While counter <= 1000
 
-            best += 1
+            groupIndex += 1
         Next
 
         If DuplicateCount > 0 Then ShowDuplicates = True

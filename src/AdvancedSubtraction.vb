@@ -304,9 +304,9 @@ Public Class AdvancedSubtraction
 					Dim _div As Decimal = CDec(System.Math.Pow(0.1, gp.Numbers(0).DecimalPlaces))
 					' The comparison reads ModifiedValue as set by SetRounding, scaled by
 					' decimal places. For example, 1234 with 2 places is 12.34.
-					Dim _1 As Decimal = gp.Numbers(0).ModifiedValue * _div
+					Dim scaledMinuend As Decimal = gp.Numbers(0).ModifiedValue * _div
 					counter = 0
-					Dim _2 As Decimal
+					Dim scaledSubtrahend As Decimal
 
 					' Decimal places for the subtrahend are redrawn until its scaled value is
 					' not larger. For example, 567 with 1 place (56.7) against 12.34 is
@@ -315,11 +315,11 @@ Public Class AdvancedSubtraction
 					Do
 						gp.Numbers(1).DecimalPlaces = dec(Utilities.GetDecimalCounter)
 						_div = CDec(System.Math.Pow(0.1, gp.Numbers(1).DecimalPlaces))
-						_2 = gp.Numbers(1).ModifiedValue * _div
+						scaledSubtrahend = gp.Numbers(1).ModifiedValue * _div
 						counter += 1
 						'Avoids infinite loop
 						If counter = 50 Then Exit Do
-					Loop Until _2 <= _1
+					Loop Until scaledSubtrahend <= scaledMinuend
 				Else
 					gp.Numbers(1).DecimalPlaces = dec(Utilities.GetDecimalCounter)
 				End If

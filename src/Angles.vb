@@ -457,12 +457,12 @@ Public Class Angles
     Public Overrides Function EditItem(ByVal item As Item) As Boolean
         ' Returns False when the item is not an exercise or the edit is cancelled.
         If Not item Is Nothing AndAlso item.ItemType = ItemTypeEnumeration.Exercise Then
-            Dim i As AnglesExercise = DirectCast(item, AnglesExercise)
+            Dim exercise As AnglesExercise = DirectCast(item, AnglesExercise)
 
-            If i.Edit() Then
+            If exercise.Edit() Then
                 ' Keeps the answer bank entry at this exercise's index in step with the edited
                 ' value.
-                AnswerBank.ChangeAnswerBank(i.ExerciseIndex, i.AcquireFormattedSolution)
+                AnswerBank.ChangeAnswerBank(exercise.ExerciseIndex, exercise.AcquireFormattedSolution)
                 Return True
             End If
         End If

@@ -37,8 +37,8 @@ Public Class BasicMultiplicationEditor
       For I = 0 To TextBoxArray.Length - 1
         ' An empty box fails TryParse, so OK is refused until both boxes hold a number.
         If Decimal.TryParse(TextBoxArray(I).Text, DecimalValue) = False Then
-          Dim welcome As String = "Not a valid number."
-          MsgBox(welcome, MsgBoxStyle.Exclamation, Application.ProductName)
+          Dim message As String = "Not a valid number."
+          MsgBox(message, MsgBoxStyle.Exclamation, Application.ProductName)
           TextBoxArray(I).SelectionStart = 0
           TextBoxArray(I).SelectionLength = 20
           TextBoxArray(I).Focus()

@@ -452,18 +452,18 @@ Public Class Circles
 
         Dim alw As Integer
         Dim wAnswer As Boolean = AnswerLine
-        Dim macLabelWidth As Integer
+        Dim maxLabelWidth As Integer
         Dim ex As Exercise
 
         For Each ex In Items
             alw = ex.AcquireAnswerLabelWidth
-            If alw > macLabelWidth Then
-                macLabelWidth = alw
+            If alw > maxLabelWidth Then
+                maxLabelWidth = alw
             End If
         Next
 
         For Each ex In Items
-            ex.AnswerLineWidth = macLabelWidth
+            ex.AnswerLineWidth = maxLabelWidth
             ex.SetAnswerLineVisibility(wAnswer)
         Next
     End Sub

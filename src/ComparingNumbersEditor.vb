@@ -15,16 +15,16 @@ Public Class ComparingNumbersEditor
 	End Sub
 	Private Sub TextBox_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox1.KeyPress, TextBox2.KeyPress
 		Dim decimalSeparator As Char = Math.Utilities.GetCurrentNumberDecimalSeparator()
-		Dim truee As Boolean = True
+		Dim keyPressAccept As Boolean = True
 		' Lets through digits, control keys such as Backspace, the current decimal separator and
 		' minus. Pasted text can still bring other characters.
-		If truee = Char.IsNumber(e.KeyChar) Then
+		If keyPressAccept = Char.IsNumber(e.KeyChar) Then
 			e.Handled = False
-		ElseIf truee = Char.IsControl(e.KeyChar) Then
+		ElseIf keyPressAccept = Char.IsControl(e.KeyChar) Then
 			e.Handled = False
-		ElseIf truee = (e.KeyChar = decimalSeparator) Then
+		ElseIf keyPressAccept = (e.KeyChar = decimalSeparator) Then
 			e.Handled = False
-		ElseIf truee = (e.KeyChar = CType("-", Char)) Then
+		ElseIf keyPressAccept = (e.KeyChar = CType("-", Char)) Then
 			e.Handled = False
 		Else
 			e.Handled = True

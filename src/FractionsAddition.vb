@@ -277,12 +277,12 @@ Public Class FractionsAddition
     ''' exercise's index is replaced. Otherwise the function returns False.
     ''' </summary>
     Public Overrides Function EditItem(ByVal item As Items.Item) As Boolean
-        Dim editor As FractionsAdditionExercise
+        Dim exercise As FractionsAdditionExercise
         If item IsNot Nothing Then
             If item.ItemType = ItemTypeEnumeration.Exercise Then
-                editor = CType(item, FractionsAdditionExercise)
-                If editor.Edit() Then
-                    Me.AnswerBank.ChangeAnswerBank(editor.ExerciseIndex, editor.Solution.ToString())
+                exercise = CType(item, FractionsAdditionExercise)
+                If exercise.Edit() Then
+                    Me.AnswerBank.ChangeAnswerBank(exercise.ExerciseIndex, exercise.Solution.ToString())
                     Return True
                 End If
             End If

@@ -834,7 +834,7 @@ Partial Module Utilities
         '            each of which can fit on a line of width
         '------------
 
-        Dim KLT3 As Integer
+        Dim textIndex As Integer
         ' During a pass, i - 1 is the index of the last character in objLineBuilder, and
         ' lineStart stays 0, so each line is taken from the start of the builder.
         Dim i As Integer = 1
@@ -850,13 +850,13 @@ Partial Module Utilities
         Dim objlineMeasurement As SizeF         'Variable to measure width of line
         Dim lineStart As Integer = 0            'Start of new line
         Dim text2 As String = String.Empty
-        Dim KLT2 As Single
+        Dim lineWidth As Single
         ' The whole current line is measured again after each character is appended, so the
         ' break happens at the first character that brings the line to the width or past it.
-        For KLT3 = 0 To [text].Length - 1
+        For textIndex = 0 To [text].Length - 1
 
             'get next char from the original string
-            str = [text].Substring(KLT3, 1)
+            str = [text].Substring(textIndex, 1)
 
             'Carriage return?
             If str = vbCr Then
@@ -880,7 +880,7 @@ Partial Module Utilities
                 End Try
 
                 objLineBuilder.Length = 0
-                KLT2 = 0
+                lineWidth = 0
                 i = 0
 
                 'Newline?
@@ -888,7 +888,7 @@ Partial Module Utilities
                 ' Only a carriage return stores a line. A line feed just clears the builder,
                 ' so in a carriage return and line feed pair the line feed adds no extra line.
                 objLineBuilder.Length = 0
-                KLT2 = 0
+                lineWidth = 0
                 i = 0
 
                 'Tab?
@@ -900,7 +900,7 @@ Partial Module Utilities
             Else
 
                 'Add char to existing line
-                objLineBuilder.Append([text].Substring(KLT3, 1))
+                objLineBuilder.Append([text].Substring(textIndex, 1))
 
                 'Get measurement of line
                 Try
@@ -913,10 +913,10 @@ Partial Module Utilities
                 Catch exArg As ArgumentException
                     objlineMeasurement = New SizeF(0, 0)
                 End Try
-                KLT2 = objlineMeasurement.Width
+                lineWidth = objlineMeasurement.Width
 
                 'Compare to column width; if width is exceeded ...
-                If KLT2 >= width Then
+                If lineWidth >= width Then
                     ' stringWidth counts the characters scanned backward, including the space.
                     ' For a builder holding "ab cd" with i - 1 = 4, the scan stops at index 2,
                     ' giving stringWidth 3 and lastSpace 2.
@@ -942,14 +942,14 @@ Partial Module Utilities
                     Else
                         lines(maxLines - 1) = objLineBuilder.ToString.Substring(lineStart, lastSpace)
                     End If
-                    ' Moves KLT3 back to the space that was found, so after the loop increment
-                    ' scanning resumes just past it. In the "ab cd" example, KLT3 goes from 4
+                    ' Moves textIndex back to the space that was found, so after the loop increment
+                    ' scanning resumes just past it. In the "ab cd" example, textIndex goes from 4
                     ' to 2, the next pass reads index 3 ("c"), and "ab" is stored as the line.
-                    KLT3 = KLT3 - (stringWidth - 1)
+                    textIndex = textIndex - (stringWidth - 1)
 
                     'Clear the old line
                     objLineBuilder.Length = 0
-                    KLT2 = 0
+                    lineWidth = 0
                     i = 0
 
                 End If
@@ -958,7 +958,7 @@ Partial Module Utilities
 
             'If at last char in original string, then add current line
             'array and add contents of line
-            If KLT3 = [text].Length - 1 Then
+            If textIndex = [text].Length - 1 Then
                 ' Whatever is left in the builder after the last input character becomes the
                 ' final line, even when that remainder is empty.
                 maxLines = maxLines + 1
