@@ -24,7 +24,7 @@ Public Class BasicAdditionRegrouping
     ''' Ticks are reduced modulo Int32.MaxValue so CInt cannot overflow. Instances created within
     ''' the same tick get the same sequence.
     ''' </summary>
-    Private m_random As New Random(CInt(DateTime.Now.Ticks Mod 2147483647L))
+    Private m_random As New Random(CInt(DateTime.Now.Ticks Mod Integer.MaxValue))
 
 #Region " Properties "
 

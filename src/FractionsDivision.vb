@@ -46,7 +46,7 @@ Public Class FractionsDivision
     Private Sub GenerateFractions()
         ' Taking the ticks Mod Int32.MaxValue keeps the seed within Integer range, so CInt cannot
         ' overflow.
-        Dim randomNumber As New Random(CInt(DateTime.Now.Ticks Mod 2147483647L))
+        Dim randomNumber As New Random(CInt(DateTime.Now.Ticks Mod Integer.MaxValue))
         Dim denominatorArray() As Integer = MathResourceStudio.Math.Utilities.GetRandomIntegerArray(Me.Denominators, 200)
         Dim denominator1, denominator2 As Integer
         Dim fraction1, fraction2 As Fraction

@@ -58,9 +58,9 @@ Public Class FractionsSubtraction
         Dim Fraction1 As Fractions.Fraction = Nothing
         Dim Fraction2 As Fractions.Fraction = Nothing
         Dim CurrentFractionGroup As Fractions.FractionGroup
-        ' Ticks is a Long; modulo 2147483647 keeps the seed within Integer range so CInt cannot
+        ' Ticks is a Long; modulo Integer.MaxValue keeps the seed within Integer range so CInt cannot
         ' overflow.
-        Dim GeneralRandom As New Random(CInt(DateTime.Now.Ticks Mod 2147483647))
+        Dim GeneralRandom As New Random(CInt(DateTime.Now.Ticks Mod Integer.MaxValue))
         arrayOfNumbers = Math.Utilities.GetRandomIntegerArray(Denominators, 200)
         Dim CurrentNumerator As Integer
         Dim NewNumerator As Integer
