@@ -120,7 +120,7 @@ Public MustInherit Class BasicOperationsExercise
 
         label = New XLabel()
         ' A hidden value1 or value2 is centred in its box, while shown values sit to the left.
-        If Me.HiddenValue = 0 Then
+        If Me.HiddenValue = HiddenValueEnumeration.Value1 Then
             label.Alignment = StringAlignment.Center
         Else
             label.Alignment = StringAlignment.Near
@@ -132,7 +132,7 @@ Public MustInherit Class BasicOperationsExercise
         Me.Labels.Add(label, "operand")
 
         label = New XLabel()
-        If Me.HiddenValue = 1 Then
+        If Me.HiddenValue = HiddenValueEnumeration.Value2 Then
             label.Alignment = StringAlignment.Center
         Else
             label.Alignment = StringAlignment.Near
@@ -173,13 +173,13 @@ Public MustInherit Class BasicOperationsExercise
                     label.Text = Me.NumberGroup.Numbers(1).FormattedValue
                 Case "operand"
                     Select Case Me.Operation
-                        Case 0
+                        Case OperationsEnumeration.Addition
                             label.Text = My.Resources.SymbolAddition
-                        Case 1
+                        Case OperationsEnumeration.Subtraction
                             label.Text = My.Resources.SymbolSubtraction
-                        Case 2
+                        Case OperationsEnumeration.Multiplication
                             label.Text = My.Resources.SymbolMultiplication
-                        Case 3
+                        Case OperationsEnumeration.Division
                             label.Text = Utilities.GetHorizontalDivisionFormat()
                     End Select
                 Case "equals"
@@ -232,10 +232,10 @@ Public MustInherit Class BasicOperationsExercise
         End If
 
         'Adjust for huge answer
-        If Not Me.Operation = 3 Then
+        If Not Me.Operation = OperationsEnumeration.Division Then
             ' With the answer hidden in style 0, the answer box is widened to the full width
             ' so the hidden area runs under both numbers.
-            If Me.HiddenValue = 2 AndAlso Me.HiddenValueStyle = 0 Then
+            If Me.HiddenValue = HiddenValueEnumeration.Answer AndAlso Me.HiddenValueStyle = HiddenStyleEnumeration.Line Then
                 If Me.Labels("answer").Width < width Then
                     Me.Labels("answer").Width = width
                 End If
@@ -324,7 +324,7 @@ Public MustInherit Class BasicOperationsExercise
         Me.Labels("equals").Left = startLeft
         startLeft += Me.Labels("equals").Width + 2
 
-        If Me.HiddenValue = 2 Then
+        If Me.HiddenValue = HiddenValueEnumeration.Answer Then
             Me.Labels("answer").Left = startLeft
             Me.Labels("answer").HiddenValueX1 = startLeft
             ' A hidden answer reaches from its own left edge to the right edge of the column.
@@ -452,9 +452,9 @@ Public MustInherit Class BasicOperationsExercise
         Me.ExerciseNumber.Draw(graphics, offsetLeft, offsetTop, zoom, stringFormat)
 
         Select Case Me.Operation
-            Case 0, 1, 2
+            Case OperationsEnumeration.Addition, OperationsEnumeration.Subtraction, OperationsEnumeration.Multiplication
                 Me.DrawNonDivision(graphics, offsetLeft, offsetTop, zoom, stringFormat, drawKey)
-            Case 3
+            Case OperationsEnumeration.Division
                 Me.DrawDivision(graphics, offsetLeft, offsetTop, zoom, stringFormat, drawKey)
         End Select
 
@@ -475,11 +475,11 @@ Public MustInherit Class BasicOperationsExercise
         Dim label As XLabel
 
         Select Case Me.HiddenValue
-            Case 0
+            Case HiddenValueEnumeration.Value1
                 hiddenKey = "value1"
-            Case 1
+            Case HiddenValueEnumeration.Value2
                 hiddenKey = "value2"
-            Case 2
+            Case HiddenValueEnumeration.Answer
                 hiddenKey = "answer"
         End Select
 
@@ -488,9 +488,9 @@ Public MustInherit Class BasicOperationsExercise
                 ' In the stacked layout, a hidden value2 in style 0 is drawn with style 2.
                 If Me.Orientation = OrientationEnumeration.Vertical And _
                     hiddenKey = "value2" And _
-                    Me.HiddenValueStyle = 0 Then
+                    Me.HiddenValueStyle = HiddenStyleEnumeration.Line Then
 
-                    label.DrawHiddenValue(graphics, offsetLeft, offsetTop, zoom, stringFormat, 2, drawKey, m_lineColor)
+                    label.DrawHiddenValue(graphics, offsetLeft, offsetTop, zoom, stringFormat, HiddenStyleEnumeration.Blank, drawKey, m_lineColor)
                 Else
                     label.DrawHiddenValue(graphics, offsetLeft, offsetTop, zoom, stringFormat, Me.HiddenValueStyle, drawKey, m_lineColor)
                 End If
@@ -512,11 +512,11 @@ Public MustInherit Class BasicOperationsExercise
         Dim label As XLabel
 
         Select Case Me.HiddenValue
-            Case 0
+            Case HiddenValueEnumeration.Value1
                 hiddenKey = "value1"
-            Case 1
+            Case HiddenValueEnumeration.Value2
                 hiddenKey = "value2"
-            Case 2
+            Case HiddenValueEnumeration.Answer
                 hiddenKey = "answer"
         End Select
 
@@ -525,9 +525,9 @@ Public MustInherit Class BasicOperationsExercise
                 ' For division the substitution applies to the answer rather than to value2.
                 If Me.Orientation = OrientationEnumeration.Vertical And _
                     hiddenKey = "answer" And _
-                    Me.HiddenValueStyle = 0 Then
+                    Me.HiddenValueStyle = HiddenStyleEnumeration.Line Then
 
-                    label.DrawHiddenValue(graphics, offsetLeft, offsetTop, zoom, stringFormat, 2, drawKey, m_lineColor)
+                    label.DrawHiddenValue(graphics, offsetLeft, offsetTop, zoom, stringFormat, HiddenStyleEnumeration.Blank, drawKey, m_lineColor)
                 Else
                     label.DrawHiddenValue(graphics, offsetLeft, offsetTop, zoom, stringFormat, Me.HiddenValueStyle, drawKey, m_lineColor)
                 End If
