@@ -19,7 +19,7 @@ Public Class BasicDivisionExercise
     ''' The divisor must not be 0: the set never draws it and the editor refuses it.
     ''' </summary>
     Public Overrides Sub CalculateSolution()
-        Operation = 3 ' Division = 3
+        Operation = Enums.OperationsEnumeration.Division
         NumberGroup.Solution.DecimalValue = Decimal.Divide(NumberGroup.Numbers(0).DecimalValue, NumberGroup.Numbers(1).DecimalValue)
         ' The currency comes from the dividend only.
         NumberGroup.Solution.Currency = NumberGroup.Numbers(0).Currency

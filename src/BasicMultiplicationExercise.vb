@@ -7,7 +7,7 @@ Public Class BasicMultiplicationExercise
   End Sub
 
   Public Overrides Sub CalculateSolution()
-    Operation = 2 ' Multiplication = 2
+    Operation = Enums.OperationsEnumeration.Multiplication
     Dim Number1 As Math.Number = NumberGroup.Numbers(0)
     Dim Number2 As Math.Number = NumberGroup.Numbers(1)
     ' Decimal.Multiply throws OverflowException if the product is outside the Decimal range; for

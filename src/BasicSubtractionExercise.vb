@@ -16,7 +16,7 @@ Public Class BasicSubtractionExercise
     End Sub
 
     Public Overrides Sub CalculateSolution()
-        Operation = 1 ' Subtraction = 1
+        Operation = Enums.OperationsEnumeration.Subtraction
         NumberGroup.Solution.DecimalValue = NumberGroup.Numbers(0).DecimalValue - NumberGroup.Numbers(1).DecimalValue
         ' The currency comes from the minuend only.
         NumberGroup.Solution.Currency = NumberGroup.Numbers(0).Currency

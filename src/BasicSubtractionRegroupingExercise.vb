@@ -17,7 +17,7 @@ Public Class BasicSubtractionRegroupingExercise
     End Sub
 
     Public Overrides Sub CalculateSolution()
-        Operation = 1 ' Subtraction = 1
+        Operation = Enums.OperationsEnumeration.Subtraction
         Call New BasicSubtractionExercise(NumberGroup).CalculateSolution()
     End Sub
 
