@@ -263,9 +263,9 @@ Public MustInherit Class BasicOperations
       For Each exercise In Items
          ' Any other hidden value, such as the answer, keeps its own width.
          Select Case exercise.AcquireHiddenValue()
-            Case 0
+            Case HiddenValueEnumeration.Value1
                exercise.SetValue1LabelWidth(widestWidth)
-            Case 1
+            Case HiddenValueEnumeration.Value2
                exercise.SetValue2LabelWidth(widestWidth)
          End Select
       Next
