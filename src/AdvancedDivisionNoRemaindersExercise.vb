@@ -294,7 +294,7 @@ Public Class AdvancedDivisionNoRemaindersExercise
         MyBase.SetLocationLeft(left, columnWidth)
 
         If Orientation = OrientationEnumeration.Vertical Then
-            If ApplicationSettings.VerticalDivisionFormat = 0 Then
+            If ApplicationSettings.VerticalDivisionFormat = Enums.VerticalDivisionFormatEnumeration.Standard Then
                 SetLocationLeftVertical(left)
             Else
                 SetLocationLeftVerticalNonStandard(left)
@@ -408,7 +408,7 @@ Public Class AdvancedDivisionNoRemaindersExercise
         MyBase.SetLocationTop(top)
 
         If Orientation = OrientationEnumeration.Vertical Then
-            If ApplicationSettings.VerticalDivisionFormat = 0 Then
+            If ApplicationSettings.VerticalDivisionFormat = Enums.VerticalDivisionFormatEnumeration.Standard Then
                 SetLocationTopVertical(top)
             Else
                 SetLocationTopVerticalNonStandard(top)

@@ -268,7 +268,7 @@ Public Class AdvancedDivisionRemaindersExercise
 		If Me.Orientation = OrientationEnumeration.Vertical Then
 			' A VerticalDivisionFormat of 0 selects the standard bracket layout. Any other
 			' value selects the non-standard layout.
-			If ApplicationSettings.VerticalDivisionFormat = 0 Then
+			If ApplicationSettings.VerticalDivisionFormat = Enums.VerticalDivisionFormatEnumeration.Standard Then
 				Me.SetLocationLeftVertical(left)
 			Else
 				Me.SetLocationLeftVerticalNonStandard(left)
@@ -361,7 +361,7 @@ Public Class AdvancedDivisionRemaindersExercise
 	Public Overrides Sub SetLocationTop(ByVal top As Integer)
 		MyBase.SetLocationTop(top)
 		If Me.Orientation = OrientationEnumeration.Vertical Then
-			If ApplicationSettings.VerticalDivisionFormat = 0 Then
+			If ApplicationSettings.VerticalDivisionFormat = Enums.VerticalDivisionFormatEnumeration.Standard Then
 				Me.SetLocationTopVertical(top)
 			Else
 				Me.SetLocationTopVerticalNonStandard(top)
