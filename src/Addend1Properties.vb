@@ -21,8 +21,7 @@ Public Class Addend1Properties
     ''' All fields are value types, so MemberwiseClone gives an independent copy.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim bc As Addend1Properties = MyBase.MemberwiseClone()
-        Return bc
+        Return MyBase.MemberwiseClone()
     End Function
 
     <PropertyValidator(GetType(PropertyValidatorMinMax), New Object() {-9999999999999999L, 9999999999999999L}), Browsable(True)> Public Property RangeHigh() As Long

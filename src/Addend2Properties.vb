@@ -20,8 +20,7 @@ Public Class Addend2Properties
     ''' All fields are value types, so MemberwiseClone gives a fully independent copy.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim copy As Addend2Properties = DirectCast(Me.MemberwiseClone, Addend2Properties)
-        Return copy
+        Return DirectCast(Me.MemberwiseClone, Addend2Properties)
     End Function
 
     ''' <summary>

@@ -554,8 +554,7 @@ Public Class DividendProperties : Implements ICloneable
     ''' clone.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim newProperties As DividendProperties = CType(MemberwiseClone(), DividendProperties)
-        Return newProperties
+        Return CType(MemberwiseClone(), DividendProperties)
     End Function
 
     <Browsable(True)> _
@@ -689,8 +688,7 @@ Public Class DivisorProperties : Implements ICloneable
     Private _round As Boolean
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim newProperties As DivisorProperties = CType(MemberwiseClone(), DivisorProperties)
-        Return newProperties
+        Return CType(MemberwiseClone(), DivisorProperties)
     End Function
 
     <Browsable(True)> _

@@ -545,9 +545,7 @@ Public Class RemaindersDividendProperties
 	''' <summary>Makes a shallow copy of this object.</summary>
 	Public Function Clone() As Object Implements ICloneable.Clone
 		' A shallow copy is enough because every field is a value type.
-		Dim o As RemaindersDividendProperties = CType(Me.MemberwiseClone(), RemaindersDividendProperties)
-
-		Return o
+		Return CType(Me.MemberwiseClone(), RemaindersDividendProperties)
 	End Function
 #End Region
 
@@ -657,9 +655,7 @@ Public Class RemaindersDivisorProperties
 #Region "Methods - Public"
 	''' <summary>Makes a shallow copy of this object.</summary>
 	Public Function Clone() As Object Implements ICloneable.Clone
-		Dim o As RemaindersDivisorProperties = CType(Me.MemberwiseClone(), RemaindersDivisorProperties)
-
-		Return o
+		Return CType(Me.MemberwiseClone(), RemaindersDivisorProperties)
 	End Function
 #End Region
 

@@ -152,8 +152,7 @@ Public Class Angle
 
   Public Function Clone() As Object Implements ICloneable.Clone
         ' All fields are value types, so MemberwiseClone already gives an independent copy.
-        Dim _clone As Angle = MemberwiseClone()
-        Return _clone
+        Return MemberwiseClone()
     End Function
 
 #End Region

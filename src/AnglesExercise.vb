@@ -188,8 +188,7 @@ Public Class AnglesExercise
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String
-        Dim data As String = Me.ValueSet.Solution
-        Return data
+        Return Me.ValueSet.Solution
     End Function
 
     Public Overrides Sub SetAnswerLineVisibility(ByVal visible As Boolean)

@@ -113,9 +113,7 @@ Public Class AnglesValueSet
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
         'allow base class to handle simple copy
-        Dim item As AnglesValueSet = MyBase.MemberwiseClone()
-
-        Return item
+        Return MyBase.MemberwiseClone()
     End Function
 
 End Class

@@ -57,13 +57,9 @@ Imports VisualHint.SmartPropertyGrid
 #Region " Clone "
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim constant1 As BasicAdditionAddend1
-
         ' All fields are Long or enum values, so a memberwise copy shares no state with the
         ' original.
-        constant1 = CType(Me.MemberwiseClone, BasicAdditionAddend1)
-
-        Return constant1
+        Return CType(Me.MemberwiseClone, BasicAdditionAddend1)
 
     End Function
 

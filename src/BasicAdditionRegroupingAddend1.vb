@@ -24,9 +24,7 @@ Public Class BasicAdditionRegroupingAddend1
     ''' A shallow copy is enough because every field is a Long or an enum.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim retval As BasicAdditionRegroupingAddend1
-        retval = CType(MyBase.MemberwiseClone(), BasicAdditionRegroupingAddend1)
-        Return retval
+        Return CType(MyBase.MemberwiseClone(), BasicAdditionRegroupingAddend1)
     End Function
 
 #End Region

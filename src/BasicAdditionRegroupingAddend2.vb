@@ -30,9 +30,7 @@ Public Class BasicAdditionRegroupingAddend2
     ''' A shallow copy is enough because every field is a Long or an enum.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim retval As BasicAdditionRegroupingAddend2
-        retval = CType(MyBase.MemberwiseClone(), BasicAdditionRegroupingAddend2)
-        Return retval
+        Return CType(MyBase.MemberwiseClone(), BasicAdditionRegroupingAddend2)
     End Function
 
 #End Region

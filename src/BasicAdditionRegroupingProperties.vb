@@ -29,9 +29,7 @@ Public Class BasicAdditionRegroupingProperties
     ''' state with the original.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim retval As BasicAdditionRegroupingProperties
-        retval = CType(MyBase.MemberwiseClone(), BasicAdditionRegroupingProperties)
-        Return retval
+        Return CType(MyBase.MemberwiseClone(), BasicAdditionRegroupingProperties)
     End Function
 
 #End Region

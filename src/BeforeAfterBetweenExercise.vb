@@ -441,13 +441,9 @@ Public Class BeforeAfterBetweenValueSet : Implements System.ICloneable
 	Public Function Clone() As Object Implements System.ICloneable.Clone
 		'Use shallow copy as deep copy is not necessary
 
-		Dim valueSet As BeforeAfterBetweenValueSet
-
 		' All fields are Integers or Strings, so a memberwise copy shares nothing that can be
 		' changed.
-		valueSet = CType(MemberwiseClone(), BeforeAfterBetweenValueSet)
-
-		Return valueSet
+		Return CType(MemberwiseClone(), BeforeAfterBetweenValueSet)
 
 	End Function
 

@@ -526,9 +526,7 @@ Public Class CirclesValueSet
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' A shallow copy is enough because every field is a Decimal, an enum or an immutable
         ' String.
-        Dim item As CirclesValueSet = DirectCast(MemberwiseClone(), CirclesValueSet)
-
-        Return item
+        Return DirectCast(MemberwiseClone(), CirclesValueSet)
     End Function
 #End Region
 

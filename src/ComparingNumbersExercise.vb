@@ -259,7 +259,6 @@ Public Class ComparingNumbersValueSet
 	End Sub
 	Public Function Clone() As Object Implements ICloneable.Clone
 		' All fields are value types or an immutable string, so a shallow copy is independent.
-		Dim cnvs As ComparingNumbersValueSet = DirectCast(MemberwiseClone(), ComparingNumbersValueSet)
-		Return cnvs
+		Return DirectCast(MemberwiseClone(), ComparingNumbersValueSet)
 	End Function
 End Class

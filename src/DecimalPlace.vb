@@ -17,8 +17,7 @@ Public Class DecimalPlace
     End Property
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim clonedProperties As DecimalPlace = DirectCast(Me.MemberwiseClone(), DecimalPlace)
-        Return clonedProperties
+        Return DirectCast(Me.MemberwiseClone(), DecimalPlace)
     End Function
 
     Public Sub New()

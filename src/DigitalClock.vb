@@ -173,12 +173,8 @@ Public Class DigitalClock
     '--------------------------------
     Public Function Clone() As Object Implements System.ICloneable.Clone
 
-        Dim instance As DigitalClock
-
         ' The shallow copy shares the Font instance with the original.
-        instance = CType(MemberwiseClone(), DigitalClock)
-
-        Return instance
+        Return CType(MemberwiseClone(), DigitalClock)
 
     End Function 'Clone
 

@@ -33,7 +33,6 @@ Public Class EditorChecklistItem
     ''' Strings are immutable, so sharing the Value reference leaves the copy independent.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim clonedProperties As EditorChecklistItem = DirectCast(Me.MemberwiseClone(), EditorChecklistItem)
-        Return clonedProperties
+        Return DirectCast(Me.MemberwiseClone(), EditorChecklistItem)
     End Function
 End Class

@@ -540,9 +540,7 @@ Public Class ExpandedNotationValueSet
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' A shallow copy is enough: every field is a String, Decimal or Boolean, so the copy
         ' shares no mutable state.
-        Dim cloned As ExpandedNotationValueSet = CType(Me.MemberwiseClone(), ExpandedNotationValueSet)
-
-        Return cloned
+        Return CType(Me.MemberwiseClone(), ExpandedNotationValueSet)
     End Function
 
 #End Region

@@ -152,9 +152,7 @@ Public Class ExponentsValueSet
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
         'memberwise clone
-        Dim e As ExponentsValueSet = CType(Me.MemberwiseClone(), ExponentsValueSet)
-        'return the cloned object
-        Return e
+        Return CType(Me.MemberwiseClone(), ExponentsValueSet)
     End Function
 
 #End Region

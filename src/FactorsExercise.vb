@@ -189,8 +189,7 @@ Public Class FactorsExercise
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String
-        Dim solutionEquation As String = _valueSet.Solution
-        Return solutionEquation
+        Return _valueSet.Solution
     End Function
 
     Public Overrides Sub SetAnswerLineVisibility(ByVal visible As Boolean)

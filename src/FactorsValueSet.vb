@@ -94,8 +94,7 @@ Public Class FactorsValueSet
     ''' String.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim v As FactorsValueSet = DirectCast(MemberwiseClone, FactorsValueSet)
-        Return v
+        Return DirectCast(MemberwiseClone, FactorsValueSet)
     End Function
 
 #End Region

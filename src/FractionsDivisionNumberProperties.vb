@@ -52,8 +52,7 @@ Imports ZallaLor.MathResourceStudio.Enums
     Public Function Clone() As Object Implements System.ICloneable.Clone
 
         ' A memberwise copy is complete here because every field is a value type.
-        Dim numberProp As FractionsDivisionNumberProperties = CType(Me.MemberwiseClone(), FractionsDivisionNumberProperties)
-        Return numberProp
+        Return CType(Me.MemberwiseClone(), FractionsDivisionNumberProperties)
 
     End Function
 

@@ -20,9 +20,7 @@ Public Class FractionsMultiplicationNumberProperties
     Private _rangeLow As Integer = 1
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim generator As FractionsMultiplicationNumberProperties
-        generator = MemberwiseClone()
-        Return generator
+        Return MemberwiseClone()
     End Function
     <Browsable(True)> _
     <PropertyValueDisplayedAs("", "")> _

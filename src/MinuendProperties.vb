@@ -18,10 +18,7 @@ Public Class MinuendProperties
    ''' independent. A reference-type field added later would be shared with the original.
    ''' </summary>
    Public Function Clone() As Object Implements System.ICloneable.Clone
-      Dim clonedProperties As MinuendProperties
-
-      clonedProperties = CType(Me.MemberwiseClone(), MinuendProperties)
-      Return clonedProperties
+      Return CType(Me.MemberwiseClone(), MinuendProperties)
    End Function
 
    Private _rangeHigh As Long = 99
@@ -132,10 +129,7 @@ Public Class SubtrahendProperties
    Implements ICloneable
 
    Public Function Clone() As Object Implements System.ICloneable.Clone
-      Dim clonedProperties As SubtrahendProperties
-
-      clonedProperties = CType(Me.MemberwiseClone(), SubtrahendProperties)
-      Return clonedProperties
+      Return CType(Me.MemberwiseClone(), SubtrahendProperties)
    End Function
 
    Private _rangeHigh As Long = 99

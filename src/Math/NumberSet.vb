@@ -175,8 +175,7 @@ Namespace Math
             For index = digitArray.Length - 1 To 0 Step -1
                 sb.Append(CStr(digitArray(index)))
             Next
-            Dim result As Long = CLng(sb.ToString)
-            Return result
+            Return CLng(sb.ToString)
         End Function
 
         ''' <summary>

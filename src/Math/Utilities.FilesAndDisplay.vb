@@ -337,7 +337,6 @@ Partial Module Utilities
 
     Public Function GetStringHeight(ByVal [text] As String, ByVal font As Font, ByVal width As Integer) As Integer
         If font Is Nothing Then Return 0
-        Dim stringHeight As Integer
         Dim objStringFormat As StringFormat = StringFormat.GenericDefault
         objStringFormat.Alignment = StringAlignment.Near
         objStringFormat.LineAlignment = StringAlignment.Near
@@ -355,8 +354,7 @@ Partial Module Utilities
         End Try
         objStringFormat.Dispose()
 
-        stringHeight = CInt(objMeasurement.Height)
-        Return stringHeight
+        Return CInt(objMeasurement.Height)
     End Function
     Public Function GetSingleLineStringHeight(ByVal [text] As String, ByVal font As Font) As Integer
         If font Is Nothing Then Return 0
@@ -561,7 +559,6 @@ Partial Module Utilities
 #Region " COLORS "
 
     Public Function ChangeColorBrightness(ByVal color As Drawing.Color, ByVal modify As Integer) As Drawing.Color
-        Dim result As Drawing.Color
         Try
             Dim alpha As Integer
             Dim red As Integer
@@ -594,8 +591,7 @@ Partial Module Utilities
             End If
             ' Each channel is clamped to 0..255 and alpha is kept. For example, (200, 100, 10)
             ' with +80 becomes (255, 180, 90), and with -20 becomes (180, 80, 0).
-            result = Drawing.Color.FromArgb(alpha, red, green, blue)
-            Return result
+            Return Drawing.Color.FromArgb(alpha, red, green, blue)
         Catch exArg As ArgumentException
 
             '(Silent failure -- return original color)
@@ -615,8 +611,7 @@ Partial Module Utilities
     Public Function GetFontHeight(ByVal font As Font) As Integer
         'This gets the font height at the current system dpi,
         'whatever it might be
-        Dim fontHeight As Integer = CInt(font.GetHeight(MyGraphics))
-        Return fontHeight
+        Return CInt(font.GetHeight(MyGraphics))
     End Function
 
 #End Region
@@ -624,7 +619,6 @@ Partial Module Utilities
 #Region " GET FONT WITH STYLE "
 
     Public Function GetFontWithSafeStyle(ByVal fontName As String, ByVal size As Single, ByVal style As FontStyle) As Font
-        Dim objFont As Font = Nothing
         ' The FontFamily constructor throws ArgumentException when fontName is not installed.
         Dim objFontFamily As FontFamily = New FontFamily(fontName)
         Dim safeStyle As FontStyle
@@ -659,8 +653,7 @@ Partial Module Utilities
         ' If the family offers none of the tried styles, safeStyle is still 0, which is
         ' Regular.
         objFontFamily.Dispose()
-        objFont = New Font(fontName, size, safeStyle)
-        Return objFont
+        Return New Font(fontName, size, safeStyle)
     End Function
 
 #End Region

@@ -143,8 +143,7 @@ Friend Module Utilities
 
         ' NextDouble lies in [0, 1) and CLng rounds to nearest, so both limits can come out; 1 to
         ' 3 yields 1, 2 or 3.
-        Dim randomNumber As Long = CLng((topRange - bottomRange) * MyRandom.NextDouble() + bottomRange)
-        Return randomNumber
+        Return CLng((topRange - bottomRange) * MyRandom.NextDouble() + bottomRange)
 
     End Function
 
