@@ -147,7 +147,7 @@ Public MustInherit Class BasicOperationsExercise
         label.Alignment = StringAlignment.Near
         ' Marks the answer so AdjustLocationLeft also moves its hidden value span. No other
         ' label sets this.
-        label.HiddenValue = 2
+        label.HiddenValue = HiddenValueEnumeration.Answer
         Me.Labels.Add(label, "answer")
     End Sub
 
@@ -415,9 +415,9 @@ Public MustInherit Class BasicOperationsExercise
 
         For Each label In Me.Labels
             label.Left += leftAdjustment
-            ' Only the horizontal answer label has HiddenValue 2, so only its hidden span is
+            ' Only the horizontal answer label has HiddenValue Answer, so only its hidden span is
             ' moved with it.
-            If label.HiddenValue = 2 Then
+            If label.HiddenValue = HiddenValueEnumeration.Answer Then
                 label.HiddenValueX1 += leftAdjustment
                 label.HiddenValueX2 += leftAdjustment
             End If

@@ -482,7 +482,7 @@ Public Class XLabel
         End If
         DrawZoomedText(graphics, newFont, brush, newRect, stringFormat, zoom)
 
-        ' When HiddenValue is 2, the marker spans HiddenValueX1 to HiddenValueX2, which are
+        ' When HiddenValue is Answer, the marker spans HiddenValueX1 to HiddenValueX2, which are
         ' unzoomed like Left, instead of the label's own box.
         If _HiddenValue = HiddenValueEnumeration.Answer Then
             Dim newHiddenValueX1 As Integer = CInt(_HiddenValueX1 * zoom - offsetLeft)
