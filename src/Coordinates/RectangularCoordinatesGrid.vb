@@ -55,7 +55,7 @@ Namespace Coordinates
             Dim column As Column
             Dim i, j As Integer
             Dim row As Row
-            Dim k, l As Integer
+            Dim k As Integer
 
             For i = 0 To numberOfColumns - 1
                 column = New Column()

@@ -331,7 +331,6 @@ Namespace Fractions
 		''' </summary>
 		Private Sub SetAnswerLines()
 			Dim Width As Integer
-			Dim ExerciseWithMaxWidth As Items.Exercise
 
 			Dim ShowAnswerLines As Boolean = Me.AnswerLine
 			Dim MaxWidth As Integer

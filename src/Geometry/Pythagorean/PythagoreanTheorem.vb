@@ -212,7 +212,7 @@ Namespace Geometry.Pythagorean
 #Region " Data Subs "
         Public Overrides Sub GenerateNewData()
             Dim valueSet As PythagoreanTheoremValueSet
-            Dim i, tryCount, stopCount, heightLow, heightHigh, widthLow, widthHigh, _
+            Dim i, tryCount, heightLow, heightHigh, widthLow, widthHigh, _
                 unitLow, unitHigh As Integer
             Dim rnd As New Random
             ' Get min & max values
