@@ -496,7 +496,7 @@ Namespace AdvancedOps
             ' The Double power is rounded by CDec, so 0.1 ^ 2 becomes exactly 0.01. For example,
             ' 47 with 2 places gives 0.47.
             Dim round As Decimal = CDec(0.1 ^ decimalPlace)
-            Dim dvalue As Decimal = CDec(value * round)
+            Dim dvalue As Decimal = value * round
             Dim number As String = Math.Utilities.FormatNumber(dvalue, decimalPlace, False)
             Return number
         End Function

@@ -73,21 +73,21 @@ Public Class PatternsEditor
         Dim fs As IO.FileStream = Nothing
         Dim retVal As String = CreateFileStreamWrite(fs, filePath)
         If retVal <> String.Empty Then
-            ShowErrorMessage(CStr(My.Resources.MessageAppSettingsFileNotAccessed) & retVal)
+            ShowErrorMessage(My.Resources.MessageAppSettingsFileNotAccessed & retVal)
             Return False
         End If
 
         Dim writer As XmlTextWriter = Properties.XmlUtilities.GetXmlTextWriter(fs)
         If writer Is Nothing Then
             fs.Close()
-            ShowErrorMessage(CStr(My.Resources.MessageAppSettingsFileNotWrittenTo))
+            ShowErrorMessage(My.Resources.MessageAppSettingsFileNotWrittenTo)
             Return False
         End If
 
         writer.Formatting = Formatting.Indented
         writer.Indentation = 4
         writer.WriteStartDocument()
-        writer.WriteComment(CStr(My.Resources.MessageXMLWarning))
+        writer.WriteComment(My.Resources.MessageXMLWarning)
         writer.WriteStartElement("MultipleOperationsPatterns", "http://www.zallalor.com")
 
         ' FileIsMatch checks the activity of the Info block.

@@ -172,11 +172,11 @@ Namespace Algebra
 
             Dim textBrush As New SolidBrush(Me.Color)
             Dim left, top, width, height As Single
-            Dim textFont As New Font(Me.Font.Name, CType((Me.Font.Size * zoom), Single), Me.Font.Style)
-            left = CType(((Me.Left * zoom) - offsetLeft), Single)
-            top = CType(((Me.Top * zoom) - offsetTop), Single)
-            width = CType((Me.Width * zoom), Single)
-            height = CType((Me.Height * zoom), Single)
+            Dim textFont As New Font(Me.Font.Name, Me.Font.Size * zoom, Me.Font.Style)
+            left = (Me.Left * zoom) - offsetLeft
+            top = (Me.Top * zoom) - offsetTop
+            width = Me.Width * zoom
+            height = Me.Height * zoom
             Dim location As New RectangleF(left, top, width, height)
 
             ' Changes the caller's StringFormat, and the alignment stays Near after this call.

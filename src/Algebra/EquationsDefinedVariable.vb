@@ -675,7 +675,7 @@ Public Class EquationsDefinedVariable
         Dim multiplicativeFactor As Decimal = CDec(Pow(0.1, decimalPlace))
 
         'Creates the decimal by taking the small multiplicative factor and multiplying by the random number
-        Dim number As Decimal = CDec(CDec(value) * multiplicativeFactor)
+        Dim number As Decimal = CDec(value) * multiplicativeFactor
 
         'gets the number formatted to the given decimal places
         Dim strNumber As String = Math.Utilities.FormatNumber(number, decimalPlace, False)

@@ -331,7 +331,7 @@ Namespace Algebra
                     ParseValue = ParseValue.Replace(",", ".")
                 End If
                 mp.Expression = ParseValue
-                Dim s As String = CStr(mp.ValueAsString)
+                Dim s As String = mp.ValueAsString
                 Dim dSolutionValue As Decimal
                 ' The parser result is read back as text. Text that Decimal cannot parse is
                 ' handled like the caught errors: the item is marked invalid, SolutionValue is 0,

@@ -562,7 +562,7 @@ Public Class NumberProblems
         Dim exercise As ZallaLor.MathResourceStudio.Items.Exercise
         ' Copies are collected first because both source lists are cleared before being refilled.
         For pos = 0 To Me.ValueSets.Count - 1
-            index = CInt(list.Item(pos))
+            index = list.Item(pos)
             temp.Add(CType(Me.ValueSets.Item(index).Clone(), NumberProblemsValueSet))
             tempItems.Add(CType(Me.Items.Item(index).Clone(), ZallaLor.MathResourceStudio.Items.Exercise))
         Next

@@ -32,7 +32,7 @@ Namespace Algebra
         Private Sub MyEditor_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
             Me.TextBox1.Focus()
             Me.TextBox1.SelectionStart = 0
-            Me.TextBox1.SelectionLength = CInt(Me.TextBox1.Text.Length)
+            Me.TextBox1.SelectionLength = Me.TextBox1.Text.Length
         End Sub
 
         ''' <summary>

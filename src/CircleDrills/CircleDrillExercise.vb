@@ -213,7 +213,7 @@ Public Class CircleDrillExercise
             m_TargetLabel.Top = CType(innerTop + (Me.Diameter \ 2) - (m_TargetLabel.Height * 0.1), Integer)
         Else ' all other functions
             m_TargetLabel.Top = CType(innerTop + (Me.Diameter \ 2) - (m_TargetLabel.Height * 0.8), Integer)
-            m_OperandLabel.Top = innerTop + CType((Me.Diameter \ 2), Integer)
+            m_OperandLabel.Top = innerTop + (Me.Diameter \ 2)
         End If
 
 
@@ -381,7 +381,7 @@ Public Class CircleDrillExercise
         If graphics Is Nothing Then Throw New ArgumentNullException("graphics")
         If stringFormat Is Nothing Then Throw New ArgumentNullException("stringFormat")
 
-        Dim rect As RectangleF = New RectangleF((Me.Left + CType(Me.ExerciseNumberingAreaWidth, Integer)) * zoom - offsetLeft, _
+        Dim rect As RectangleF = New RectangleF((Me.Left + Me.ExerciseNumberingAreaWidth) * zoom - offsetLeft, _
             Me.Top * zoom - offsetTop, Me.Diameter * zoom, Me.Diameter * zoom)
         ' If the ring image fails to draw, the numbers are still drawn.
         Try

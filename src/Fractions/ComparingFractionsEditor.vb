@@ -13,7 +13,7 @@ Public Class ComparingFractionsEditor
         ' value instead of appending to it.
         txtWhl1.Focus()
         txtWhl1.SelectionStart = 0
-        txtWhl1.SelectionLength = CInt(txtWhl1.Text.Length)
+        txtWhl1.SelectionLength = txtWhl1.Text.Length
 
     End Sub
 

@@ -295,7 +295,7 @@ Inherits DocData.ExerciseSet
 						integer2 = denominator1
 					End If
 					'Force no fraction answer
-					integer2 = CInt(integer2 \ denominator1) * denominator1
+					integer2 = (integer2 \ denominator1) * denominator1
 				Else
 					integer2 = randy2.Next(low, high + 1)
 				End If

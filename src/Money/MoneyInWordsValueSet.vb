@@ -295,34 +295,34 @@ Namespace Money
                         divider = " "
                     End If
 
-                    Return tens(divisor) & divider & IntegerValueToWords(CLng(amount Mod 10))
+                    Return tens(divisor) & divider & IntegerValueToWords(amount Mod 10)
 
                 Case MIN_HUNDREDS To (MAX_HUNDREDS)
                     ' With the conjunction, 305 gives "three hundred and five ". Without it, 305
                     ' gives "three hundred five ".
                     If (Me.ConjunctionHundreds = True) AndAlso (amount Mod 100 <> 0) Then
                         Return IntegerValueToWords(amount \ MIN_HUNDREDS) & "hundred and " & _
-                                                   IntegerValueToWords(CLng(amount Mod 100))
+                                                   IntegerValueToWords(amount Mod 100)
                     Else
                         Return IntegerValueToWords(amount \ MIN_HUNDREDS) & "hundred " & _
-                                                   IntegerValueToWords(CLng(amount Mod 100))
+                                                   IntegerValueToWords(amount Mod 100)
                     End If
 
                 Case (MIN_THOUSANDS) To (MAX_THOUSANDS)
                     Return IntegerValueToWords(amount \ MIN_THOUSANDS) & "thousand " & _
-                                               IntegerValueToWords(CLng(amount Mod MIN_THOUSANDS))
+                                               IntegerValueToWords(amount Mod MIN_THOUSANDS)
 
                 Case (MIN_MILLIONS) To (MAX_MILLIONS)
                     Return IntegerValueToWords(amount \ MIN_MILLIONS) & "million " & _
-                                               IntegerValueToWords(CLng(amount Mod MIN_MILLIONS))
+                                               IntegerValueToWords(amount Mod MIN_MILLIONS)
 
                 Case (MIN_BILLIONS) To (MAX_BILLIONS)
                     Return IntegerValueToWords(amount \ MIN_BILLIONS) & "billion " & _
-                                               IntegerValueToWords(CLng(amount Mod MIN_BILLIONS))
+                                               IntegerValueToWords(amount Mod MIN_BILLIONS)
 
                 Case (MIN_TRILLIONS) To (MAX_TRILLIONS)
                     Return IntegerValueToWords(amount \ MIN_TRILLIONS) & "trillion " & _
-                                               IntegerValueToWords(CLng(amount Mod MIN_TRILLIONS))
+                                               IntegerValueToWords(amount Mod MIN_TRILLIONS)
 
                 Case Else
                     Return CStr(amount)

@@ -125,9 +125,9 @@ Namespace Money
                 iterator.Current.MoveToFirstAttribute()
                 Me.Active = CBool(iterator.Current.Value)
                 iterator.Current.MoveToNextAttribute()
-                Me.Name = CStr(iterator.Current.Value)
+                Me.Name = iterator.Current.Value
                 iterator.Current.MoveToNextAttribute()
-                Me.Gender = CStr(iterator.Current.Value).ToLower(CultureInfo.InvariantCulture)
+                Me.Gender = iterator.Current.Value.ToLower(CultureInfo.InvariantCulture)
             End If
         End Sub
 

@@ -350,7 +350,7 @@ Public Class ShoppersEditor
         ' CreateFileStreamWrite returns an empty string on success and otherwise the reason for
         ' failure.
         If retVal <> String.Empty Then
-            ShowErrorMessage(CStr(My.Resources.MessageAppSettingsFileNotAccessed) & retVal)
+            ShowErrorMessage(My.Resources.MessageAppSettingsFileNotAccessed & retVal)
             Return False
         End If
 
@@ -358,16 +358,16 @@ Public Class ShoppersEditor
         Dim writer As XmlTextWriter = Properties.XmlUtilities.GetXmlTextWriter(fs)
 
         If writer Is Nothing Then
-            ShowErrorMessage(CStr(My.Resources.MessageAppSettingsFileNotWrittenTo & retVal))
+            ShowErrorMessage(My.Resources.MessageAppSettingsFileNotWrittenTo & retVal)
             Return False
         End If
 
         writer.Formatting = Formatting.Indented
         writer.Indentation = 4
         writer.WriteStartDocument()
-        writer.WriteComment(CStr(My.Resources.TextCompanyWebsite))
-        writer.WriteComment(CStr(My.Resources.TextCompanyEmail))
-        writer.WriteComment(CStr(My.Resources.MessageXMLWarning))
+        writer.WriteComment(My.Resources.TextCompanyWebsite)
+        writer.WriteComment(My.Resources.TextCompanyEmail)
+        writer.WriteComment(My.Resources.MessageXMLWarning)
 
         ' The root name is the file type that OpenCollection checks with FileIsMatch.
         writer.WriteStartElement("ShoppersCollection", "http://www.zallalor.com")

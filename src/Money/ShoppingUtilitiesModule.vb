@@ -81,7 +81,7 @@ Namespace Money
                         "nine", "ten", "eleven", "twelve", "thirteen", "fourteen", "fifteen", _
                         "sixteen", "seventeen", "eighteen", "nineteen"}
                     ' The array starts at "one", which is why the index is number - 1.
-                    Return CStr(oneDigitNumbers(number - 1))
+                    Return oneDigitNumbers(number - 1)
                 Case Else
                     Return CStr(number)
             End Select

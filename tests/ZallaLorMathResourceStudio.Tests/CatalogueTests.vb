@@ -74,7 +74,7 @@ Public Class CatalogueTests
                 Dim valueSet As Geometry.PerimeterAreaValueSet = perimeterArea.ValueSets(i)
                 Dim base As Decimal = Convert.ToInt32(valueSet.ShapeWidth * valueSet.ValuesAdjustment) * scale
                 Dim height As Decimal = Convert.ToInt32(valueSet.ShapeHeight * valueSet.ValuesAdjustment) * scale
-                Dim side As Decimal = CDec(System.Math.Round(System.Math.Sqrt(CDbl((base / 2) ^ 2 + height ^ 2)), If(scale = 1D, 0, 2)))
+                Dim side As Decimal = CDec(System.Math.Round(System.Math.Sqrt((base / 2) ^ 2 + height ^ 2), If(scale = 1D, 0, 2)))
                 Dim solution As String = DirectCast(perimeterArea.Items(i), ExerciseItem).AcquireFormattedSolution()
                 Assert.Equal(base + 2 * side, Decimal.Parse(solution.Substring(2).Split(" "c)(0)))
             Next

@@ -117,7 +117,7 @@ Namespace Geometry.Pythagorean
             mainProp.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook
             ' The row height is one row per displayed value, so the three unit sizes get three
             ' rows.
-            mainProp.Property.HeightMultiplier = CType(mainProp.Property.Value.GetDisplayedValues, String()).Length
+            mainProp.Property.HeightMultiplier = mainProp.Property.Value.GetDisplayedValues.Length
             mainProp.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             mainProp.Property.Comment = "Adjusts the relative size of the values representing the polygon dimensions."
 
