@@ -300,12 +300,12 @@ Namespace Money
                 Case MIN_HUNDREDS To (MAX_HUNDREDS)
                     ' With the conjunction, 305 gives "three hundred and five ". Without it, 305
                     ' gives "three hundred five ".
-                    If (Me.ConjunctionHundreds = True) AndAlso (amount Mod 100 <> 0) Then
+                    If (Me.ConjunctionHundreds = True) AndAlso (amount Mod MIN_HUNDREDS <> 0) Then
                         Return IntegerValueToWords(amount \ MIN_HUNDREDS) & "hundred and " & _
-                                                   IntegerValueToWords(amount Mod 100)
+                                                   IntegerValueToWords(amount Mod MIN_HUNDREDS)
                     Else
                         Return IntegerValueToWords(amount \ MIN_HUNDREDS) & "hundred " & _
-                                                   IntegerValueToWords(amount Mod 100)
+                                                   IntegerValueToWords(amount Mod MIN_HUNDREDS)
                     End If
 
                 Case (MIN_THOUSANDS) To (MAX_THOUSANDS)
