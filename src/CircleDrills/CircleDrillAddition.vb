@@ -434,9 +434,9 @@ Namespace CircleDrills
             Dim vset As CircleDrillValueSet
             For Each vset In ValueSets
 
-                ' Operation is set to 0 on every set, including sets read from a file, before the
+                ' Operation is set to Addition on every set, including sets read from a file, before the
                 ' solution is recalculated.
-                vset.Operation = 0
+                vset.Operation = Enums.OperationsEnumeration.Addition
                 vset.CalculateSolution()
 
             Next
@@ -457,7 +457,7 @@ Namespace CircleDrills
             Dim i As Integer
             For i = 0 To ValueSets.Count - 1
 
-                Dim excOne As New CircleDrillExercise(ValueSets(i), 0)
+                Dim excOne As New CircleDrillExercise(ValueSets(i), Enums.OperationsEnumeration.Addition)
 
                 ' ExerciseIndex records the position in ValueSets. EditItem uses it to pick the
                 ' answer bank entry.

@@ -109,13 +109,13 @@ Public Class CircleDrillExercise
 
         ' Any other operation value leaves the operand label text unchanged.
         Select Case Me.Operation
-            Case 0 ' Addition
+            Case Enums.OperationsEnumeration.Addition
                 m_OperandLabel.Text = My.Resources.SymbolAddition
-            Case 1 ' Subtraction
+            Case Enums.OperationsEnumeration.Subtraction
                 m_OperandLabel.Text = My.Resources.SymbolSubtraction
-            Case 2 ' Multiplication
+            Case Enums.OperationsEnumeration.Multiplication
                 m_OperandLabel.Text = My.Resources.SymbolMultiplication
-            Case 3 ' Division
+            Case Enums.OperationsEnumeration.Division
                 m_OperandLabel.Text = Math.Utilities.GetHorizontalDivisionFormat()
         End Select
         m_OperandLabel.Font = font
@@ -208,7 +208,7 @@ Public Class CircleDrillExercise
         ' target starts just above it. For other operations, the target sits above the centre and
         ' the operand starts at the centre. With Diameter 200 and height 20, the target's Top is
         ' top + 100 - 16 = top + 84.
-        If Me.Operation = 3 Then ' division 
+        If Me.Operation = Enums.OperationsEnumeration.Division Then
             m_OperandLabel.Top = CType(innerTop + (Me.Diameter \ 2) - (m_OperandLabel.Height * 0.9), Integer)
             m_TargetLabel.Top = CType(innerTop + (Me.Diameter \ 2) - (m_TargetLabel.Height * 0.1), Integer)
         Else ' all other functions

@@ -308,7 +308,7 @@ Inherits DocData.ExerciseSet
         For Each valueSet In Me.ValueSets
             ' Set before CalculateSolution so the solution is computed with this operation,
             ' including for sets loaded from a file.
-            valueSet.Operation = 1
+            valueSet.Operation = OperationsEnumeration.Subtraction
             valueSet.CalculateSolution()
         Next
 
@@ -324,7 +324,7 @@ Inherits DocData.ExerciseSet
         Dim i As Integer
         For i = 0 To ValueSets.Count - 1
             Dim exercise As CircleDrillExercise
-            exercise = New CircleDrillExercise(Me.ValueSets.Item(i), 1)
+            exercise = New CircleDrillExercise(Me.ValueSets.Item(i), OperationsEnumeration.Subtraction)
             exercise.ExerciseIndex = i
 
             Me.Items.Add(exercise)

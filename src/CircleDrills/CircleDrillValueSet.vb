@@ -44,17 +44,17 @@ Public Class CircleDrillValueSet
     Public Sub CalculateSolution()
 
         Select Case Operation
-            Case 0 ' Addition
+            Case Enums.OperationsEnumeration.Addition
                 For i As Integer = 0 To _values.Length - 1
                     Me._solutions(i) = Target + _values(i)
                 Next
 
-            Case 1 ' Subtraction
+            Case Enums.OperationsEnumeration.Subtraction
                 For i As Integer = 0 To _values.Length - 1
                     Me._solutions(i) = Target - _values(i)
                 Next
 
-            Case 2 ' Multiplication
+            Case Enums.OperationsEnumeration.Multiplication
                 For i As Integer = 0 To _values.Length - 1
                     Me._solutions(i) = Target * _values(i)
                 Next
@@ -62,7 +62,7 @@ Public Class CircleDrillValueSet
             ' For division, each entered value becomes the answer on the first call, and the shown
             ' value becomes answer × Target. With Target 4 and value 3, the ring shows 12 and the
             ' answer is 3; after Target is edited to 5, the next call shows 15 and keeps 3.
-            Case 3 ' Division
+            Case Enums.OperationsEnumeration.Division
                 If Not _answersTaken Then
                     For i As Integer = 0 To _values.Length - 1
                         Me._solutions(i) = _values(i)
@@ -92,7 +92,7 @@ Public Class CircleDrillValueSet
             writer.WriteAttributeString("target", Target.ToString(CultureInfo.InvariantCulture))
             ' For division, the stored answers are written, because they are the values originally
             ' entered. Reloading then calling CalculateSolution rebuilds the same dividends.
-            If Me.Operation = 3 Then
+            If Me.Operation = Enums.OperationsEnumeration.Division Then
                 For i As Integer = 0 To _values.Length - 1
                     writer.WriteElementString("value", _solutions(i).ToString(CultureInfo.InvariantCulture))
                 Next
