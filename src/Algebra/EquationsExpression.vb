@@ -436,14 +436,14 @@ Namespace Algebra
             _answerGroup = New ComponentGroup
 
             Select Case VariableSide
-                Case 0 'Expression = solution
+                Case VariableSideEnumeration.LeftSide 'Expression = solution
                     AddDisplayComponents()
                     Dim dc As New DisplayComponent(AlgebraComponentTypeEnumeration.SymbolEquivalent, "=")
                     dc.Symbol = True
                     _solutionGroup.NonFractionalComponents.Add(dc)
                     dc = New DisplayComponent(AlgebraComponentTypeEnumeration.Solution, Solution)
                     _solutionGroup.NonFractionalComponents.Add(dc)
-                Case 1 'Solution = expression
+                Case VariableSideEnumeration.RightSide 'Solution = expression
                     Dim dc As New DisplayComponent(AlgebraComponentTypeEnumeration.Solution, Solution)
                     _solutionGroup.NonFractionalComponents.Add(dc)
                     dc = New DisplayComponent(AlgebraComponentTypeEnumeration.SymbolEquivalent, "=")
@@ -698,7 +698,7 @@ Namespace Algebra
         Public Sub SetLocationLeft(ByVal left As Integer, ByVal numberingWidth As Integer, ByVal spacing As Integer, ByVal columnWidth As Integer)
             Dim currentLeft As Integer = left + numberingWidth + spacing
             Select Case VariableSide
-                Case 0
+                Case VariableSideEnumeration.LeftSide
                     For Each pg As ComponentGroup In DisplayGroups
                         pg.SetLocationLeft(currentLeft)
                         currentLeft += pg.Width
@@ -706,7 +706,7 @@ Namespace Algebra
                     Next
                     _solutionGroup.SetLocationLeft(currentLeft)
                     currentLeft += _solutionGroup.Width
-                Case 1
+                Case VariableSideEnumeration.RightSide
                     _solutionGroup.SetLocationLeft(currentLeft)
                     currentLeft += _solutionGroup.Width
                     For Each pg As ComponentGroup In DisplayGroups

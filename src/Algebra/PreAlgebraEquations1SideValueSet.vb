@@ -188,8 +188,8 @@ Public Class PreAlgebraEquations1SideValueSet
       x = Utilities.NumberToCurrentCultureFormat(_number)
       y = factor + _variableLetter
     End If
-    ' Side 0 puts the operation left of the equals sign. Any other value mirrors the equation.
-    If _variableSide = 0 Then
+    ' The Left side puts the operation left of the equals sign. Any other value mirrors the equation.
+    If _variableSide = PreAlgebraVariableSideEnumeration.Left Then
       Me._expression = x + " " + operationSymbol + " " + y + " " + _
         My.Resources.SymbolEquivalent + " " + secondPart
     Else
