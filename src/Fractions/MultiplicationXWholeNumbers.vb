@@ -222,7 +222,7 @@ Inherits DocData.ExerciseSet
 		Dim randy2 As New Random(CInt(DateTime.Now.Ticks Mod 2147483647))
         ' Denominators are drawn from this array through GetRandomCounter200 rather than from
         ' randy2.
-        Dim ratingSet() As Integer = GetRandomIntegerArray(Me.Denominators, 200)
+        Dim denominatorPool() As Integer = GetRandomIntegerArray(Me.Denominators, 200)
 		Dim denominator1 As Integer
 		Dim numerator1 As Integer
 		Dim integer1 As Integer
@@ -235,7 +235,7 @@ Inherits DocData.ExerciseSet
 		Dim fraction1 As Fraction
 		Dim fraction2 As Fraction
 		'Range
-		Dim counterTimesTangoTwo As Integer
+		Dim exerciseTask As Integer
 		Dim low As Integer = Me.RangeLow
 		Dim high As Integer = Me.RangeHigh
 		' Random.Next(low, high + 1) throws when low exceeds high + 1, so low is checked against
@@ -263,14 +263,14 @@ Inherits DocData.ExerciseSet
 					Case MultiplicationTaskEnumeration.FractionsOfWholeNumbers
 						' Random.Next(1, denominator1) gives 1 to denominator1 - 1, so the
 						' fraction is proper and nonzero. A denominator of 1 yields 1/1.
-						counterTimesTangoTwo = 0
+						exerciseTask = 0
 					Case MultiplicationTaskEnumeration.WholeNumbersXFractions
-						counterTimesTangoTwo = 1
+						exerciseTask = 1
 					Case MultiplicationTaskEnumeration.Mixed
-						counterTimesTangoTwo = randy2.Next(2)
+						exerciseTask = randy2.Next(2)
 				End Select
 				'Denominator
-				denominator1 = ratingSet(GetRandomCounter200())
+				denominator1 = denominatorPool(GetRandomCounter200())
                 'Numerator
                 numerator1 = randy2.Next(1, denominator1)
                 'Integers
@@ -304,8 +304,8 @@ Inherits DocData.ExerciseSet
 
                 'Check for duplicates
 				For k As Integer = 0 To j - 1
-					If (counterTimesTangoTwo = 0 AndAlso fraction1 = Me.ValueSets.Item(k).Fraction1 AndAlso fraction2 = Me.ValueSets.Item(k).Fraction2) _
-					OrElse (counterTimesTangoTwo <> 0 AndAlso fraction2 = Me.ValueSets.Item(k).Fraction1 AndAlso fraction1 = Me.ValueSets.Item(k).Fraction2) Then
+					If (exerciseTask = 0 AndAlso fraction1 = Me.ValueSets.Item(k).Fraction1 AndAlso fraction2 = Me.ValueSets.Item(k).Fraction2) _
+					OrElse (exerciseTask <> 0 AndAlso fraction2 = Me.ValueSets.Item(k).Fraction1 AndAlso fraction1 = Me.ValueSets.Item(k).Fraction2) Then
 						'Duplicate Found
 						duplicate = True
 						'Do not need to go further in loop
@@ -318,7 +318,7 @@ Inherits DocData.ExerciseSet
 				If Not duplicate Then
 					valueSet = New MultiplicationXWholeNumbersValueSet()
 					' The pair is stored swapped when the whole number comes first.
-					If counterTimesTangoTwo = 0 Then
+					If exerciseTask = 0 Then
 						valueSet.Fraction1 = fraction1
 						valueSet.Fraction2 = fraction2
 					Else
@@ -326,7 +326,7 @@ Inherits DocData.ExerciseSet
 						valueSet.Fraction2 = fraction1
 					End If
 					' Records which operand order was used for this value set.
-					valueSet.Task = counterTimesTangoTwo
+					valueSet.Task = exerciseTask
 					Me.ValueSets.Add(valueSet)
 					Exit Do
 				Else
@@ -335,14 +335,14 @@ Inherits DocData.ExerciseSet
 					' 1001 ends the loop.
 					If cycle = 1000 Then
 						valueSet = New MultiplicationXWholeNumbersValueSet
-						If counterTimesTangoTwo = 0 Then
+						If exerciseTask = 0 Then
 							valueSet.Fraction1 = fraction1
 							valueSet.Fraction2 = fraction2
 						Else
 							valueSet.Fraction1 = fraction2
 							valueSet.Fraction2 = fraction1
 						End If
-						valueSet.Task = counterTimesTangoTwo
+						valueSet.Task = exerciseTask
 						Me.ValueSets.Add(valueSet)
 						Me.DuplicateCount += 1
 					End If
