@@ -197,8 +197,8 @@ Public Class DivisionWholeNumbers
 
             'task
             Select Case Task
-               Case TaskEnumeration.WholeNumbersByFractions : taskIndex = 0
-               Case TaskEnumeration.FractionsByWholeNumbers : taskIndex = 1
+               Case TaskEnumeration.WholeNumbersByFractions : taskIndex = TaskEnumeration.WholeNumbersByFractions
+               Case TaskEnumeration.FractionsByWholeNumbers : taskIndex = TaskEnumeration.FractionsByWholeNumbers
                Case TaskEnumeration.Mixed : taskIndex = randomGen.Next(2)
             End Select
 
@@ -222,8 +222,8 @@ Public Class DivisionWholeNumbers
             'duplicate checking
             For ic As Integer = 0 To index - 1
                ' Compares the new pair with every set already added in this run.
-               If (taskIndex = 0 AndAlso f1 = Me.ValueSets(ic).Fraction1 AndAlso f2 = Me.ValueSets(ic).Fraction2) OrElse _
-                  (taskIndex <> 0 AndAlso f2 = Me.ValueSets(ic).Fraction1 AndAlso f1 = Me.ValueSets(ic).Fraction2) Then
+               If (taskIndex = TaskEnumeration.WholeNumbersByFractions AndAlso f1 = Me.ValueSets(ic).Fraction1 AndAlso f2 = Me.ValueSets(ic).Fraction2) OrElse _
+                  (taskIndex <> TaskEnumeration.WholeNumbersByFractions AndAlso f2 = Me.ValueSets(ic).Fraction1 AndAlso f1 = Me.ValueSets(ic).Fraction2) Then
                   duplicate = True
                   Exit For
                Else
@@ -236,7 +236,7 @@ Public Class DivisionWholeNumbers
                Dim vs As New DivisionWholeNumbersValueSet
                ' Task 0 puts the whole number first (whole ÷ fraction). Task 1 puts the fraction
                ' first.
-               If taskIndex = 0 Then
+               If taskIndex = TaskEnumeration.WholeNumbersByFractions Then
                   vs.Fraction1 = f1
                   vs.Fraction2 = f2
                Else
@@ -251,7 +251,7 @@ Public Class DivisionWholeNumbers
                ' still gets a set.
                If count = 1000 Then
                   Dim valueSet As New DivisionWholeNumbersValueSet
-                  If taskIndex = 0 Then
+                  If taskIndex = TaskEnumeration.WholeNumbersByFractions Then
                      valueSet.Fraction1 = f1
                      valueSet.Fraction2 = f2
                   Else

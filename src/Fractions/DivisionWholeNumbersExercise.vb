@@ -313,7 +313,7 @@ Namespace Fractions
         Public Overrides Function Edit() As Boolean
             Using editor As New DivisionWholeNumbersEditor
             editor.GroupBox1.Text = ExerciseNumber.Text
-            If _valueSet.Task = 0 Then
+            If _valueSet.Task = TaskEnumeration.WholeNumbersByFractions Then
                 editor.Setup(_valueSet.Fraction2, _valueSet.Fraction1.WholeNumber)
             Else
                 editor.Setup(_valueSet.Fraction1, _valueSet.Fraction2.WholeNumber)
@@ -321,7 +321,7 @@ Namespace Fractions
             Dim res As DialogResult = editor.ShowDialog()
 
             If res = DialogResult.OK Then
-                If _valueSet.Task = 0 Then
+                If _valueSet.Task = TaskEnumeration.WholeNumbersByFractions Then
                     _valueSet.Fraction1 = editor.AcquireFraction2
                     _valueSet.Fraction2 = editor.AcquireFraction1
                 Else

@@ -263,9 +263,9 @@ Inherits DocData.ExerciseSet
 					Case MultiplicationTaskEnumeration.FractionsOfWholeNumbers
 						' Random.Next(1, denominator1) gives 1 to denominator1 - 1, so the
 						' fraction is proper and nonzero. A denominator of 1 yields 1/1.
-						exerciseTask = 0
+						exerciseTask = MultiplicationTaskEnumeration.FractionsOfWholeNumbers
 					Case MultiplicationTaskEnumeration.WholeNumbersXFractions
-						exerciseTask = 1
+						exerciseTask = MultiplicationTaskEnumeration.WholeNumbersXFractions
 					Case MultiplicationTaskEnumeration.Mixed
 						exerciseTask = randy2.Next(2)
 				End Select
@@ -304,8 +304,8 @@ Inherits DocData.ExerciseSet
 
                 'Check for duplicates
 				For k As Integer = 0 To j - 1
-					If (exerciseTask = 0 AndAlso fraction1 = Me.ValueSets.Item(k).Fraction1 AndAlso fraction2 = Me.ValueSets.Item(k).Fraction2) _
-					OrElse (exerciseTask <> 0 AndAlso fraction2 = Me.ValueSets.Item(k).Fraction1 AndAlso fraction1 = Me.ValueSets.Item(k).Fraction2) Then
+					If (exerciseTask = MultiplicationTaskEnumeration.FractionsOfWholeNumbers AndAlso fraction1 = Me.ValueSets.Item(k).Fraction1 AndAlso fraction2 = Me.ValueSets.Item(k).Fraction2) _
+					OrElse (exerciseTask <> MultiplicationTaskEnumeration.FractionsOfWholeNumbers AndAlso fraction2 = Me.ValueSets.Item(k).Fraction1 AndAlso fraction1 = Me.ValueSets.Item(k).Fraction2) Then
 						'Duplicate Found
 						duplicate = True
 						'Do not need to go further in loop
@@ -318,7 +318,7 @@ Inherits DocData.ExerciseSet
 				If Not duplicate Then
 					valueSet = New MultiplicationXWholeNumbersValueSet()
 					' The pair is stored swapped when the whole number comes first.
-					If exerciseTask = 0 Then
+					If exerciseTask = MultiplicationTaskEnumeration.FractionsOfWholeNumbers Then
 						valueSet.Fraction1 = fraction1
 						valueSet.Fraction2 = fraction2
 					Else
@@ -335,7 +335,7 @@ Inherits DocData.ExerciseSet
 					' 1001 ends the loop.
 					If cycle = 1000 Then
 						valueSet = New MultiplicationXWholeNumbersValueSet
-						If exerciseTask = 0 Then
+						If exerciseTask = MultiplicationTaskEnumeration.FractionsOfWholeNumbers Then
 							valueSet.Fraction1 = fraction1
 							valueSet.Fraction2 = fraction2
 						Else

@@ -77,7 +77,7 @@ Public Class MultiplicationXWholeNumbersExercise
         Me.Fraction1Display.Update(font, reducedFont, color, keyColor)
         Me.Fraction2Display.Update(font, reducedFont, color, keyColor)
         Me.SolutionDisplay.Update(font, reducedFont, keyColor, keyColor)
-        If Me.ValueSet.Task = 0 Then
+        If Me.ValueSet.Task = MultiplicationTaskEnumeration.FractionsOfWholeNumbers Then
             If ApplicationSettings.MultiplicationOfFormat.Trim <> String.Empty Then
                 Me._labels.Item("operand").Text = ApplicationSettings.MultiplicationOfFormat
             Else : Me._labels.Item("operand").Text = My.Resources.SymbolOf
@@ -249,14 +249,14 @@ Public Class MultiplicationXWholeNumbersExercise
     Public Overrides Function Edit() As Boolean
         Using editor As MultiplicationXWholeNumbersEditor = New MultiplicationXWholeNumbersEditor()
         editor.GroupBox1.Text = Me.ExerciseNumber.Text
-        If Me.ValueSet.Task = 0 Then
+        If Me.ValueSet.Task = MultiplicationTaskEnumeration.FractionsOfWholeNumbers Then
             editor.Setup(Me.ValueSet.Fraction1, Me.ValueSet.Fraction2.WholeNumber)
         Else : editor.Setup(Me.ValueSet.Fraction2, Me.ValueSet.Fraction1.WholeNumber)
         End If
         Dim result As Windows.Forms.DialogResult = editor.ShowDialog()
 
         If result = Windows.Forms.DialogResult.OK Then
-            If Me.ValueSet.Task = 0 Then
+            If Me.ValueSet.Task = MultiplicationTaskEnumeration.FractionsOfWholeNumbers Then
                 Me.ValueSet.Fraction1 = editor.AcquireFraction1()
                 Me.ValueSet.Fraction2 = editor.AcquireFraction2()
             Else
