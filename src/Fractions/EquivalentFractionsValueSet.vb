@@ -63,7 +63,7 @@ Public Class EquivalentFractionsValueSet
     Private Sub SetHiddenValue(ByVal target As Fraction)
         Dim numeratorOrDenominator As Integer
         'set hidden numerator or denominator
-        If HiddenValues = 2 Then 'random choice to hide numerator or denominator, not whole number
+        If HiddenValues = HiddenValuesEnumeration.Mixed Then 'random choice to hide numerator or denominator, not whole number
             numeratorOrDenominator = Math.Utilities.GetRandomInteger(0, 2)
         Else                        'both numerator or both denominator are hidden
             numeratorOrDenominator = HiddenValues
@@ -71,9 +71,9 @@ Public Class EquivalentFractionsValueSet
 
         ' A HiddenValues value other than 0, 1 or 2 matches no case and hides nothing.
         Select Case numeratorOrDenominator
-            Case 0  'hide numerator
+            Case HiddenValuesEnumeration.Numerators  'hide numerator
                 target.HiddenNumerator = True
-            Case 1  'hide denominator
+            Case HiddenValuesEnumeration.Denominators  'hide denominator
                 target.HiddenDenominator = True
         End Select
     End Sub

@@ -123,9 +123,9 @@ Namespace Money
             ' Task 0 asks for the words and task 1 asks for the number. Any other value leaves
             ' SolutionIsNumber as it was.
             Select Case Me.Task
-                Case 0
+                Case MoneyInWordsTaskEnumeration.StandardToWords
                     Me.SolutionIsNumber = False
-                Case 1
+                Case MoneyInWordsTaskEnumeration.WordsToStandard
                     Me.SolutionIsNumber = True
             End Select
         End Sub

@@ -162,7 +162,7 @@ Namespace Money
             ' caller carries on.
             Try
                 ' UnitSide 0 draws the obverse; any other value draws the reverse.
-                If UnitSide = 0 Then
+                If UnitSide = CoinImageSideEnumeration.Obverse Then
                     If ObverseImage IsNot Nothing Then
                         graphics.DrawImage(ObverseImage, rect)
                     End If
