@@ -117,13 +117,13 @@ Namespace Money
             Dim integerRandomPrice As Integer
             Dim multiplier As Integer
             Dim multipliedRandom As Integer
-            Dim invariant As NumberStyles = NumberStyles.Any
+            Dim anyStyle As NumberStyles = NumberStyles.Any
 
             ' italian provider takes comma, not period.
-            Dim english As IFormatProvider = System.Globalization.CultureInfo.InvariantCulture
+            Dim invariantCulture As IFormatProvider = System.Globalization.CultureInfo.InvariantCulture
 
             ' make a multiplier for low range (0.10 becomes 10)
-            Dim sigDecimals As Decimal = Decimal.Parse(roundTo, invariant, english) * 100
+            Dim sigDecimals As Decimal = Decimal.Parse(roundTo, anyStyle, invariantCulture) * 100
 
             ' The implicit Decimal-to-Integer conversion rounds to the nearest whole cent, halves
             ' to even. roundTo must come to at least one cent, since zero here makes the integer
