@@ -469,7 +469,7 @@ Public Class ShoppersEditor
         btnSave.Enabled = True
     End Sub
 
-    Private Sub DataGridView_RowsRemoved(ByVal sevnder As Object, ByVal e As System.Windows.Forms.DataGridViewRowsRemovedEventArgs) Handles DataGridView.RowsRemoved
+    Private Sub DataGridView_RowsRemoved(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowsRemovedEventArgs) Handles DataGridView.RowsRemoved
         If m_blockGridEvents Then Return
         m_documentChanged = True
         btnSave.Enabled = True
