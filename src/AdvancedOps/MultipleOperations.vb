@@ -497,8 +497,7 @@ Namespace AdvancedOps
             ' 47 with 2 places gives 0.47.
             Dim round As Decimal = CDec(0.1 ^ decimalPlace)
             Dim dvalue As Decimal = value * round
-            Dim number As String = Math.Utilities.FormatNumber(dvalue, decimalPlace, False)
-            Return number
+            Return Math.Utilities.FormatNumber(dvalue, decimalPlace, False)
         End Function
 
         Private Sub ProcessExpressions()

@@ -678,9 +678,8 @@ Public Class EquationsDefinedVariable
         Dim number As Decimal = CDec(value) * multiplicativeFactor
 
         'gets the number formatted to the given decimal places
-        Dim strNumber As String = Math.Utilities.FormatNumber(number, decimalPlace, False)
 
-        Return strNumber
+        Return Math.Utilities.FormatNumber(number, decimalPlace, False)
     End Function
 
     ''' <summary>

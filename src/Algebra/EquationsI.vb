@@ -743,9 +743,8 @@ Public Class EquationsI
         Dim moveOne As Decimal = System.Math.Pow(0.1, decimalPlace)
         Dim moveValue As Decimal = value * moveOne
 
-        Dim returnValue As String = Math.Utilities.FormatNumber(moveValue, decimalPlace, False)
 
-        Return returnValue
+        Return Math.Utilities.FormatNumber(moveValue, decimalPlace, False)
 
     End Function
 

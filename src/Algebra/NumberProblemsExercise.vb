@@ -66,8 +66,7 @@ Public Class NumberProblemsExercise
         ' Integer division floors the count: a solution height of 19 makes oneLineHeight 20, and a
         ' problem height of 65 gives 65 \ 20 = 3 lines.
         Dim oneLineHeight As Integer = _labels("solution").Height + 1 '+1 for now to tighten things up with the underline spacing - - oneLineHeight gets used throughout.
-        Dim numVerticalLines As Integer = _labels("problem").Height \ oneLineHeight
-        Return numVerticalLines
+        Return _labels("problem").Height \ oneLineHeight
     End Function
 
 
@@ -155,8 +154,7 @@ Public Class NumberProblemsExercise
     Public Overrides Function Edit() As Boolean
         'Currently no editor for this exercise.
         MessageBox.Show(My.Resources.MessageNoEditor, My.Application.Info.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, Utilities.GetMessageBoxOptions)
-        Dim result As Boolean
-        Return result
+        Return False
     End Function
 
 

@@ -294,8 +294,7 @@ Public Class CircleDrillExercise
 #Region "StructureFormat"
 
     Public Overrides Function AcquireFormattedSolution() As String
-        Dim s As String = String.Empty
-        Return s
+        Return String.Empty
     End Function
 
     Public Overrides Sub ApplyFontColorChange(ByVal newColor As Color)

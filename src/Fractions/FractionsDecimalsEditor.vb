@@ -90,8 +90,7 @@ Public Class FractionsDecimalsEditor
     'Whole number can be empty (indicating that it does not exist).
     If txtWhl1.Text = String.Empty Then txtWhl1.Text = CStr(0)
 
-    Dim fraction As Fraction = New Fraction(CInt(txtNum1.Text), CInt(txtDen1.Text), CInt(txtWhl1.Text))
-    Return fraction
+    Return New Fraction(CInt(txtNum1.Text), CInt(txtDen1.Text), CInt(txtWhl1.Text))
 
   End Function
 

@@ -136,8 +136,7 @@ Namespace Fractions
 			iterator.Current.MoveToParent()
 			' The constructor takes numerator, denominator, whole part, which differs from the
 			' attribute order.
-			Dim fraction As Fraction = New Fraction(numerator, denominator, integer1)
-			Return fraction
+			Return New Fraction(numerator, denominator, integer1)
 		End Function
 
 #End Region

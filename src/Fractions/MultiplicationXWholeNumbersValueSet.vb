@@ -69,8 +69,7 @@ Public Class MultiplicationXWholeNumbersValueSet
         iterator.Current.MoveToNextAttribute() 'iterator now points to attribute, name="denominator"
         Dim D As Integer = Utilities.IntegerStringToInvariantInteger(iterator.Current.Value)
         iterator.Current.MoveToParent() 'iterator now points back to the element
-        Dim result As Fraction = New Fraction(N, D, X)
-        Return result
+        Return New Fraction(N, D, X)
     End Function
 
 

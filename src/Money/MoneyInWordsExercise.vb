@@ -101,8 +101,7 @@ Public Class MoneyInWordsExercise
         ' A numeral label 19 high gives a line height of 20. A words label 65 high then gives 65 \
         ' 20 = 3, with the remainder truncated.
         Dim lineHeight As Integer = _labels("number").Height + 1
-        Dim numberOfLines As Integer = _labels("expanded").Height \ lineHeight
-        Return numberOfLines
+        Return _labels("expanded").Height \ lineHeight
     End Function
     ''' <summary>
     ''' The words label's width must be set before its height is recalculated, since the line count

@@ -60,9 +60,8 @@ Public Class ShoppingProblemsExercise
         ' Integer division drops any partial line. For example, a problem height of 65 with a
         ' solution height of 12 gives a line height of 13 and 5 lines.
         Dim lineHeight As Integer = _labels("solution").Height + 1
-        Dim problemLines As Integer = _labels("problem").Height \ lineHeight
 
-        Return problemLines
+        Return _labels("problem").Height \ lineHeight
     End Function
 
     Public Sub CalculateDimensions(ByVal expandedWidth As Integer)
