@@ -259,8 +259,8 @@ Namespace Puzzles
         ''' units in from the position the caller passed.
         ''' </summary>
         Public Sub SetLocationLeft(ByVal newLeft As Integer)
-            Dim payload As Integer = 4
-            Left = newLeft + payload
+            Dim leftInset As Integer = 4
+            Left = newLeft + leftInset
 
             For Each r In _rows
                 r.SetLocationLeft(Left)

@@ -246,7 +246,7 @@ Public Class RatioConversions
     End Sub
 
     Public Overrides Sub GenerateNewData()
-        Dim value2 As Integer
+        Dim denominator As Integer
         Dim loopCounter As Integer
         Dim randomCreator As Random
         Dim low As Integer = Me.RangeLow
@@ -275,16 +275,16 @@ Public Class RatioConversions
                 loopCounter = 0
                 Do
                     Dim ratioValue As New RatioValue
-                    Dim value3 As Integer
+                    Dim numerator As Integer
                     Dim xyRejected As Boolean = False
                     ' Random.Next excludes its upper bound, so high + 1 makes high reachable. For
                     ' example, low 1 and high 10 gives a denominator of 1 to 10.
-                    value2 = randomCreator.Next(low, high + 1)
+                    denominator = randomCreator.Next(low, high + 1)
                     ' The numerator is drawn from low up to the denominator, so it is never larger
                     ' than the denominator. For example, a denominator of 4 gives a numerator of 1
                     ' to 4.
-                    value3 = randomCreator.Next(low, value2 + 1)
-                    ratioValue.Fraction = New Fractions.Fraction(value3, value2, 0)
+                    numerator = randomCreator.Next(low, denominator + 1)
+                    ratioValue.Fraction = New Fractions.Fraction(numerator, denominator, 0)
 
                     'test for x = y
                     If ratioValue.Fraction.Numerator = ratioValue.Fraction.Denominator Then
