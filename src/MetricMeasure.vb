@@ -418,7 +418,7 @@ Public Class MetricMeasure
                 ' The multiplier and the unit pair come from separate GetRandomCounter100
                 ' calls, so the decimal scaling is chosen independently of the units. Both
                 ' arrays are indexed by that counter; GetUnitPairs builds 100 pairs.
-                value = CType(randomLong * multipliers(GetRandomCounter100()), Decimal)
+                value = randomLong * multipliers(GetRandomCounter100())
                 unit = unitPairs(GetRandomCounter100())
                 ' A duplicate is the same value with the same original and converted
                 ' abbreviations as an earlier exercise. ValueSets(j) is exercise j because

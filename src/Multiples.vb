@@ -161,8 +161,7 @@ Public Class Multiples
 		' There is one row per displayed value, so the Normal and Balanced radio buttons give
 		' a multiplier of 2.
 		prop.Property.HeightMultiplier = _
-			CType(prop.Property.Value, _
-		   PropertyValue).GetDisplayedValues.Length
+			prop.Property.Value.GetDisplayedValues.Length
 		prop.Property.Comment = _
 			"Determines whether numbers have a normal or " & _
 			"balanced distribution of values across " & _

@@ -282,7 +282,7 @@ Public Class OrderingNumbers
                             ' last value drawn, and that is what the set records.
                             decMultiplier = decMultipliers(Utilities.GetRandomCounter100())
                             intDecimals = Utilities.GetNumberOfDecimalPlaces(decMultiplier)
-                            dblValue = CDec(dblMin * decMultiplier)
+                            dblValue = dblMin * decMultiplier
 
                             If tcolValues.Count > 0 Then
                                 For intZ = 0 To tcolValues.Count - 1
@@ -327,7 +327,7 @@ Public Class OrderingNumbers
                             ' Random.Next excludes its upper bound, so intHigh + 1 makes
                             ' intHigh itself reachable.
                             dblValue = CDec(rand.Next(intLow, intHigh + 1))
-                            dblValue = CDec(dblValue * decMultiplier)
+                            dblValue = dblValue * decMultiplier
 
                             If tcolValues.Count > 0 Then
                                 For intZ = 0 To tcolValues.Count - 1

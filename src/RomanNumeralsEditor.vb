@@ -56,7 +56,7 @@ Public Class RomanNumeralsEditor
   ''' </summary>
   Private Function IsValidEdit() As Boolean
     Dim i As Integer
-    If Not Integer.TryParse(CStr(TextBox1.Text), i) Then
+    If Not Integer.TryParse(TextBox1.Text, i) Then
       MsgBox("Not a valid number.", MsgBoxStyle.Exclamation, Application.ProductName)
       TextBox1.SelectionStart = 0
       TextBox1.SelectionLength = 20

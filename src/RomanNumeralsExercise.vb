@@ -127,8 +127,8 @@ Public Class RomanNumeralsExercise : Inherits GeneralExercise
   Private Sub CalculateInnerHeightHorizontal()
     Dim MaxHeight As Integer = 0
     ' Height is taken from the answer label alone.
-    MaxHeight = CInt(Me.Labels("answer").Height)
-    InnerHeight = CInt(MaxHeight)
+    MaxHeight = Me.Labels("answer").Height
+    InnerHeight = MaxHeight
   End Sub
 
   Public Overrides Sub SetLocationLeft(ByVal left As Integer, ByVal columnWidth As Integer)
@@ -153,8 +153,8 @@ Public Class RomanNumeralsExercise : Inherits GeneralExercise
       lab.Top = Me.Top
     Next
     ' The line sits along the bottom of the answer label.
-    Lines("answerLine").Y1 = CInt(Labels("answer").Top + Labels("answer").Height)
-    Lines("answerLine").Y2 = CInt(Labels("answer").Top + Labels("answer").Height)
+    Lines("answerLine").Y1 = Labels("answer").Top + Labels("answer").Height
+    Lines("answerLine").Y2 = Labels("answer").Top + Labels("answer").Height
   End Sub
 
   Public Overrides Sub ApplyKeyColorChange(ByVal keyColor As System.Drawing.Color)

@@ -438,7 +438,7 @@ Public Class RoundingNumbers
                 scaleFactor = CType(0.1 ^ decPlacesValue, Decimal)
                 ' Currency always uses two places. For example, Number 12345 becomes 123.45.
                 ' The range values therefore count in the smallest unit, not in whole amounts.
-                valueSet.DecimalValue = CType(valueSet.Number * scaleFactor, Decimal)
+                valueSet.DecimalValue = valueSet.Number * scaleFactor
                 valueSet.DecimalPlaces = decPlacesValue
                 valueSet.IsCurrency = True
             Next
@@ -451,7 +451,7 @@ Public Class RoundingNumbers
                 ' 456.7.
                 decPlacesValue = decPlacesInt(Utilities.GetDecimalCounter)
                 scaleFactor = CType(0.1 ^ decPlacesValue, Decimal)
-                valueSet.DecimalValue = CType(valueSet.Number * scaleFactor, Decimal)
+                valueSet.DecimalValue = valueSet.Number * scaleFactor
                 valueSet.DecimalPlaces = decPlacesValue
                 valueSet.IsCurrency = False
             Next

@@ -47,7 +47,7 @@ Partial Public Class TableDrillDivisionEditor
     ' Each 30 px column gets 1 px of border, plus 1 px for the edge. For example, 5 columns gives
     ' 156 px, and the form is never narrower than 200 px.
     tblLayout.Width = (tblLayout.ColumnCount * 31) + 1
-    If ((tblLayout.Width + 70) > 200) Then Me.Width = CInt(tblLayout.Width + 70) Else Me.Width = 200
+    If ((tblLayout.Width + 70) > 200) Then Me.Width = tblLayout.Width + 70 Else Me.Width = 200
 
     tblLayout.RowCount = valuesTable.Rows
     For count As Integer = 0 To tblLayout.RowCount - 1
@@ -55,7 +55,7 @@ Partial Public Class TableDrillDivisionEditor
     Next
     ' Rows follow the same rule: 20 px plus 1 px each, plus 1 px for the edge.
     tblLayout.Height = (tblLayout.RowCount * 21) + 1
-    Me.Height = CInt(tblLayout.Height + 140)
+    Me.Height = tblLayout.Height + 140
 
     ' Control index equals row * ColumnCount + column, which matches the index into
     ' valuesTable.Cells.

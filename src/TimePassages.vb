@@ -537,7 +537,7 @@ Public Class TimePassages
                     Dim item As New TimePassagesValueSet()
                     iterator3 = iterator2.Current.SelectChildren(System.Xml.XPath.XPathNodeType.Element)
                     item.ReadXml(iterator3)
-                    ValueSets.Add(CType(item, TimePassagesValueSet))
+                    ValueSets.Add(item)
                 Loop
             End If
         End If

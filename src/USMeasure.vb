@@ -509,8 +509,8 @@ Public Class USMeasure
         Dim tempFactorArray() As Decimal
 
         ' Get Range Low and High
-        value = CLng(Me.RangeLow)
-        MaxValue = CLng(Me.RangeHigh)
+        value = Me.RangeLow
+        MaxValue = Me.RangeHigh
 
         ' Decimals is passed as text. The 100 here matches the 100 unit pairs from GetUnitPairs,
         ' and both are indexed with GetRandomCounter100.

@@ -138,7 +138,7 @@ Public Class SecretTrails
         Dim Low As String = CInt(-999).ToString("N0", CultureInfo.CurrentCulture)
         Dim joiner As String = " to "
         Dim High As String = CInt(999).ToString("N0", CultureInfo.CurrentCulture)
-        Dim Allowed As String = CStr(Low & joiner & High)
+        Dim Allowed As String = Low & joiner & High
         MyProp = propGrid.AppendProperty(PE, 1, "Range High", Me, "RangeHigh", "")
         MyProp.Property.Comment = "Sets the high end of the value range. Valid values: " & Allowed
         MyProp.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate

@@ -655,7 +655,7 @@ Namespace Puzzles
    Public Sub SetLocationLeft(ByVal left As Integer)
     Const borderedTableMargin As Integer = 4
     ' Only the horizontal position gets this 4-unit margin, and SetLocationTop applies none.
-    Me.Left = left + CInt(borderedTableMargin)
+    Me.Left = left + borderedTableMargin
     For Each currentRow As Row In _rows
      currentRow.SetLocationLeft(Me.Left)
     Next

@@ -147,7 +147,7 @@ Namespace RatioPercent
             DecimalValue = CStr(Decimal.Round(value, 3))
 
             ' calculate the percent
-            Dim temp As Decimal = CDec(Decimal.Round(value, 3) * 100)
+            Dim temp As Decimal = Decimal.Round(value, 3) * 100
 
             ' Decimal.ToInt32 drops the fraction, so 66.7 becomes 66 and the positive remainder
             ' selects the one-decimal form. 40.0 leaves no remainder and prints as "40". The value
