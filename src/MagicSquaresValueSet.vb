@@ -144,8 +144,7 @@ Public Class MagicSquaresValueSet
     ''' Shallow copy: the clone shares this set's Numbers collection and number objects.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim valueSet As MagicSquaresValueSet = CType(Me.MemberwiseClone, MagicSquaresValueSet)
-        Return valueSet
+        Return CType(Me.MemberwiseClone, MagicSquaresValueSet)
     End Function
 
 End Class

@@ -169,8 +169,7 @@ Public Class MultiplesExercise : Inherits Items.Exercise
 
   Public Overrides Function AcquireFormattedSolution() As String
 
-    Dim multiplesList As String = _valueSet.Solution
-    Return multiplesList
+    Return _valueSet.Solution
 
   End Function
 
@@ -330,7 +329,6 @@ Public Class MultiplesValueSet : Implements ICloneable
   End Sub
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim duplicate As MultiplesValueSet = CType(Me.MemberwiseClone(), MultiplesValueSet)
-        Return duplicate
+        Return CType(Me.MemberwiseClone(), MultiplesValueSet)
     End Function
 End Class

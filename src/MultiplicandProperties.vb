@@ -50,9 +50,7 @@ Public Class MultiplicandProperties
 
         ' Every field is a Long, an enum, a String or a Boolean, so this shallow copy does not
         ' share any mutable state with the original.
-        Dim newMultiplicandProps As MultiplicandProperties = DirectCast(Me.MemberwiseClone(), MultiplicandProperties)
-
-        Return newMultiplicandProps
+        Return DirectCast(Me.MemberwiseClone(), MultiplicandProperties)
 
     End Function
   '----------------------------------------------------------------------------

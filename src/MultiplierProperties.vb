@@ -50,9 +50,7 @@ Public Class MultiplierProperties
 
         ' All fields are value types or String, so this shallow copy is fully independent of the
         ' original.
-        Dim newMultiplierProps As MultiplierProperties = DirectCast(Me.MemberwiseClone(), MultiplierProperties)
-
-        Return newMultiplierProps
+        Return DirectCast(Me.MemberwiseClone(), MultiplierProperties)
 
     End Function
   '----------------------------------------------------------------------------

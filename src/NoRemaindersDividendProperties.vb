@@ -22,8 +22,7 @@ Imports System.ComponentModel
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
 
-        Dim propertySet As NoRemaindersDividendProperties = CType(MyBase.MemberwiseClone, NoRemaindersDividendProperties)
-        Return propertySet
+        Return CType(MyBase.MemberwiseClone, NoRemaindersDividendProperties)
 
     End Function
 

@@ -22,8 +22,7 @@ Imports System.ComponentModel
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
 
-        Dim propertySet As NoRemaindersDivisorProperties = CType(MyBase.MemberwiseClone, NoRemaindersDivisorProperties)
-        Return propertySet
+        Return CType(MyBase.MemberwiseClone, NoRemaindersDivisorProperties)
 
     End Function
 

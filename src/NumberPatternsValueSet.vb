@@ -37,9 +37,7 @@ Public Class NumberPatternsValueSet
 
 	Public Function Clone() As Object Implements System.ICloneable.Clone
 		' A shallow copy suffices because both properties are immutable strings.
-		Dim clonedValueSet As NumberPatternsValueSet = MyBase.MemberwiseClone
-
-		Return clonedValueSet
+		Return MyBase.MemberwiseClone
 	End Function
 #End Region
 

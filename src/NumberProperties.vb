@@ -21,8 +21,7 @@ Public Class NumberProperties
     ''' All fields are value types, so the memberwise copy shares no state with the original.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim cloned As NumberProperties = CType(Me.MemberwiseClone, NumberProperties)
-        Return cloned
+        Return CType(Me.MemberwiseClone, NumberProperties)
     End Function
 
 

@@ -190,7 +190,6 @@ Public Class PercentAdvancedValueSet
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' Every field is a value type, so the shallow copy is fully independent.
-        Dim copy As PercentAdvancedValueSet = CType(Me.MemberwiseClone, PercentAdvancedValueSet)
-        Return copy
+        Return CType(Me.MemberwiseClone, PercentAdvancedValueSet)
     End Function
 End Class

@@ -168,8 +168,7 @@ Public Class PercentBasicValueSet
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' A shallow copy is a full copy here because every field is a value type.
-        Dim cloned As PercentBasicValueSet = Me.MemberwiseClone()
-        Return cloned
+        Return Me.MemberwiseClone()
     End Function
 
 End Class

@@ -162,9 +162,7 @@ Public Class PrimeNumbersExercise
   End Function
 
   Public Overrides Function AcquireFormattedSolution() As String
-    Dim retval As String = _valueSet.Solution
-
-    Return retval
+    Return _valueSet.Solution
   End Function
 
   Public Overrides Sub SetAnswerLineVisibility(ByVal visible As Boolean)

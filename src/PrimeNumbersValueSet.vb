@@ -88,9 +88,7 @@ Public Class PrimeNumbersValueSet
 #Region "ICloneable Members"
   Public Function Clone() As Object Implements System.ICloneable.Clone
     ' A shallow copy is enough because the fields are an Integer and a String.
-    Dim clonedValueSet As PrimeNumbersValueSet = CType(MemberwiseClone(), PrimeNumbersValueSet)
-
-    Return clonedValueSet
+    Return CType(MemberwiseClone(), PrimeNumbersValueSet)
   End Function
 #End Region
 End Class

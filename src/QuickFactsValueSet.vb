@@ -111,8 +111,7 @@ Public Class QuickFactsValueSet
 
 #Region "Clone"
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim valueSet As QuickFactsValueSet = CType(Me.MemberwiseClone, QuickFactsValueSet)
-        Return valueSet
+        Return CType(Me.MemberwiseClone, QuickFactsValueSet)
     End Function
 #End Region
 End Class

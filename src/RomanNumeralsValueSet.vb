@@ -64,8 +64,7 @@ Public Class RomanNumeralsValueSet : Implements ICloneable
   ''' A shallow copy is enough here: the fields are an Integer, a Boolean and immutable strings.
   ''' </summary>
   Public Function Clone() As Object Implements System.ICloneable.Clone
-    Dim p As RomanNumeralsValueSet = DirectCast(MemberwiseClone, RomanNumeralsValueSet)
-    Return p
+    Return DirectCast(MemberwiseClone, RomanNumeralsValueSet)
   End Function
 
 #End Region

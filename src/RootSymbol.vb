@@ -164,9 +164,7 @@ Public Class RootSymbol
     ''' The fields are value types, so a shallow copy is independent.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim value As RootSymbol = MemberwiseClone()
-
-        Return value
+        Return MemberwiseClone()
     End Function
 
 #End Region

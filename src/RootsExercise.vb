@@ -273,8 +273,7 @@ Public Class RootsExercise
     End Function
 
     Public Overrides Function AcquireFormattedSolution() As String
-        Dim solution As String = _valueSet.Solution
-        Return solution
+        Return _valueSet.Solution
     End Function
 
     Public Overrides Sub SetAnswerLineVisibility(ByVal visible As Boolean)

@@ -119,8 +119,7 @@ Public Class RootsValueSet
     ''' All fields are value types or strings, so a shallow copy is independent.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim value As RootsValueSet = MemberwiseClone()
-        Return value
+        Return MemberwiseClone()
     End Function
 
 #End Region

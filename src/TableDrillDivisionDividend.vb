@@ -53,8 +53,7 @@ Public Class TableDrillDivisionDividend
   ''' A memberwise copy is a full copy, because every field is an Integer or an enumeration value.
   ''' </summary>
   Public Function Clone() As Object Implements System.ICloneable.Clone
-    Dim newTableDrillDivisionDividend As TableDrillDivisionDividend = DirectCast(Me.MemberwiseClone(), TableDrillDivisionDividend)
-    Return newTableDrillDivisionDividend
+    Return DirectCast(Me.MemberwiseClone(), TableDrillDivisionDividend)
   End Function
 
   Public Sub GetProperties(ByVal propGrid As PropertyGrid, ByVal categoryEnum As PropertyEnumerator, ByVal subcategoryName As String)

@@ -17,8 +17,7 @@ Public Class TableDrillDivisionDivisor
     Private _order As Enums.OrderEnumeration = Enums.OrderEnumeration.Random
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim myClone As TableDrillDivisionDivisor = CType(MemberwiseClone(), TableDrillDivisionDivisor)
-        Return myClone
+        Return CType(MemberwiseClone(), TableDrillDivisionDivisor)
     End Function
 
     ''' <summary>

@@ -17,8 +17,7 @@ Public Class TableDrillMultiplicationMultiplicand
     Private _order As Enums.OrderEnumeration = Enums.OrderEnumeration.Random
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim myClone As TableDrillMultiplicationMultiplicand = CType(MemberwiseClone(), TableDrillMultiplicationMultiplicand)
-        Return myClone
+        Return CType(MemberwiseClone(), TableDrillMultiplicationMultiplicand)
     End Function
 
     ''' <summary>

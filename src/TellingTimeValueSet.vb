@@ -130,9 +130,7 @@ Public Class TellingTimeValueSet
     ''' <summary>Creates a copy of the value set.</summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' A shallow copy is enough because no field refers to a shared object.
-        Dim clonedValueSet As TellingTimeValueSet = CType(MyBase.MemberwiseClone(), TellingTimeValueSet)
-
-        Return clonedValueSet
+        Return CType(MyBase.MemberwiseClone(), TellingTimeValueSet)
     End Function
 
 #End Region

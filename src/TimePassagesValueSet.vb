@@ -242,8 +242,7 @@ Public Class TimePassagesValueSet
     ''' Every field is an Integer, an enum or a String, so the shallow copy shares nothing mutable.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim valueSet As TimePassagesValueSet = Me.MemberwiseClone
-        Return valueSet
+        Return Me.MemberwiseClone
     End Function
 
 #End Region    ' Cloning

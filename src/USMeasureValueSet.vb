@@ -1325,7 +1325,6 @@ Public Class USMeasureValueSet
         ' objects with the source. Running CalculateSolution on either one writes a
         ' ConvertedUnit.Value that both see. The formatted strings, RemainderOptions and Remainder
         ' are copied as values.
-        Dim avs As USMeasureValueSet = CType(MemberwiseClone(), USMeasureValueSet)
-        Return avs
+        Return CType(MemberwiseClone(), USMeasureValueSet)
     End Function
 End Class

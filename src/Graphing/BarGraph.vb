@@ -970,8 +970,7 @@ Public Class BarGraph
 
         Public Function Clone() As Object Implements System.ICloneable.Clone
             ' Font is a reference and stays shared with the original cell.
-            Dim copy As Cell = DirectCast(MyBase.MemberwiseClone, Cell)
-            Return copy
+            Return DirectCast(MyBase.MemberwiseClone, Cell)
         End Function
 
     End Class

@@ -452,9 +452,7 @@ Namespace Graphing
       Public Function Clone() As Object Implements System.ICloneable.Clone
         ' Font is shared with the original. Refresh assigns a new reference rather than altering
         ' the shared Font, so a clone can be refreshed independently.
-        Dim cellClone As Cell = CType(Me.MemberwiseClone(), Cell)
-
-        Return cellClone
+        Return CType(Me.MemberwiseClone(), Cell)
       End Function
 
 #End Region

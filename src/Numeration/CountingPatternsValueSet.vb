@@ -195,8 +195,7 @@ Public Class CountingPatternsValueSet
 	''' original.
 	''' </summary>
 	Public Function Clone() As Object Implements ICloneable.Clone
-		Dim o As CountingPatternsValueSet = CType(Me.MemberwiseClone(), CountingPatternsValueSet)
-		Return o
+		Return CType(Me.MemberwiseClone(), CountingPatternsValueSet)
 	End Function
 End Class
 End Namespace

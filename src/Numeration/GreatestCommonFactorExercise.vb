@@ -295,9 +295,7 @@ Public Class GreatestCommonFactorExercise
 #Region "Output Methods"
 
     Public Overrides Function AcquireFormattedSolution() As String
-        Dim solution As String = _valueSet.Solution
-
-        Return solution
+        Return _valueSet.Solution
     End Function
 
     Public Overrides Sub SetAnswerLineVisibility(ByVal visible As Boolean)

@@ -292,8 +292,7 @@ Namespace Numeration
         ''' This is Nothing until CalculateSolution has run at least once.
         ''' </summary>
         Public Overrides Function AcquireFormattedSolution() As String
-            Dim solution As String = _valueSet.Solution
-            Return solution
+            Return _valueSet.Solution
         End Function
 
 

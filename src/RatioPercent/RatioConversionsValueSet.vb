@@ -89,9 +89,7 @@ Public Class RatioConversionsValueSet
 
 	Public Function Clone() As Object Implements ICloneable.Clone
 		' MemberwiseClone is shallow, so the copy shares this set's RatioValues collection.
-		Dim valueSet As RatioConversionsValueSet = CType(Me.MemberwiseClone, RatioConversionsValueSet)
-
-		Return valueSet
+		Return CType(Me.MemberwiseClone, RatioConversionsValueSet)
 	End Function
 
 #End Region 'Methods
