@@ -147,9 +147,7 @@ Public Class MetricMeasureValueSet
       Implements ICloneable.Clone
         ' MemberwiseClone is shallow, so the copy shares the same unit objects. CalculateSolution
         ' on the copy also changes this instance's ConvertedUnit.Value.
-        Dim valueSet As MetricMeasureValueSet
-        valueSet = CType(MemberwiseClone(), MetricMeasureValueSet)
-        Return valueSet
+        Return CType(MemberwiseClone(), MetricMeasureValueSet)
     End Function
 
 End Class

@@ -31,9 +31,7 @@ Imports VisualHint.SmartPropertyGrid
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
 
-        Dim newproperties As MyMultiplicandProperties
-        newproperties = Me.MemberwiseClone
-        Return newproperties
+        Return Me.MemberwiseClone
 
     End Function
 

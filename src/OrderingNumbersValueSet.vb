@@ -221,9 +221,7 @@ Public Class OrderingNumbersValueSet
     ''' this instance.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim clonedSet As OrderingNumbersValueSet
-        clonedSet = DirectCast(MemberwiseClone(), OrderingNumbersValueSet)
-        Return clonedSet
+        Return DirectCast(MemberwiseClone(), OrderingNumbersValueSet)
     End Function
 
 #End Region

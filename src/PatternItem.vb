@@ -38,9 +38,7 @@ Public Class PatternItem
     ''' Both fields are a String and a Boolean, so a memberwise copy is enough.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim clonedItem As PatternItem
-        clonedItem = DirectCast(MemberwiseClone(), PatternItem)
-        Return clonedItem
+        Return DirectCast(MemberwiseClone(), PatternItem)
     End Function
 
 #End Region

@@ -125,10 +125,8 @@ Public Class RomanNumeralsExercise : Inherits GeneralExercise
   End Sub
 
   Private Sub CalculateInnerHeightHorizontal()
-    Dim MaxHeight As Integer = 0
     ' Height is taken from the answer label alone.
-    MaxHeight = Me.Labels("answer").Height
-    InnerHeight = MaxHeight
+    InnerHeight = Me.Labels("answer").Height
   End Sub
 
   Public Overrides Sub SetLocationLeft(ByVal left As Integer, ByVal columnWidth As Integer)

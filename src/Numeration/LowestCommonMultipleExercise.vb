@@ -596,9 +596,7 @@ Namespace Numeration
         Public Function Clone() As Object Implements System.ICloneable.Clone
             ' A memberwise copy is enough here because every field is an Integer or an immutable
             ' String.
-            Dim copy As LowestCommonMultipleValueSet
-            copy = CType(Me.MemberwiseClone(), LowestCommonMultipleValueSet)
-            Return copy
+            Return CType(Me.MemberwiseClone(), LowestCommonMultipleValueSet)
         End Function
 
     End Class
