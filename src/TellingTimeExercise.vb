@@ -88,7 +88,7 @@ Public Class TellingTimeExercise
 
         ' Only the value 0 is tested. Any other Conversion value makes the analog clock active and
         ' the digital clock inactive.
-        If ValueSet.Conversion = 0 Then
+        If ValueSet.Conversion = TellingTimeConversionEnumeration.DigitalToAnalog Then
             AnalogClock.Active = False
             DigitalClock.Active = True
         Else
