@@ -342,13 +342,13 @@ Public Class MyElementPropertyGrid
 
     ' RealtimeChange is set only for these Ids and only when the in-place control has the expected
     ' type.
-    If e.PropertyEnum.Property.Id = 2 _
+    If e.PropertyEnum.Property.Id = PropertyIdEnumeration.CheckBox _
         Or e.PropertyEnum.Property.Id = PropertyIdEnumeration.ExerciseSetOptionsNumberingFrequencyFieldsOnDocument Then
 
       If TypeOf e.InPlaceCtrl Is PropInPlaceCheckbox Then
         CType(e.InPlaceCtrl, PropInPlaceCheckbox).RealtimeChange = True
       End If
-    ElseIf e.PropertyEnum.Property.Id = 3 Then
+    ElseIf e.PropertyEnum.Property.Id = PropertyIdEnumeration.RadioButton Then
       If TypeOf e.InPlaceCtrl Is PropInPlaceRadioButton Then
         CType(e.InPlaceCtrl, PropInPlaceRadioButton).RealtimeChange = True
       End If

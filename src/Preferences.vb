@@ -6,15 +6,15 @@ Public Class Preferences
     ''' </summary>
     Private Sub FPreferences_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Select Case ApplicationSettings.HorizontalDivisionFormat
-            Case 0
+            Case Constants.DivisionEnumeration.Dividing
                 Me.RadioButtonObelus.Checked = True
-            Case 1
+            Case Constants.DivisionEnumeration.ColonSymbol
                 Me.RadioButtonColon.Checked = True
-            Case 2
+            Case Constants.DivisionEnumeration.Fraction
                 Me.RadioButtonSlash.Checked = True
         End Select
         ' Only 0 selects the standard layout; any other stored value shows the Spanish one.
-        If ApplicationSettings.VerticalDivisionFormat = 0 Then
+        If ApplicationSettings.VerticalDivisionFormat = Enums.VerticalDivisionFormatEnumeration.Standard Then
             Me.RadioButtonStandard.Checked = True
         Else
             Me.RadioButtonSpanish.Checked = True
@@ -32,17 +32,17 @@ Public Class Preferences
     End Sub
 
     Private Sub ButtonOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonOk.Click
-        ' Select Case True takes the first checked button. The numbers must mirror the mapping
+        ' Select Case True takes the first checked button. The values must mirror the mapping
         ' used on load.
         Select Case True
-            Case Me.RadioButtonObelus.Checked : ApplicationSettings.HorizontalDivisionFormat = 0
-            Case Me.RadioButtonColon.Checked : ApplicationSettings.HorizontalDivisionFormat = 1
-            Case Me.RadioButtonSlash.Checked : ApplicationSettings.HorizontalDivisionFormat = 2
+            Case Me.RadioButtonObelus.Checked : ApplicationSettings.HorizontalDivisionFormat = Constants.DivisionEnumeration.Dividing
+            Case Me.RadioButtonColon.Checked : ApplicationSettings.HorizontalDivisionFormat = Constants.DivisionEnumeration.ColonSymbol
+            Case Me.RadioButtonSlash.Checked : ApplicationSettings.HorizontalDivisionFormat = Constants.DivisionEnumeration.Fraction
         End Select
 
         Select Case Me.RadioButtonStandard.Checked
-            Case True : ApplicationSettings.VerticalDivisionFormat = 0
-            Case Else : ApplicationSettings.VerticalDivisionFormat = 1
+            Case True : ApplicationSettings.VerticalDivisionFormat = Enums.VerticalDivisionFormatEnumeration.Standard
+            Case Else : ApplicationSettings.VerticalDivisionFormat = Enums.VerticalDivisionFormatEnumeration.NonStandard
         End Select
 
         'Reset

@@ -217,7 +217,7 @@ Public Class QuickFactsExercise
         ' and value2 12 in the standard layout, the width is 36.
         Dim stacked As String = "value2"
         Dim beside As String = "value1"
-        If ApplicationSettings.VerticalDivisionFormat = 0 Then
+        If ApplicationSettings.VerticalDivisionFormat = Enums.VerticalDivisionFormatEnumeration.Standard Then
             stacked = "value1"
             beside = "value2"
         End If
@@ -274,7 +274,7 @@ Public Class QuickFactsExercise
         If Me.Orientation = Enums.OrientationEnumeration.Vertical Then
             If _valueSet.Operation = QuickFactsOperationEnumeration.Division Then
 
-                If ApplicationSettings.VerticalDivisionFormat = 0 Then      'Standard (MRS3)
+                If ApplicationSettings.VerticalDivisionFormat = Enums.VerticalDivisionFormatEnumeration.Standard Then      'Standard (MRS3)
 
                     SetLocationLeftVerticalDivision(left)
 
@@ -400,7 +400,7 @@ Public Class QuickFactsExercise
         If Me.Orientation = Enums.OrientationEnumeration.Vertical Then
             If _valueSet.Operation = QuickFactsOperationEnumeration.Division Then
 
-                If ApplicationSettings.VerticalDivisionFormat = 0 Then      'Standard (MRS3)
+                If ApplicationSettings.VerticalDivisionFormat = Enums.VerticalDivisionFormatEnumeration.Standard Then      'Standard (MRS3)
 
                     SetLocationTopVerticalDivision(top)
 
