@@ -21,7 +21,7 @@ Public MustInherit Class GeneralOperations
         previousEnumerator = GetInitialProperties(propGrid)
 
         ' Answer lines
-        currentEnumerator = propGrid.AppendProperty(previousEnumerator, 2, "Answer Lines", Me, "AnswerLine", "")
+        currentEnumerator = propGrid.AppendProperty(previousEnumerator, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
         currentEnumerator.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         currentEnumerator.Property.Value.Look = New PropertyCheckboxLook()
         ' Visibility is applied by SetAnswerLines during RefreshStructure, so no exercises

@@ -158,39 +158,39 @@ Public Class MagicSquares
         prevEnumerator = Me.GetInitialProperties(propGrid)
 
         ' General Section
-        enumerator = propGrid.AppendProperty(prevEnumerator, 1, "Square Size", Me, "SquareSize", "")
+        enumerator = propGrid.AppendProperty(prevEnumerator, PropertyIdEnumeration.General, "Square Size", Me, "SquareSize", "")
         enumerator.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         enumerator.Property.Comment = "Sets the activity task."
 
-        enumerator = propGrid.AppendProperty(prevEnumerator, 1, "Base Range High", Me, "BaseRangeHigh", "")
+        enumerator = propGrid.AppendProperty(prevEnumerator, PropertyIdEnumeration.General, "Base Range High", Me, "BaseRangeHigh", "")
         enumerator.Property.Comment = "Sets the high end of the base range which provides the number the magic square is built on. Valid values: -99 to 99"
         enumerator.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        enumerator = propGrid.AppendProperty(prevEnumerator, 1, "Base Range Low", Me, "BaseRangeLow", "")
+        enumerator = propGrid.AppendProperty(prevEnumerator, PropertyIdEnumeration.General, "Base Range Low", Me, "BaseRangeLow", "")
         enumerator.Property.Comment = "Sets the low end of the base range which provides the number the magic square is built on. Valid values: -99 to 99"
         enumerator.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        enumerator = propGrid.AppendProperty(prevEnumerator, 1, "Increment Range High", Me, "IncrementRangeHigh", "")
+        enumerator = propGrid.AppendProperty(prevEnumerator, PropertyIdEnumeration.General, "Increment Range High", Me, "IncrementRangeHigh", "")
         enumerator.Property.Comment = "Sets the high end of the increment range which controls the size and spread of the magic square numbers. Valid values: -99 to 99"
         enumerator.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        enumerator = propGrid.AppendProperty(prevEnumerator, 1, "Increment Range Low", Me, "IncrementRangeLow", "")
+        enumerator = propGrid.AppendProperty(prevEnumerator, PropertyIdEnumeration.General, "Increment Range Low", Me, "IncrementRangeLow", "")
         enumerator.Property.Comment = "Sets the low end of the increment range which controls the size and spread of the magic square numbers. Valid values: -99 to 99"
         enumerator.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         ' CellSize and MagicNumberLabelText are read only in RefreshStructure, so their
         ' DocumentRefresh tag needs no regeneration.
-        enumerator = propGrid.AppendProperty(prevEnumerator, 4, "Clues", Me, "Hints", "")
+        enumerator = propGrid.AppendProperty(prevEnumerator, PropertyIdEnumeration.UpDownButton1, "Clues", Me, "Hints", "")
         enumerator.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         enumerator.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
         enumerator.Property.Comment = "Sets the number of clues. Valid values: 1 to 8"
 
-        enumerator = propGrid.AppendProperty(prevEnumerator, 5, "Cell Size", Me, "CellSize", "")
+        enumerator = propGrid.AppendProperty(prevEnumerator, PropertyIdEnumeration.UpDownButton5, "Cell Size", Me, "CellSize", "")
         enumerator.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         enumerator.Property.Comment = "Sets the cell size in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 25 to 100."
         enumerator.Property.Tag = PropertyTagEnumeration.DocumentRefresh
 
-        enumerator = propGrid.AppendProperty(prevEnumerator, 1, "Magic Number Label Text", Me, "MagicNumberLabelText", "")
+        enumerator = propGrid.AppendProperty(prevEnumerator, PropertyIdEnumeration.General, "Magic Number Label Text", Me, "MagicNumberLabelText", "")
         enumerator.Property.Tag = PropertyTagEnumeration.DocumentRefresh
         enumerator.Property.Comment = "Sets the text for the magic number label."
         ' This must come after the appends above so that the base class properties follow this

@@ -141,7 +141,7 @@ Public Class MetricMeasure
 
         enumerator = GetInitialProperties(propGrid)
 
-        p = propGrid.AppendProperty(enumerator, 2, "Answer Lines", Me, "AnswerLine", "")
+        p = propGrid.AppendProperty(enumerator, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         p.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook()
         ' Answer Lines is the only property tagged DocumentRefresh; the others are tagged
@@ -149,7 +149,7 @@ Public Class MetricMeasure
         p.Property.Tag = PropertyTagEnumeration.DocumentRefresh
         p.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
-        p = propGrid.AppendProperty(enumerator, 13, "Units of Measure", Me, "SelectMeasures", "")
+        p = propGrid.AppendProperty(enumerator, PropertyIdEnumeration.ButtonEditElementExtra1, "Units of Measure", Me, "SelectMeasures", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
         p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         p.Property.Comment = "Selects the active metric units."
@@ -160,15 +160,15 @@ Public Class MetricMeasure
         Dim join As String = " to "
         Dim max As Integer = 9999999
         Dim range As String = min & join & max.ToString("N0", CultureInfo.CurrentCulture)
-        p = propGrid.AppendProperty(enumerator, 1, "Range High", Me, "RangeHigh", "")
+        p = propGrid.AppendProperty(enumerator, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         p.Property.Comment = "Sets the high end of the value range. Valid values: " & range
         p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        p = propGrid.AppendProperty(enumerator, 1, "Range Low", Me, "RangeLow", "")
+        p = propGrid.AppendProperty(enumerator, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         p.Property.Comment = "Sets the low end of the value range. Valid values: " & range
         p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        p = propGrid.AppendProperty(enumerator, 3, "Distribution", Me, "Distribution", "")
+        p = propGrid.AppendProperty(enumerator, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         p.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook()
         ' One row per displayed value, so both radio buttons (Normal, Balanced) are visible.
@@ -180,18 +180,18 @@ Public Class MetricMeasure
         p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         p.Property.Comment = "Sets the number of decimal places in each number."
 
-        p = propGrid.AppendProperty(enumerator, 2, "Round", Me, "Round", "")
+        p = propGrid.AppendProperty(enumerator, PropertyIdEnumeration.CheckBox, "Round", Me, "Round", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         p.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook()
         p.Property.Comment = "Determines whether numbers are rounded down to highest value. Example: 289 becomes 200."
         p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        p = propGrid.AppendProperty(enumerator, 1, "Conversion Direction", Me, "ConversionDirection", "")
+        p = propGrid.AppendProperty(enumerator, PropertyIdEnumeration.General, "Conversion Direction", Me, "ConversionDirection", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("list")
         p.Property.Comment = "Sets the direction of the conversion."
         p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        p = propGrid.AppendProperty(enumerator, 1, "Litre Symbol Format", Me, "LiterFormat", "")
+        p = propGrid.AppendProperty(enumerator, PropertyIdEnumeration.General, "Litre Symbol Format", Me, "LiterFormat", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("list")
         p.Property.Comment = "Sets the case of the symbol for litre."
         p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate

@@ -125,7 +125,7 @@ Public Class MultipleAddends
         propEnum = GetSecondaryProperties(propGrid)
 
         'Exercise Set Generate Properties
-        prop = propGrid.AppendProperty(propEnum, 1, "Addends", Me, "Addends", "")
+        prop = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.General, "Addends", Me, "Addends", "")
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         prop.Property.Comment = "Sets the number of addends in each exercise. Select multiple values to vary the number of addends. " & _
             "Example: 3|4 will produce a set of 3 and 4 addend exercises."
@@ -136,17 +136,17 @@ Public Class MultipleAddends
         Dim RangeValueLow As String = (-9999999999999999L).ToString("N0", System.Globalization.CultureInfo.CurrentCulture) & " to "
         Dim RangeValueHigh As String
         RangeValueHigh = 9999999999999999L.ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
-        prop = propGrid.AppendProperty(propEnum, 1, "Range High", Me, "RangeHigh", "")
+        prop = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         prop.Property.Comment = "Sets the high end of the value range. Valid values: " & _
             RangeValueLow & RangeValueHigh
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        prop = propGrid.AppendProperty(propEnum, 1, "Range Low", Me, "RangeLow", "")
+        prop = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         prop.Property.Comment = "Sets the low end of the value range. Valid values: " & _
             RangeValueLow & RangeValueHigh
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        prop = propGrid.AppendProperty(propEnum, 3, "Distribution", Me, "Distribution", "")
+        prop = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         prop.Property.Value.Look = New PropertyRadioButtonLook
         ' One row per displayed value gives each radio button its own line; with Normal and
@@ -157,14 +157,14 @@ Public Class MultipleAddends
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         'Exercise Set Update Properties
-        prop = propGrid.AppendProperty(propEnum, 2, "Round", Me, "Round", "")
+        prop = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.CheckBox, "Round", Me, "Round", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         prop.Property.Value.Look = New PropertyCheckboxLook
         prop.Property.Comment = "Determines whether numbers are rounded down to highest value. " & _
             "Example: 289 becomes 200."
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
 
-        prop = propGrid.AppendProperty(propEnum, 6, "Currency", Me, "Currency", "")
+        prop = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.CurrencyCheckBox, "Currency", Me, "Currency", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         prop.Property.Value.Look = New PropertyCheckboxLook
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate

@@ -110,7 +110,7 @@ Public Class Multiples
 
 		'Create answer line property.
 		prop = propGrid.AppendProperty( _
-			 propBase, 2, "Answer Lines", Me, "AnswerLine", "")
+			 propBase, Enums.PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
 		prop.Property.Feel = _
 			 propGrid.GetRegisteredFeel("checkbox")
 		CType(prop.Property.Value, _
@@ -132,7 +132,7 @@ Public Class Multiples
 		Dim range As String = rangeLow & " to " & _
 			 rangeHigh
 		prop = propGrid.AppendProperty( _
-			 propBase, 1, "Range High", Me, "RangeHigh", "")
+			 propBase, Enums.PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
 		prop.Property.Comment = _
 			"Sets the high end of the value range. Valid values: " & _
 			range
@@ -144,7 +144,7 @@ Public Class Multiples
 
 		'Create range low property.
 		prop = propGrid.AppendProperty( _
-		 propBase, 1, "Range Low", Me, "RangeLow", "")
+		 propBase, Enums.PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
 		prop.Property.Comment = _
 			"Sets the low end of the value range. Valid values: " & _
 			range
@@ -153,7 +153,7 @@ Public Class Multiples
 
 		'Create value distribution property.
 		prop = propGrid.AppendProperty( _
-			 propBase, 3, "Distribution", Me, "Distribution", "")
+			 propBase, Enums.PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
 		prop.Property.Feel = _
 			 propGrid.GetRegisteredFeel("radiobutton")
 		CType(prop.Property.Value, PropertyValue).Look = _
@@ -171,7 +171,7 @@ Public Class Multiples
 
 		'Create number of Multiples combo box.
 		prop = propGrid.AppendProperty( _
-			 propBase, 4, "Number of Multiples", Me,  _
+			 propBase, Enums.PropertyIdEnumeration.UpDownButton1, "Number of Multiples", Me,  _
 			 "NumberOfMultiples", "")
 		prop.Property.Feel = _
 			 propGrid.GetRegisteredFeel("editupdown")

@@ -130,7 +130,7 @@ Imports VisualHint.SmartPropertyGrid
         Dim propEnum As PropertyEnumerator = Nothing
 
         ' Add category for exercise
-        subCategory = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        subCategory = propGrid.AppendSubCategory(categoryEnum, Enums.PropertyIdEnumeration.General, subcategoryName)
 
         'Create a property label with the valid range
         Dim sLabel As String
@@ -142,15 +142,15 @@ Imports VisualHint.SmartPropertyGrid
             System.Globalization.CultureInfo.CurrentCulture())
 
         'Add properties 
-        propEnum = propGrid.AppendProperty(subCategory, 1, "Range High", Me, "RangeHigh", "")
+        propEnum = propGrid.AppendProperty(subCategory, Enums.PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         propEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & sLabel
         propEnum.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subCategory, 1, "Range Low", Me, "RangeLow", "")
+        propEnum = propGrid.AppendProperty(subCategory, Enums.PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         propEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & sLabel
         propEnum.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subCategory, 3, "Distribution", Me, "Distribution", "")
+        propEnum = propGrid.AppendProperty(subCategory, Enums.PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         propEnum.Property.Value.Look = New PropertyRadioButtonLook
         'Specifies that the property should be displayed as high as the number of
@@ -169,7 +169,7 @@ Imports VisualHint.SmartPropertyGrid
             propGrid.EnableProperty(propEnum, False)
         End If
 
-        propEnum = propGrid.AppendProperty(subCategory, 2, "Round", Me, "Round", "")
+        propEnum = propGrid.AppendProperty(subCategory, Enums.PropertyIdEnumeration.CheckBox, "Round", Me, "Round", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEnum.Property.Value.Look = New PropertyCheckboxLook
         propEnum.Property.Comment = "Determines whether numbers are rounded down to highest value. Example: 289 becomes 200."

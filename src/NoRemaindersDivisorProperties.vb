@@ -91,7 +91,7 @@ Imports System.ComponentModel
             Dim propEnum As PropertyEnumerator = Nothing
 
             ' Add Subcategory
-            subcategoryEnum = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+            subcategoryEnum = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
 
             ' Create range high low message
             Dim rangeHighLowMessage As String
@@ -101,19 +101,19 @@ Imports System.ComponentModel
             rangeHighLowMessage = (-99999).ToString("N0", CultureInfo.CurrentCulture) & " to " & (99999).ToString("N0", CultureInfo.CurrentCulture)
 
             ' RangeHigh
-            propEnum = propGrid.AppendProperty(subcategoryEnum, 1, "Range High", Me, _
+            propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.General, "Range High", Me, _
                                                             "RangeHigh", "")
             propEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeHighLowMessage
             propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
             ' RangeLow
-            propEnum = propGrid.AppendProperty(subcategoryEnum, 1, "Range Low", Me, _
+            propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.General, "Range Low", Me, _
                                                             "RangeLow", "")
             propEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeHighLowMessage
             propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
             ' Distribution
-            propEnum = propGrid.AppendProperty(subcategoryEnum, 3, "Distribution", Me, _
+            propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.RadioButton, "Distribution", Me, _
                                                             "Distribution", String.Empty)
             propEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
             propEnum.Property.Value.Look = New PropertyRadioButtonLook
@@ -123,7 +123,7 @@ Imports System.ComponentModel
             propEnum.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
             propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            propEnum = propGrid.AppendProperty(subcategoryEnum, 2, "Round", Me, _
+            propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.CheckBox, "Round", Me, _
                                                             "Round", "")
             propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             propEnum.Property.Value.Look = New PropertyCheckboxLook

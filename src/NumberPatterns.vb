@@ -107,7 +107,7 @@ Public Class NumberPatterns
         current.Property.Tag = PropertyTagEnumeration.DocumentRefresh
         current.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
-        current = propGrid.AppendProperty(exerciseSetPE, 3, _
+        current = propGrid.AppendProperty(exerciseSetPE, PropertyIdEnumeration.RadioButton, _
             "Level of Difficulty", Me, "Difficulty", "")
         current.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         current.Property.Value.Look = New PropertyRadioButtonLook
@@ -118,7 +118,7 @@ Public Class NumberPatterns
         current.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         current.Property.Comment = "Sets the level of difficulty of the patterns."
 
-        current = propGrid.AppendProperty(exerciseSetPE, 3, _
+        current = propGrid.AppendProperty(exerciseSetPE, PropertyIdEnumeration.RadioButton, _
                 "Decimals", Me, "Decimals", "")
         current.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         current.Property.Value.Look = New PropertyRadioButtonLook

@@ -34,19 +34,19 @@ Public Class NumberProperties
         Dim propEnum As PropertyEnumerator = Nothing
 
 
-        properties = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        properties = propGrid.AppendSubCategory(categoryEnum, Enums.PropertyIdEnumeration.General, subcategoryName)
 
-        propEnum = propGrid.AppendProperty(properties, 2, "Use Whole Numbers", Me, "UseWholeNumbers", "")
+        propEnum = propGrid.AppendProperty(properties, Enums.PropertyIdEnumeration.CheckBox, "Use Whole Numbers", Me, "UseWholeNumbers", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEnum.Property.Value.Look = New PropertyCheckboxLook
         propEnum.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         propEnum.Property.Comment = "Specifies whether whole numbers are used to generate mixed numbers."
 
-        propEnum = propGrid.AppendProperty(properties, 1, "Range High", Me, "RangeHigh", "")
+        propEnum = propGrid.AppendProperty(properties, Enums.PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         propEnum.Property.Comment = "Sets the high end of the value range. Valid values: 1 to 99."
         propEnum.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(properties, 1, "Range Low", Me, "RangeLow", "")
+        propEnum = propGrid.AppendProperty(properties, Enums.PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         propEnum.Property.Comment = "Sets the low end of the value range. Valid values: 1 to 99."
         propEnum.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
     End Sub

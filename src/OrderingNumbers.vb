@@ -131,12 +131,12 @@ Public Class OrderingNumbers
         e = Me.GetInitialProperties(propGrid)
 
         ' Local Properties
-        p = propGrid.AppendProperty(e, 1, _
+        p = propGrid.AppendProperty(e, PropertyIdEnumeration.General, _
         "Numbers", Me, "Numbers", "")
         p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         p.Property.Comment = "Sets the number of values in each column of numbers."
 
-        p = propGrid.AppendProperty(e, 3, _
+        p = propGrid.AppendProperty(e, PropertyIdEnumeration.RadioButton, _
        "Grouping", Me, "Grouping", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         p.Property.Value.Look = New PropertyRadioButtonLook
@@ -148,7 +148,7 @@ Public Class OrderingNumbers
                                    "selected range."
         p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        p = propGrid.AppendProperty(e, 3, _
+        p = propGrid.AppendProperty(e, PropertyIdEnumeration.RadioButton, _
        "Order", Me, "Order", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         p.Property.Value.Look = New PropertyRadioButtonLook
@@ -165,15 +165,15 @@ Public Class OrderingNumbers
         Dim intMaxRange As Integer = 9999999
         Dim strRange As String = strMinRange & strRangeDivider & intMaxRange.ToString("N0", CultureInfo.CurrentCulture)
 
-        p = propGrid.AppendProperty(e, 1, "Range High", Me, "RangeHigh", "")
+        p = propGrid.AppendProperty(e, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         p.Property.Comment = "Sets the high end of the value range. Valid values: " & strRange
         p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        p = propGrid.AppendProperty(e, 1, "Range Low", Me, "RangeLow", "")
+        p = propGrid.AppendProperty(e, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         p.Property.Comment = "Sets the low end of the value range. Valid values: " & strRange
         p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        p = propGrid.AppendProperty(e, 3, _
+        p = propGrid.AppendProperty(e, PropertyIdEnumeration.RadioButton, _
         "Distribution", Me, "Distribution", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         p.Property.Value.Look = New PropertyRadioButtonLook

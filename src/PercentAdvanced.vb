@@ -171,11 +171,11 @@ Public Class PercentAdvanced
         ' The hidden value settings carry the ExerciseSetUpdate tag, so changing them keeps the
         ' current numbers. The range and format settings below carry ExerciseSetGenerate, so
         ' changing them draws new numbers.
-        propEnum = propGrid.AppendProperty(propEnumTop, 1, "Hidden Value", Me, "HiddenValue", "")
+        propEnum = propGrid.AppendProperty(propEnumTop, Enums.PropertyIdEnumeration.General, "Hidden Value", Me, "HiddenValue", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("list")
         propEnum.Property.Comment = "Sets the hidden values in the questions."
         propEnum.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetUpdate
-        propEnum = propGrid.AppendProperty(propEnumTop, 1, "Hidden Value Style", Me, "HiddenValueStyle", "")
+        propEnum = propGrid.AppendProperty(propEnumTop, Enums.PropertyIdEnumeration.General, "Hidden Value Style", Me, "HiddenValueStyle", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("list")
         propEnum.Property.Comment = "Sets the display style of the hidden values."
         propEnum.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetUpdate
@@ -185,16 +185,16 @@ Public Class PercentAdvanced
         ' Gives text such as "0 to 9,999" in the current culture. These bounds must stay in step
         ' with the validator range on the percent properties.
         Dim validInstructions As String = 0.ToString("N0", Globalization.CultureInfo.CurrentCulture) & " to " & 9999.ToString("N0", Globalization.CultureInfo.CurrentCulture)
-        propEnum = propGrid.AppendSubCategory(propEnumTop, 1, "Percent")
+        propEnum = propGrid.AppendSubCategory(propEnumTop, Enums.PropertyIdEnumeration.General, "Percent")
         Dim propEnumPercent As VisualHint.SmartPropertyGrid.PropertyEnumerator = Nothing
-        propEnumPercent = propGrid.AppendProperty(propEnum, 1, "Range High", Me, "PercentRangeHigh", "")
+        propEnumPercent = propGrid.AppendProperty(propEnum, Enums.PropertyIdEnumeration.General, "Range High", Me, "PercentRangeHigh", "")
         propEnumPercent.Property.Comment = "Sets the high end of the percent value range. Valid values: " & validInstructions
         propEnumPercent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
-        propEnumPercent = propGrid.AppendProperty(propEnum, 1, "Range Low", Me, "PercentRangeLow", "")
+        propEnumPercent = propGrid.AppendProperty(propEnum, Enums.PropertyIdEnumeration.General, "Range Low", Me, "PercentRangeLow", "")
         propEnumPercent.Property.Comment = "Sets the low end of the percent value range. Valid values: " & validInstructions
         propEnumPercent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnumPercent = propGrid.AppendProperty(propEnum, 1, "Decimals", Me, "PercentDecimals", "")
+        propEnumPercent = propGrid.AppendProperty(propEnum, Enums.PropertyIdEnumeration.General, "Decimals", Me, "PercentDecimals", "")
         propEnumPercent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         propEnumPercent.Property.Comment = "Sets the number of decimal places in the percent value. For a specific percent (e.g., 17.5%), set the high and low range to the same value and set the decimals to the appropiate place."
 
@@ -204,14 +204,14 @@ Public Class PercentAdvanced
 
         ' Must match the 0 to 999999999 validator range on RangeHigh and RangeLow.
         validInstructions = 0.ToString("N0", Globalization.CultureInfo.CurrentCulture) & " to " & 999999999.ToString("N0", Globalization.CultureInfo.CurrentCulture)
-        propEnum = propGrid.AppendSubCategory(propEnumTop, 1, "Number")
-        propEnumPercent = propGrid.AppendProperty(propEnum, 1, "Range High", Me, "RangeHigh", "")
+        propEnum = propGrid.AppendSubCategory(propEnumTop, Enums.PropertyIdEnumeration.General, "Number")
+        propEnumPercent = propGrid.AppendProperty(propEnum, Enums.PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         propEnumPercent.Property.Comment = "Sets the high end of the number value range. Valid values: " & validInstructions
         propEnumPercent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
-        propEnumPercent = propGrid.AppendProperty(propEnum, 1, "Range Low", Me, "RangeLow", "")
+        propEnumPercent = propGrid.AppendProperty(propEnum, Enums.PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         propEnumPercent.Property.Comment = "Sets the low end of the number value range. Valid values: " & validInstructions
         propEnumPercent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
-        propEnumPercent = propGrid.AppendProperty(propEnum, 3, "Distribution", Me, "Distribution", "")
+        propEnumPercent = propGrid.AppendProperty(propEnum, Enums.PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         propEnumPercent.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         propEnumPercent.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook
         ' One row per option, so every radio button is visible.
@@ -222,12 +222,12 @@ Public Class PercentAdvanced
         propEnumPercent = propGrid.AppendProperty(propEnum, 8001, "Decimals", Me, "Decimals", "")
         propEnumPercent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         propEnumPercent.Property.Comment = "Sets the number of decimal places in each number."
-        propEnumPercent = propGrid.AppendProperty(propEnum, 2, "Round", Me, "Round", "")
+        propEnumPercent = propGrid.AppendProperty(propEnum, Enums.PropertyIdEnumeration.CheckBox, "Round", Me, "Round", "")
         propEnumPercent.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEnumPercent.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         propEnumPercent.Property.Comment = "Determines whether numbers are rounded down to highest value. Example: 289 becomes 200."
         propEnumPercent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
-        propEnumPercent = propGrid.AppendProperty(propEnum, 6, "Currency", Me, "Currency", "")
+        propEnumPercent = propGrid.AppendProperty(propEnum, Enums.PropertyIdEnumeration.CurrencyCheckBox, "Currency", Me, "Currency", "")
         propEnumPercent.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEnumPercent.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         propEnumPercent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate

@@ -131,19 +131,19 @@ Public Class PercentBasic : Inherits ExerciseSet
         pEnum = GetInitialProperties(propGrid)
 
         'Custom
-        mEnum = propGrid.AppendProperty(pEnum, 1, "Hidden Value", _
+        mEnum = propGrid.AppendProperty(pEnum, PropertyIdEnumeration.General, "Hidden Value", _
          Me, "HiddenValue", "")
         mEnum.Property.Feel = propGrid.GetRegisteredFeel("list")
         mEnum.Property.Comment = "Sets the hidden values in the questions."
         mEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
 
-        mEnum = propGrid.AppendProperty(pEnum, 1, "Hidden Value Style", _
+        mEnum = propGrid.AppendProperty(pEnum, PropertyIdEnumeration.General, "Hidden Value Style", _
          Me, "HiddenValueStyle", "")
         mEnum.Property.Feel = propGrid.GetRegisteredFeel("list")
         mEnum.Property.Comment = "Sets the display style of the hidden values."
         mEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
 
-        mEnum = propGrid.AppendProperty(pEnum, 1, "Percent", _
+        mEnum = propGrid.AppendProperty(pEnum, PropertyIdEnumeration.General, "Percent", _
          Me, "Percents", "")
         mEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         mEnum.Property.Comment = "Sets the percent values."
@@ -155,17 +155,17 @@ Public Class PercentBasic : Inherits ExerciseSet
         Dim high As String = 999999999.ToString("N0", Globalization.CultureInfo.CurrentCulture)
         tText = low & tText & high
 
-        mEnum = propGrid.AppendProperty(pEnum, 1, "Number Range High", _
+        mEnum = propGrid.AppendProperty(pEnum, PropertyIdEnumeration.General, "Number Range High", _
          Me, "RangeHigh", "")
         mEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & tText
         mEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        mEnum = propGrid.AppendProperty(pEnum, 1, "Number Range Low", _
+        mEnum = propGrid.AppendProperty(pEnum, PropertyIdEnumeration.General, "Number Range Low", _
          Me, "RangeLow", "")
         mEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & tText
         mEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        mEnum = propGrid.AppendProperty(pEnum, 3, "Distribution", _
+        mEnum = propGrid.AppendProperty(pEnum, PropertyIdEnumeration.RadioButton, "Distribution", _
          Me, "Distribution", "")
         mEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         mEnum.Property.Value.Look = New PropertyRadioButtonLook()
@@ -174,14 +174,14 @@ Public Class PercentBasic : Inherits ExerciseSet
         mEnum.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
         mEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        mEnum = propGrid.AppendProperty(pEnum, 2, "Round", _
+        mEnum = propGrid.AppendProperty(pEnum, PropertyIdEnumeration.CheckBox, "Round", _
          Me, "Round", "")
         mEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         mEnum.Property.Value.Look = New PropertyCheckboxLook()
         mEnum.Property.Comment = "Determines whether numbers are rounded down to highest value. Example: 289 becomes 200."
         mEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        mEnum = propGrid.AppendProperty(pEnum, 6, "Currency", _
+        mEnum = propGrid.AppendProperty(pEnum, PropertyIdEnumeration.CurrencyCheckBox, "Currency", _
          Me, "Currency", "")
         mEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         mEnum.Property.Value.Look = New PropertyCheckboxLook()

@@ -113,7 +113,7 @@ Public Class PlaceValue
         Dim text1 As String
         group = GetInitialProperties(propGrid)
 
-        groupGeneral = propGrid.AppendProperty(group, 2, "Answer Lines", Me, "AnswerLine", String.Empty)
+        groupGeneral = propGrid.AppendProperty(group, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", String.Empty)
         groupGeneral.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         groupGeneral.Property.Value.Look = New PropertyCheckboxLook()
         groupGeneral.Property.Tag = PropertyTagEnumeration.DocumentRefresh
@@ -121,15 +121,15 @@ Public Class PlaceValue
 
         ' Formatted for the current culture. For example, en-US shows "0 to 9,999,999,999,999".
         text1 = (0).ToString("N0", System.Globalization.CultureInfo.CurrentCulture) & " to " & (9999999999999L).ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
-        groupGeneral = propGrid.AppendProperty(group, 1, "Range High", Me, "RangeHigh", String.Empty)
+        groupGeneral = propGrid.AppendProperty(group, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", String.Empty)
         groupGeneral.Property.Comment = "Sets the high end of the value range. Valid values: " & text1
         groupGeneral.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        groupGeneral = propGrid.AppendProperty(group, 1, "Range Low", Me, "RangeLow", String.Empty)
+        groupGeneral = propGrid.AppendProperty(group, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", String.Empty)
         groupGeneral.Property.Comment = "Sets the low end of the value range. Valid values: " & text1
         groupGeneral.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        groupGeneral = propGrid.AppendProperty(group, 3, "Distribution", Me, "Distribution", String.Empty)
+        groupGeneral = propGrid.AppendProperty(group, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", String.Empty)
         groupGeneral.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         groupGeneral.Property.Value.Look = New PropertyRadioButtonLook()
         ' Gives each radio button its own row. With Normal and Balanced that is 2 rows.

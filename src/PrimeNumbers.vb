@@ -78,7 +78,7 @@ Public Class PrimeNumbers
 
         p = GetInitialProperties(propGrid)
 
-        pi = propGrid.AppendProperty(p, 2, "Answer Lines", Me, "AnswerLine", "")
+        pi = propGrid.AppendProperty(p, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
         pi.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         pi.Property.Value.Look = New PropertyCheckboxLook()
         pi.Property.Tag = PropertyTagEnumeration.DocumentRefresh
@@ -92,15 +92,15 @@ Public Class PrimeNumbers
         Dim rangeSetEnd As String = (99999999).ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
         Dim rangeSet As String = rangeSetStart & rangeSetMiddle & rangeSetEnd
 
-        pi = propGrid.AppendProperty(p, 1, "Range High", Me, "RangeHigh", "")
+        pi = propGrid.AppendProperty(p, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         pi.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeSet
         pi.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        pi = propGrid.AppendProperty(p, 1, "Range Low", Me, "RangeLow", "")
+        pi = propGrid.AppendProperty(p, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         pi.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeSet
         pi.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        pi = propGrid.AppendProperty(p, 3, "Distribution", Me, "Distribution", "")
+        pi = propGrid.AppendProperty(p, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         pi.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         pi.Property.Value.Look = New PropertyRadioButtonLook()
         ' One row of height per displayed value: two rows for Normal and Balanced.

@@ -49,7 +49,7 @@ Public Class QuickFacts
 
         ' The tag sets the reaction to an edit: ExerciseSetUpdate rebuilds the layout,
         ' DocumentRefresh only redraws, and ExerciseSetGenerate draws new facts.
-        x = propGrid.AppendProperty(e, 3, "Orientation", Me, "Orientation", "")
+        x = propGrid.AppendProperty(e, PropertyIdEnumeration.RadioButton, "Orientation", Me, "Orientation", "")
         x.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         x.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook
         ' One row per displayed option, so every radio button is visible.
@@ -57,13 +57,13 @@ Public Class QuickFacts
         x.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetUpdate
         x.Property.Comment = "Sets the exercise orientation."
 
-        x = propGrid.AppendProperty(e, 2, "Answer Lines", Me, "AnswerLine", "")
+        x = propGrid.AppendProperty(e, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
         x.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         x.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         x.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         x.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
-        x = propGrid.AppendProperty(e, 2, "Operation", Me, "Operation", "")
+        x = propGrid.AppendProperty(e, PropertyIdEnumeration.CheckBox, "Operation", Me, "Operation", "")
         ' Checkbox feel allows several operations at once, matching the bit values decoded in
         ' GetSelectedOperationArray.
         x.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
@@ -72,11 +72,11 @@ Public Class QuickFacts
         x.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         x.Property.Comment = "Sets the operations. NOTE: If no operations are selected, the activity will default to the addition operation."
 
-        x = propGrid.AppendProperty(e, 1, "First Value", Me, "FirstValue", "")
+        x = propGrid.AppendProperty(e, PropertyIdEnumeration.General, "First Value", Me, "FirstValue", "")
         x.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         x.Property.Comment = "Specifies the range of first values."
 
-        x = propGrid.AppendProperty(e, 1, "Second Value", Me, "SecondValue", "")
+        x = propGrid.AppendProperty(e, PropertyIdEnumeration.General, "Second Value", Me, "SecondValue", "")
         x.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         x.Property.Comment = "Specifies the range of second values."
 

@@ -101,7 +101,7 @@ Public Class RomanNumerals : Inherits GeneralOperations
 
     ' The number of displayed values sets the row height, so the radio list shows every choice
     ' without scrolling.
-    p = propGrid.AppendProperty(catGeneral, 3, "Conversion", Me, "Conversion", "")
+    p = propGrid.AppendProperty(catGeneral, PropertyIdEnumeration.RadioButton, "Conversion", Me, "Conversion", "")
     p.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
     p.Property.Value.Look = New PropertyRadioButtonLook
     p.Property.HeightMultiplier = p.Property.Value.GetDisplayedValues.Length
@@ -112,15 +112,15 @@ Public Class RomanNumerals : Inherits GeneralOperations
     Const max As Integer = 4999
     ' Formatted with the current culture, for example "1 to 4,999" under en-US.
     Dim s As String = min.ToString("N0", CultureInfo.CurrentCulture) & " to " & max.ToString("N0", CultureInfo.CurrentCulture)
-    p = propGrid.AppendProperty(catGeneral, 1, "Range High", Me, "RangeHigh", "")
+    p = propGrid.AppendProperty(catGeneral, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
     p.Property.Comment = "Sets the high end of the value range. Valid values: " & s
     p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-    p = propGrid.AppendProperty(catGeneral, 1, "Range Low", Me, "RangeLow", "")
+    p = propGrid.AppendProperty(catGeneral, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
     p.Property.Comment = "Sets the low end of the value range. Valid values: " & s
     p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-    p = propGrid.AppendProperty(catGeneral, 3, "Distribution", Me, "Distribution", "")
+    p = propGrid.AppendProperty(catGeneral, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
     p.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
     p.Property.Value.Look = New PropertyRadioButtonLook
     p.Property.HeightMultiplier = p.Property.Value.GetDisplayedValues.Length

@@ -105,13 +105,13 @@ Public Class Roots
 
         initialProperties = GetInitialProperties(propGrid)
 
-        prop = propGrid.AppendProperty(initialProperties, 2, "Answer Lines", Me, "AnswerLine", "")
+        prop = propGrid.AppendProperty(initialProperties, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         prop.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         prop.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         prop.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
-        prop = propGrid.AppendProperty(initialProperties, 2, "Roots", Me, "Roots", "")
+        prop = propGrid.AppendProperty(initialProperties, PropertyIdEnumeration.CheckBox, "Roots", Me, "Roots", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         prop.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         ' One row per displayed choice, so every checkbox or radio button gets its own line in the
@@ -124,28 +124,28 @@ Public Class Roots
         ' RangeHigh and RangeLow.
         Dim validValues As String = CInt(0).ToString("N0", CultureInfo.CurrentCulture) & " to " & CInt(999999).ToString("N0", CultureInfo.CurrentCulture)
 
-        prop = propGrid.AppendProperty(initialProperties, 1, "Range High", Me, "RangeHigh", "")
+        prop = propGrid.AppendProperty(initialProperties, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         prop.Property.Comment = "Sets the high end of the value range. Valid values: " & validValues
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        prop = propGrid.AppendProperty(initialProperties, 1, "Range Low", Me, "RangeLow", "")
+        prop = propGrid.AppendProperty(initialProperties, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         prop.Property.Comment = "Sets the low end of the value range. Valid values: " & validValues
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        prop = propGrid.AppendProperty(initialProperties, 3, "Distribution", Me, "Distribution", "")
+        prop = propGrid.AppendProperty(initialProperties, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         prop.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook
         prop.Property.HeightMultiplier = prop.Property.Value.GetDisplayedValues.Length
         prop.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
         prop.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
-        prop = propGrid.AppendProperty(initialProperties, 2, "Non Fractional Solutions", Me, "NonFractional", "")
+        prop = propGrid.AppendProperty(initialProperties, PropertyIdEnumeration.CheckBox, "Non Fractional Solutions", Me, "NonFractional", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         prop.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         prop.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         prop.Property.Comment = "Sets whether questions will resolve to decimal values."
 
-        prop = propGrid.AppendProperty(initialProperties, 1, "Round Answers", Me, "RoundAnswersTo", "")
+        prop = propGrid.AppendProperty(initialProperties, PropertyIdEnumeration.General, "Round Answers", Me, "RoundAnswersTo", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("list")
         prop.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         prop.Property.Comment = "Determines how many decimal places the answers are rounded to."

@@ -137,13 +137,13 @@ Public Class RoundingNumbers
 
         category = GetInitialProperties(propGrid)
 
-        propEnum = propGrid.AppendProperty(category, 2, "Answer Lines", Me, "AnswerLine", "")
+        propEnum = propGrid.AppendProperty(category, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEnum.Property.Value.Look = New PropertyCheckboxLook
         propEnum.Property.Tag = PropertyTagEnumeration.DocumentRefresh
         propEnum.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
-        propEnum = propGrid.AppendProperty(category, 3, "Rounding Method", Me, "RoundingMethod", "")
+        propEnum = propGrid.AppendProperty(category, PropertyIdEnumeration.RadioButton, "Rounding Method", Me, "RoundingMethod", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         propEnum.Property.Value.Look = New PropertyRadioButtonLook
         ' One row per displayed choice so every radio button is visible.
@@ -151,7 +151,7 @@ Public Class RoundingNumbers
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdateSecondary
         propEnum.Property.Comment = "Sets the rounding method. Common rounding rounds the midpoint value (5) away from zero. Unbiased rounding, also known as statistician's or banker's rounding, rounds the midpoint value (5) to the nearest even number."
 
-        propEnum = propGrid.AppendProperty(category, 13, "Round To", Me, "RoundToCollection", "")
+        propEnum = propGrid.AppendProperty(category, PropertyIdEnumeration.ButtonEditElementExtra1, "Round To", Me, "RoundToCollection", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         propEnum.Property.Comment = "Selects the number values to round to."
@@ -164,15 +164,15 @@ Public Class RoundingNumbers
         Dim highValue As Long = 9999999999L
         validValues = lowText & separator & highValue.ToString("N0", CultureInfo.CurrentCulture)
 
-        propEnum = propGrid.AppendProperty(category, 1, "Range High", Me, "RangeHigh", "")
+        propEnum = propGrid.AppendProperty(category, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         propEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & validValues
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(category, 1, "Range Low", Me, "RangeLow", "")
+        propEnum = propGrid.AppendProperty(category, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         propEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & validValues
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(category, 3, "Distribution", Me, "Distribution", "")
+        propEnum = propGrid.AppendProperty(category, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         propEnum.Property.Value.Look = New PropertyRadioButtonLook
         propEnum.Property.HeightMultiplier = propEnum.Property.Value.GetDisplayedValues().Length
@@ -185,7 +185,7 @@ Public Class RoundingNumbers
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
         propEnum.Property.Comment = "Sets the number of decimal places in each number."
 
-        propEnum = propGrid.AppendProperty(category, 6, "Currency", Me, "Currency", "")
+        propEnum = propGrid.AppendProperty(category, PropertyIdEnumeration.CurrencyCheckBox, "Currency", Me, "Currency", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEnum.Property.Value.Look = New PropertyCheckboxLook
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate

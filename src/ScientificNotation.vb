@@ -50,13 +50,13 @@ Public Class ScientificNotation : Inherits DocData.ExerciseSet
         Dim category As PropertyEnumerator = GetInitialProperties(propGrid)
         Dim p As PropertyEnumerator
 
-        p = propGrid.AppendProperty(category, 2, "Answer Lines", Me, "AnswerLine", "")
+        p = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         p.Property.Value.Look = New PropertyCheckboxLook
         p.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         p.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
-        p = propGrid.AppendProperty(category, 3, "Task", Me, "Task", "")
+        p = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.RadioButton, "Task", Me, "Task", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         p.Property.Value.Look = New PropertyRadioButtonLook
         p.Property.HeightMultiplier = p.Property.Value.GetDisplayedValues.Length
@@ -64,15 +64,15 @@ Public Class ScientificNotation : Inherits DocData.ExerciseSet
         p.Property.Comment = "Sets the conversion direction."
 
         Dim rangeText As String = (1L).ToString("N0", CultureInfo.CurrentCulture) & " to " & (9999999999999L).ToString("N0", CultureInfo.CurrentCulture)
-        p = propGrid.AppendProperty(category, 1, "Range High", Me, "RangeHigh", "")
+        p = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         p.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeText
         p.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
-        p = propGrid.AppendProperty(category, 1, "Range Low", Me, "RangeLow", "")
+        p = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         p.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeText
         p.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
-        p = propGrid.AppendProperty(category, 3, "Distribution", Me, "Distribution", "")
+        p = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         p.Property.Value.Look = New PropertyRadioButtonLook
         p.Property.HeightMultiplier = p.Property.Value.GetDisplayedValues.Length

@@ -53,20 +53,20 @@ Public MustInherit Class TableActivity
       previousEnumerator = GetInitialProperties(propGrid)
 
       ' Rows
-      currentEnumerator = propGrid.AppendProperty(previousEnumerator, 4, "Rows", Me, "Rows", "")
+      currentEnumerator = propGrid.AppendProperty(previousEnumerator, PropertyIdEnumeration.UpDownButton1, "Rows", Me, "Rows", "")
       currentEnumerator.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         currentEnumerator.Property.Comment = "Determines the number of rows in the table. Range 1 to 12."
       ' A new row count changes the cell count, so the set is generated again.
       currentEnumerator.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
       ' Columns
-      currentEnumerator = propGrid.AppendProperty(previousEnumerator, 4, "Columns", Me, "Columns", "")
+      currentEnumerator = propGrid.AppendProperty(previousEnumerator, PropertyIdEnumeration.UpDownButton1, "Columns", Me, "Columns", "")
       currentEnumerator.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         currentEnumerator.Property.Comment = "Determines the number of columns in the table. Range 1 to 12."
       currentEnumerator.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
       ' Hints
-      currentEnumerator = propGrid.AppendProperty(previousEnumerator, 1, "Hints", Me, "Hints", "")
+      currentEnumerator = propGrid.AppendProperty(previousEnumerator, PropertyIdEnumeration.General, "Hints", Me, "Hints", "")
       currentEnumerator.Property.Feel = propGrid.GetRegisteredFeel("list")
       currentEnumerator.Property.Comment = "Sets the pecentage of solution hints."
         ' ExerciseSetUpdate calls AcquireHints, so a new percentage draws new hint cells for the
@@ -74,7 +74,7 @@ Public MustInherit Class TableActivity
         currentEnumerator.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
 
         ' Cell Size
-        currentEnumerator = propGrid.AppendProperty(previousEnumerator, 5, "Cell Size", Me, "CellSize", "")
+        currentEnumerator = propGrid.AppendProperty(previousEnumerator, PropertyIdEnumeration.UpDownButton5, "Cell Size", Me, "CellSize", "")
         currentEnumerator.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         currentEnumerator.Property.Comment = "Sets the cell size in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 25 - 100"
         ' Cell size only changes layout, which RefreshStructure applies.

@@ -80,21 +80,21 @@ Public Class TableDrillAdditionAddend2
         Dim rangeEnum As PropertyEnumerator = Nothing
         Dim rangeProp As PropertyEnumerator = Nothing
 
-        rangeEnum = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        rangeEnum = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
 
         ' Built from the same bounds as the validator attributes. With an en-US culture it reads
         ' "-999 to 999".
         Dim rangeString As String = (-999).ToString("N0", CultureInfo.CurrentCulture) & " to " & (999).ToString("N0", CultureInfo.CurrentCulture)
 
-        rangeProp = propGrid.AppendProperty(rangeEnum, 1, "Range High", Me, "RangeHigh", "")
+        rangeProp = propGrid.AppendProperty(rangeEnum, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         rangeProp.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeString
         rangeProp.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        rangeProp = propGrid.AppendProperty(rangeEnum, 1, "Range Low", Me, "RangeLow", "")
+        rangeProp = propGrid.AppendProperty(rangeEnum, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         rangeProp.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeString
         rangeProp.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        rangeProp = propGrid.AppendProperty(rangeEnum, 1, "Order", Me, "Order", "")
+        rangeProp = propGrid.AppendProperty(rangeEnum, PropertyIdEnumeration.General, "Order", Me, "Order", "")
         ' The "list" feel turns Order into a dropdown, using the display names from
         ' PropertyValueDisplayedAs.
         rangeProp.Property.Feel = propGrid.GetRegisteredFeel("list")

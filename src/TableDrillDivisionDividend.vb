@@ -64,20 +64,20 @@ Public Class TableDrillDivisionDividend
 
     Dim subcategory As PropertyEnumerator = Nothing
     Dim prop As PropertyEnumerator = Nothing
-    subcategory = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+    subcategory = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
     ' This text repeats the -999 and 999 bounds of the validator attributes, so changing the range
     ' means changing both. The numbers use the current culture's number format.
     Dim validatorRange As String = (-999).ToString("N0", CultureInfo.CurrentCulture) & " to " & (999).ToString("N0", CultureInfo.CurrentCulture)
 
-    prop = propGrid.AppendProperty(subcategory, 1, "Range High", Me, "RangeHigh", "")
+    prop = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
     prop.Property.Comment = "Sets the high end of the value range. Valid values: " & validatorRange
     prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-    prop = propGrid.AppendProperty(subcategory, 1, "Range Low", Me, "RangeLow", "")
+    prop = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
     prop.Property.Comment = "Sets the low end of the value range. Valid values: " & validatorRange
     prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-    prop = propGrid.AppendProperty(subcategory, 1, "Order", Me, "Order", "")
+    prop = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.General, "Order", Me, "Order", "")
     prop.Property.Feel = propGrid.GetRegisteredFeel("list")
     prop.Property.Comment = "Sets the order of the generated numbers."
     prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate

@@ -71,7 +71,7 @@ Public Class TableDrillDivisionDivisor
         Dim localSubCategoryEnum As PropertyEnumerator = Nothing
         Dim localPropertyEnum As PropertyEnumerator = Nothing
 
-        localSubCategoryEnum = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        localSubCategoryEnum = propGrid.AppendSubCategory(categoryEnum, Enums.PropertyIdEnumeration.General, subcategoryName)
 
         ' These bounds must match the validator attributes on RangeHigh and RangeLow, or the
         ' hint text will disagree with what the grid accepts. With en-US formatting the hint
@@ -82,17 +82,17 @@ Public Class TableDrillDivisionDivisor
         Dim rangeMessage As String = intMin & msgInBetween & intMax
 
         'RangeHigh
-        localPropertyEnum = propGrid.AppendProperty(localSubCategoryEnum, 1, "Range High", Me, "RangeHigh", "")
+        localPropertyEnum = propGrid.AppendProperty(localSubCategoryEnum, Enums.PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         localPropertyEnum.Property.Comment = "Sets the high end of the value range. " & "Valid values: " & rangeMessage
         localPropertyEnum.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
         'RangeLow
-        localPropertyEnum = propGrid.AppendProperty(localSubCategoryEnum, 1, "Range Low", Me, "RangeLow", "")
+        localPropertyEnum = propGrid.AppendProperty(localSubCategoryEnum, Enums.PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         localPropertyEnum.Property.Comment = "Sets the low end of the value range. " & "Valid values: " & rangeMessage
         localPropertyEnum.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
         'Order
-        localPropertyEnum = propGrid.AppendProperty(localSubCategoryEnum, 1, "Order", Me, "Order", "")
+        localPropertyEnum = propGrid.AppendProperty(localSubCategoryEnum, Enums.PropertyIdEnumeration.General, "Order", Me, "Order", "")
         localPropertyEnum.Property.Feel = propGrid.GetRegisteredFeel("list")
         localPropertyEnum.Property.Comment = "Sets the order of the generated numbers."
         localPropertyEnum.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate

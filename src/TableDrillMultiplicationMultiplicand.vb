@@ -69,7 +69,7 @@ Public Class TableDrillMultiplicationMultiplicand
         Dim localSubCategoryEnum As PropertyEnumerator = Nothing
         Dim localPropertyEnum As PropertyEnumerator = Nothing
 
-        localSubCategoryEnum = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        localSubCategoryEnum = propGrid.AppendSubCategory(categoryEnum, Enums.PropertyIdEnumeration.General, subcategoryName)
 
         ' Keep these bounds equal to the validator attributes so the hint matches what the
         ' grid accepts. With en-US formatting the hint reads "-999 to 999".
@@ -79,17 +79,17 @@ Public Class TableDrillMultiplicationMultiplicand
         Dim rangeMessage As String = intMin & msgInBetween & intMax
 
         'RangeHigh
-        localPropertyEnum = propGrid.AppendProperty(localSubCategoryEnum, 1, "Range High", Me, "RangeHigh", "")
+        localPropertyEnum = propGrid.AppendProperty(localSubCategoryEnum, Enums.PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         localPropertyEnum.Property.Comment = "Sets the high end of the value range. " & "Valid values: " & rangeMessage
         localPropertyEnum.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
         'RangeLow
-        localPropertyEnum = propGrid.AppendProperty(localSubCategoryEnum, 1, "Range Low", Me, "RangeLow", "")
+        localPropertyEnum = propGrid.AppendProperty(localSubCategoryEnum, Enums.PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         localPropertyEnum.Property.Comment = "Sets the low end of the value range. " & "Valid values: " & rangeMessage
         localPropertyEnum.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
         'Order
-        localPropertyEnum = propGrid.AppendProperty(localSubCategoryEnum, 1, "Order", Me, "Order", "")
+        localPropertyEnum = propGrid.AppendProperty(localSubCategoryEnum, Enums.PropertyIdEnumeration.General, "Order", Me, "Order", "")
         ' The "list" feel shows Order as a drop-down of the displayed names.
         localPropertyEnum.Property.Feel = propGrid.GetRegisteredFeel("list")
         localPropertyEnum.Property.Comment = "Sets the order of the generated numbers."

@@ -115,25 +115,25 @@ Public Class TableDrillMultiplicationMultiplier
         Dim range As String
 
         'Create subcategory.
-        propEnumMain = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        propEnumMain = propGrid.AppendSubCategory(categoryEnum, Enums.PropertyIdEnumeration.General, subcategoryName)
 
         'Create range string.
         range = (-99).ToString("N0", CultureInfo.CurrentCulture) & " to " & (99).ToString("N0", CultureInfo.CurrentCulture)
 
         'Add range high property.
-        propEnumNew = propGrid.AppendProperty(propEnumMain, 1, "Range High", Me, "RangeHigh", "")
+        propEnumNew = propGrid.AppendProperty(propEnumMain, Enums.PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         ' The range text is built from the same -99 and 99 as the validator attributes, so
         ' change both together.
         propEnumNew.Property.Comment = "Sets the high end of the value range. Valid values: " + range
         propEnumNew.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
         'Add range low property.
-        propEnumNew = propGrid.AppendProperty(propEnumMain, 1, "Range Low", Me, "RangeLow", "")
+        propEnumNew = propGrid.AppendProperty(propEnumMain, Enums.PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         propEnumNew.Property.Comment = "Sets the low end of the value range. Valid values: " + range
         propEnumNew.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
         'Add order property.
-        propEnumNew = propGrid.AppendProperty(propEnumMain, 1, "Order", Me, "Order", "")
+        propEnumNew = propGrid.AppendProperty(propEnumMain, Enums.PropertyIdEnumeration.General, "Order", Me, "Order", "")
         propEnumNew.Property.Feel = propGrid.GetRegisteredFeel("list")
         propEnumNew.Property.Comment = "Sets the order of the generated numbers."
         propEnumNew.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate

@@ -83,20 +83,20 @@ Public Class TableDrillSubtractionSubtrahend
         Dim propEnum As PropertyEnumerator = Nothing
         Dim validationHint As String
 
-        subcategoryEnum = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        subcategoryEnum = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
 
         ' This uses the current culture so the hint matches the number format the user sees.
         validationHint = (-999).ToString("N0", CultureInfo.CurrentCulture) & " to " & 999.ToString("N0", CultureInfo.CurrentCulture)
 
-        propEnum = propGrid.AppendProperty(subcategoryEnum, 1, "Range High", Me, "RangeHigh", "")
+        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         propEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & validationHint
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subcategoryEnum, 1, "Range Low", Me, "RangeLow", "")
+        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         propEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & validationHint
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subcategoryEnum, 1, "Order", Me, "Order", "")
+        propEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.General, "Order", Me, "Order", "")
         ' The "list" feel shows Order as a drop-down of the names given on the Order property.
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("list")
         propEnum.Property.Comment = "Sets the order of the generated numbers."

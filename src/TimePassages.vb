@@ -128,7 +128,7 @@ Public Class TimePassages
         ' Task, the hour range and Increments are tagged ExerciseSetGenerate because they
         ' change the generated times. ClockFace feeds only SetOptions, which ExerciseSetUpdate
         ' reruns.
-        propEnum = propGrid.AppendProperty(rootEnum, 3, "Task", Me, "Task", "")
+        propEnum = propGrid.AppendProperty(rootEnum, PropertyIdEnumeration.RadioButton, "Task", Me, "Task", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         propEnum.Property.Value.Look = New PropertyRadioButtonLook()
         ' The row is made as tall as the number of options, so every radio button or check box
@@ -137,22 +137,22 @@ Public Class TimePassages
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         propEnum.Property.Comment = "Sets the task for the exercises."
 
-        propEnum = propGrid.AppendProperty(rootEnum, 1, "Hours Range High", Me, "RangeHigh", "")
+        propEnum = propGrid.AppendProperty(rootEnum, PropertyIdEnumeration.General, "Hours Range High", Me, "RangeHigh", "")
         propEnum.Property.Comment = "Sets the high end of the value range. Value range: 0 - 23"
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(rootEnum, 1, "Hours Range Low", Me, "RangeLow", "")
+        propEnum = propGrid.AppendProperty(rootEnum, PropertyIdEnumeration.General, "Hours Range Low", Me, "RangeLow", "")
         propEnum.Property.Comment = "Sets the low end of the value range. Value range: 0 - 23"
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(rootEnum, 3, "Increments", Me, "Increments", "")
+        propEnum = propGrid.AppendProperty(rootEnum, PropertyIdEnumeration.RadioButton, "Increments", Me, "Increments", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         propEnum.Property.Value.Look = New PropertyRadioButtonLook()
         propEnum.Property.HeightMultiplier = propEnum.Property.Value.GetDisplayedValues().Length
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         propEnum.Property.Comment = "Sets the increments for the generated time."
 
-        propEnum = propGrid.AppendProperty(rootEnum, 2, "Clock Face", Me, "ClockFace", "")
+        propEnum = propGrid.AppendProperty(rootEnum, PropertyIdEnumeration.CheckBox, "Clock Face", Me, "ClockFace", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEnum.Property.Value.Look = New PropertyCheckboxLook()
         propEnum.Property.HeightMultiplier = propEnum.Property.Value.GetDisplayedValues().Length
@@ -161,7 +161,7 @@ Public Class TimePassages
         ' when nothing is selected.
         propEnum.Property.Comment = "Sets the style of clock face. NOTE: If no clock faces are selected, the activity will default to the standard clock face."
 
-        propEnum = propGrid.AppendProperty(rootEnum, 5, "Clock Diameter", Me, "ClockDiameter", "")
+        propEnum = propGrid.AppendProperty(rootEnum, PropertyIdEnumeration.UpDownButton5, "Clock Diameter", Me, "ClockDiameter", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         propEnum.Property.Tag = PropertyTagEnumeration.DocumentRefresh
         propEnum.Property.Comment = "Sets the diameter of the clock in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid range is 50 to 400."

@@ -139,7 +139,7 @@ Public Class USMeasure
         myEnum = MyBase.GetInitialProperties(propGrid)
 
         ' Exercise Options
-        newEnum = propGrid.AppendProperty(myEnum, 2, "Answer Lines", Me, "AnswerLine", "")
+        newEnum = propGrid.AppendProperty(myEnum, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
         newEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         newEnum.Property.Value.Look = New PropertyCheckboxLook()
         ' Unlike the other rows this one is tagged DocumentRefresh, not ExerciseSetGenerate.
@@ -150,7 +150,7 @@ Public Class USMeasure
 
         ' This row only hosts the edit button. The selection is kept in Measures and changed
         ' through EditItem(propertyId).
-        newEnum = propGrid.AppendProperty(myEnum, 13, "Units of Measure", Me, "SelectMeasures", "")
+        newEnum = propGrid.AppendProperty(myEnum, PropertyIdEnumeration.ButtonEditElementExtra1, "Units of Measure", Me, "SelectMeasures", "")
         newEnum.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
         newEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         newEnum.Property.Comment = "Selects the active units of measure."
@@ -162,15 +162,15 @@ Public Class USMeasure
         Dim rangeHighText As String = (9999999).ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
         Dim temp As String = rangeLowText & " to " & rangeHighText
 
-        newEnum = propGrid.AppendProperty(myEnum, 1, "Range High", Me, "RangeHigh", "")
+        newEnum = propGrid.AppendProperty(myEnum, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         newEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & temp
         newEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        newEnum = propGrid.AppendProperty(myEnum, 1, "Range Low", Me, "RangeLow", "")
+        newEnum = propGrid.AppendProperty(myEnum, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         newEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & temp
         newEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        newEnum = propGrid.AppendProperty(myEnum, 3, "Distribution", Me, "Distribution", "")
+        newEnum = propGrid.AppendProperty(myEnum, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         newEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         newEnum.Property.Value.Look = New PropertyRadioButtonLook()
         ' One row of height per displayed value, so two for Normal and Balanced.
@@ -182,12 +182,12 @@ Public Class USMeasure
         newEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         newEnum.Property.Comment = "Sets the number of decimal places in each number."
 
-        newEnum = propGrid.AppendProperty(myEnum, 1, "Conversion Direction", Me, "ConversionDirection", "")
+        newEnum = propGrid.AppendProperty(myEnum, PropertyIdEnumeration.General, "Conversion Direction", Me, "ConversionDirection", "")
         newEnum.Property.Feel = propGrid.GetRegisteredFeel("list")
         newEnum.Property.Comment = "Sets the direction of the conversion."
         newEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        newEnum = propGrid.AppendProperty(myEnum, 1, "Remainder Options", Me, "RemainderOptions", "")
+        newEnum = propGrid.AppendProperty(myEnum, PropertyIdEnumeration.General, "Remainder Options", Me, "RemainderOptions", "")
         newEnum.Property.Feel = propGrid.GetRegisteredFeel("list")
         newEnum.Property.Comment = "Sets the remainder options."
         newEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate

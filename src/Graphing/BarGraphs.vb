@@ -199,18 +199,18 @@ Namespace Graphing
             ' Every property below is appended under pe1, so GetInitialProperties must run first.
             pe1 = GetInitialProperties(propGrid)
 
-            pe3 = propGrid.AppendProperty(pe1, 4, "Columns", Me, "Columns", "")
+            pe3 = propGrid.AppendProperty(pe1, PropertyIdEnumeration.UpDownButton1, "Columns", Me, "Columns", "")
             pe3.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             pe3.Property.Comment = "Determines the number of columns in the graph. Range 2 to 40."
             ' The range stated in this text must match the validator on Columns.
             pe3.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            pe3 = propGrid.AppendProperty(pe1, 4, "Rows", Me, "Rows", "")
+            pe3 = propGrid.AppendProperty(pe1, PropertyIdEnumeration.UpDownButton1, "Rows", Me, "Rows", "")
             pe3.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             pe3.Property.Comment = "Determines the number of rows in the graph. Range 2 to 40."
             pe3.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            pe3 = propGrid.AppendProperty(pe1, 2, _
+            pe3 = propGrid.AppendProperty(pe1, PropertyIdEnumeration.CheckBox, _
                     "Mirror Scale", Me, "MirrorScale", "")
             pe3.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             pe3.Property.Value.Look = New PropertyCheckboxLook
@@ -218,7 +218,7 @@ Namespace Graphing
             pe3.Property.Comment = ("Determines whether the scales are mirrored on the opposite sides " & _
                                    "of the graph.")
 
-            pe3 = propGrid.AppendProperty(pe1, 5, _
+            pe3 = propGrid.AppendProperty(pe1, PropertyIdEnumeration.UpDownButton5, _
                     "Graph Size", Me, "GraphSize", "")
             pe3.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             ' The 200 to 800 in this text must match the validator on GraphSize.
@@ -226,63 +226,63 @@ Namespace Graphing
             pe3.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
             ' Scale
-            pe3 = propGrid.AppendSubCategory(pe1, 1, "Horizontal Scale")
+            pe3 = propGrid.AppendSubCategory(pe1, PropertyIdEnumeration.General, "Horizontal Scale")
             ' pe3 now holds the Horizontal Scale subcategory, so these entries are grouped under
             ' it rather than under pe1.
-            pe4 = propGrid.AppendProperty(pe3, 2, _
+            pe4 = propGrid.AppendProperty(pe3, PropertyIdEnumeration.CheckBox, _
                     "Visible", Me, "XVisible", "")
             pe4.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             pe4.Property.Value.Look = New PropertyCheckboxLook
             pe4.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             pe4.Property.Comment = "Determines whether the horizontal scale is visible on the graph."
 
-            pe4 = propGrid.AppendProperty(pe3, 1, _
+            pe4 = propGrid.AppendProperty(pe3, PropertyIdEnumeration.General, _
                        "Style", Me, "XStyle", "")
             pe4.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             pe4.Property.Comment = "Sets the style for the horizontal scale."
 
-            pe4 = propGrid.AppendProperty(pe3, 1, _
+            pe4 = propGrid.AppendProperty(pe3, PropertyIdEnumeration.General, _
                     "Order", Me, "XOrder", "")
             pe4.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             pe4.Property.Comment = "Sets the horizontal scale order."
 
-            pe4 = propGrid.AppendProperty(pe3, 5, _
+            pe4 = propGrid.AppendProperty(pe3, PropertyIdEnumeration.UpDownButton5, _
                     "Start Point", Me, "XStartPoint", "")
             pe4.Property.Comment = "Sets the starting point for the horizontal scale. Valid values: -999 to 999"
             pe4.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            pe4 = propGrid.AppendProperty(pe3, 5, _
+            pe4 = propGrid.AppendProperty(pe3, PropertyIdEnumeration.UpDownButton5, _
                     "Increment", Me, "XIncrement", "")
             pe4.Property.Comment = "Sets the increment for the horizontal scale. Valid values: 1 to 999"
             pe4.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
             ' Scale
-            pe3 = propGrid.AppendSubCategory(pe1, 1, "Vertical Scale")
+            pe3 = propGrid.AppendSubCategory(pe1, PropertyIdEnumeration.General, "Vertical Scale")
             ' pe3 is reassigned to the Vertical Scale subcategory, so from here on pe4 entries are
             ' grouped under it.
-            pe4 = propGrid.AppendProperty(pe3, 2, _
+            pe4 = propGrid.AppendProperty(pe3, PropertyIdEnumeration.CheckBox, _
                     "Visible", Me, "YVisible", "")
             pe4.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             pe4.Property.Value.Look = New PropertyCheckboxLook
             pe4.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             pe4.Property.Comment = "Determines whether the vertical scale is visible on the graph."
 
-            pe4 = propGrid.AppendProperty(pe3, 1, _
+            pe4 = propGrid.AppendProperty(pe3, PropertyIdEnumeration.General, _
                        "Style", Me, "YStyle", "")
             pe4.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             pe4.Property.Comment = "Sets the style for the  vertical scale."
 
-            pe4 = propGrid.AppendProperty(pe3, 1, _
+            pe4 = propGrid.AppendProperty(pe3, PropertyIdEnumeration.General, _
                     "Order", Me, "YOrder", "")
             pe4.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             pe4.Property.Comment = "Sets the vertical scale order."
 
-            pe4 = propGrid.AppendProperty(pe3, 5, _
+            pe4 = propGrid.AppendProperty(pe3, PropertyIdEnumeration.UpDownButton5, _
                     "Start Point", Me, "YStartPoint", "")
             pe4.Property.Comment = "Sets the starting point for the  vertical scale. Valid values: -999 to 999"
             pe4.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            pe4 = propGrid.AppendProperty(pe3, 5, _
+            pe4 = propGrid.AppendProperty(pe3, PropertyIdEnumeration.UpDownButton5, _
                     "Increment", Me, "YIncrement", "")
             pe4.Property.Comment = "Sets the increment for the  vertical scale. Valid values: 1 to 999"
             pe4.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate

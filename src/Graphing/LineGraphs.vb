@@ -193,76 +193,76 @@ Public Class LineGraphs
 
         ' The range text in each Comment repeats the validator on the property. Keep the two in
         ' step when a limit changes.
-        pe2 = propGrid.AppendProperty(pe1, 4, "Columns", Me, "Columns", "")
+        pe2 = propGrid.AppendProperty(pe1, PropertyIdEnumeration.UpDownButton1, "Columns", Me, "Columns", "")
         pe2.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         pe2.Property.Comment = "Determines the number of columns in the graph. Range 2 to 40."
         ' Every property gets the ExerciseSetGenerate tag. Only the tag is set here; the code that
         ' acts on it is elsewhere.
         pe2.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        pe2 = propGrid.AppendProperty(pe1, 4, "Rows", Me, "Rows", "")
+        pe2 = propGrid.AppendProperty(pe1, PropertyIdEnumeration.UpDownButton1, "Rows", Me, "Rows", "")
         pe2.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         pe2.Property.Comment = "Determines the number of rows in the graph. Range 2 to 40."
         pe2.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        pe2 = propGrid.AppendProperty(pe1, 2, "Mirror Scale", Me, "MirrorScale", "")
+        pe2 = propGrid.AppendProperty(pe1, PropertyIdEnumeration.CheckBox, "Mirror Scale", Me, "MirrorScale", "")
         pe2.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         pe2.Property.Value.Look = New PropertyCheckboxLook
         pe2.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         pe2.Property.Comment = "Determines whether the scales are mirrored on the opposite sides of the graph."
 
-        pe2 = propGrid.AppendProperty(pe1, 5, "Graph Size", Me, "GraphSize", "")
+        pe2 = propGrid.AppendProperty(pe1, PropertyIdEnumeration.UpDownButton5, "Graph Size", Me, "GraphSize", "")
         pe2.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         ' Per this grid text, the unit is hundredths of an inch, so the default of 300 is 3 inches
         ' and the range is 2 to 8 inches.
         pe2.Property.Comment = "Sets the graph size in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 200 to 800."
         pe2.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        pe2 = propGrid.AppendSubCategory(pe1, 1, "Horizontal Scale")
+        pe2 = propGrid.AppendSubCategory(pe1, PropertyIdEnumeration.General, "Horizontal Scale")
 
-        pe2a = propGrid.AppendProperty(pe2, 2, "Visible", Me, "XVisible", "")
+        pe2a = propGrid.AppendProperty(pe2, PropertyIdEnumeration.CheckBox, "Visible", Me, "XVisible", "")
         pe2a.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         pe2a.Property.Value.Look = New PropertyCheckboxLook
         pe2a.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         pe2a.Property.Comment = "Determines whether the horizontal scale is visible on the graph."
 
-        pe2a = propGrid.AppendProperty(pe2, 1, "Style", Me, "XStyle", "")
+        pe2a = propGrid.AppendProperty(pe2, PropertyIdEnumeration.General, "Style", Me, "XStyle", "")
         pe2a.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         pe2a.Property.Comment = "Sets the style for the horizontal scale."
 
-        pe2a = propGrid.AppendProperty(pe2, 1, "Order", Me, "XOrder", "")
+        pe2a = propGrid.AppendProperty(pe2, PropertyIdEnumeration.General, "Order", Me, "XOrder", "")
         pe2a.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         pe2a.Property.Comment = "Sets the horizontal scale order."
 
-        pe2a = propGrid.AppendProperty(pe2, 5, "Start Point", Me, "XStartPoint", "")
+        pe2a = propGrid.AppendProperty(pe2, PropertyIdEnumeration.UpDownButton5, "Start Point", Me, "XStartPoint", "")
         pe2a.Property.Comment = "Sets the starting point for the horizontal scale. Valid values: -999 to 999"
         pe2a.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        pe2a = propGrid.AppendProperty(pe2, 5, "Increment", Me, "XIncrement", "")
+        pe2a = propGrid.AppendProperty(pe2, PropertyIdEnumeration.UpDownButton5, "Increment", Me, "XIncrement", "")
         pe2a.Property.Comment = "Sets the increment for the horizontal scale. Valid values: 1 to 999"
         pe2a.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        pe2 = propGrid.AppendSubCategory(pe1, 1, "Vertical Scale")
+        pe2 = propGrid.AppendSubCategory(pe1, PropertyIdEnumeration.General, "Vertical Scale")
 
-        pe2a = propGrid.AppendProperty(pe2, 2, "Visible", Me, "YVisible", "")
+        pe2a = propGrid.AppendProperty(pe2, PropertyIdEnumeration.CheckBox, "Visible", Me, "YVisible", "")
         pe2a.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         pe2a.Property.Value.Look = New PropertyCheckboxLook
         pe2a.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         pe2a.Property.Comment = "Determines whether the vertical scale is visible on the graph."
 
-        pe2a = propGrid.AppendProperty(pe2, 1, "Style", Me, "YStyle", "")
+        pe2a = propGrid.AppendProperty(pe2, PropertyIdEnumeration.General, "Style", Me, "YStyle", "")
         pe2a.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         pe2a.Property.Comment = "Sets the style for the  vertical scale."
 
-        pe2a = propGrid.AppendProperty(pe2, 1, "Order", Me, "YOrder", "")
+        pe2a = propGrid.AppendProperty(pe2, PropertyIdEnumeration.General, "Order", Me, "YOrder", "")
         pe2a.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         pe2a.Property.Comment = "Sets the vertical scale order."
 
-        pe2a = propGrid.AppendProperty(pe2, 5, "Start Point", Me, "YStartPoint", "")
+        pe2a = propGrid.AppendProperty(pe2, PropertyIdEnumeration.UpDownButton5, "Start Point", Me, "YStartPoint", "")
         pe2a.Property.Comment = "Sets the starting point for the  vertical scale. Valid values: -999 to 999"
         pe2a.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        pe2a = propGrid.AppendProperty(pe2, 5, "Increment", Me, "YIncrement", "")
+        pe2a = propGrid.AppendProperty(pe2, PropertyIdEnumeration.UpDownButton5, "Increment", Me, "YIncrement", "")
         pe2a.Property.Comment = "Sets the increment for the  vertical scale. Valid values: 1 to 999"
         pe2a.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 

@@ -173,38 +173,38 @@ Namespace Graphing
             currentEntry = Nothing
             rootCategory = GetInitialProperties(propGrid)
 
-            currentEntry = propGrid.AppendProperty(rootCategory, 4, "Columns", Me, "Columns", "")
+            currentEntry = propGrid.AppendProperty(rootCategory, PropertyIdEnumeration.UpDownButton1, "Columns", Me, "Columns", "")
             currentEntry.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             currentEntry.Property.Comment = "Determines the number of columns in the graph. Range 2 to 40."
             currentEntry.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            currentEntry = propGrid.AppendProperty(rootCategory, 4, "Rows", Me, "Rows", "")
+            currentEntry = propGrid.AppendProperty(rootCategory, PropertyIdEnumeration.UpDownButton1, "Rows", Me, "Rows", "")
             currentEntry.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             currentEntry.Property.Comment = "Determines the number of rows in the graph. Range 2 to 40."
             currentEntry.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            currentEntry = propGrid.AppendProperty(rootCategory, 5, "Graph Size", Me, "GraphSize", "")
+            currentEntry = propGrid.AppendProperty(rootCategory, PropertyIdEnumeration.UpDownButton5, "Graph Size", Me, "GraphSize", "")
             currentEntry.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             currentEntry.Property.Comment = "Sets the graph size in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 200 to 800."
             currentEntry.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            currentEntry = propGrid.AppendSubCategory(rootCategory, 1, "Horizontal Scale")
-            subEntry = propGrid.AppendProperty(currentEntry, 2, "Visible", Me, "XVisible", "")
+            currentEntry = propGrid.AppendSubCategory(rootCategory, PropertyIdEnumeration.General, "Horizontal Scale")
+            subEntry = propGrid.AppendProperty(currentEntry, PropertyIdEnumeration.CheckBox, "Visible", Me, "XVisible", "")
             subEntry.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             subEntry.Property.Value.Look = New PropertyCheckboxLook
             subEntry.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             subEntry.Property.Comment = "Determines whether the horizontal scale is visible on the graph."
-            subEntry = propGrid.AppendProperty(currentEntry, 5, "Increment", Me, "XIncrement", "")
+            subEntry = propGrid.AppendProperty(currentEntry, PropertyIdEnumeration.UpDownButton5, "Increment", Me, "XIncrement", "")
             subEntry.Property.Comment = "Sets the increment for the horizontal scale. Valid values: 1 to 999"
             subEntry.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            currentEntry = propGrid.AppendSubCategory(rootCategory, 1, "Vertical Scale")
-            subEntry = propGrid.AppendProperty(currentEntry, 2, "Visible", Me, "YVisible", "")
+            currentEntry = propGrid.AppendSubCategory(rootCategory, PropertyIdEnumeration.General, "Vertical Scale")
+            subEntry = propGrid.AppendProperty(currentEntry, PropertyIdEnumeration.CheckBox, "Visible", Me, "YVisible", "")
             subEntry.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             subEntry.Property.Value.Look = New PropertyCheckboxLook
             subEntry.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             subEntry.Property.Comment = "Determines whether the vertical scale is visible on the graph."
-            subEntry = propGrid.AppendProperty(currentEntry, 5, "Increment", Me, "YIncrement", "")
+            subEntry = propGrid.AppendProperty(currentEntry, PropertyIdEnumeration.UpDownButton5, "Increment", Me, "YIncrement", "")
             subEntry.Property.Comment = "Sets the increment for the  vertical scale. Valid values: 1 to 999"
             subEntry.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 

@@ -158,12 +158,12 @@ Namespace Numeration
             enumGenerate = GetInitialProperties(propGrid)
 
             '"General" section - Update
-            enumUpdate = propGrid.AppendProperty(enumGenerate, 5, "Number of Counts", Me, "NumberOfCounts", "")
+            enumUpdate = propGrid.AppendProperty(enumGenerate, PropertyIdEnumeration.UpDownButton5, "Number of Counts", Me, "NumberOfCounts", "")
             enumUpdate.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             enumUpdate.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
             enumUpdate.Property.Comment = "Sets the number of counts for the set. Range 5 to 20."
 
-            enumUpdate = propGrid.AppendProperty(enumGenerate, 3, "Direction", Me, "Direction", "")
+            enumUpdate = propGrid.AppendProperty(enumGenerate, PropertyIdEnumeration.RadioButton, "Direction", Me, "Direction", "")
             enumUpdate.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
             enumUpdate.Property.Value.Look = New PropertyRadioButtonLook
             ' One row per displayed value, so both Ascending and Descending radio buttons have
@@ -173,7 +173,7 @@ Namespace Numeration
             enumUpdate.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
 
             '"Count By" - Generate.
-            enumUpdate = propGrid.AppendSubCategory(enumGenerate, 1, "Count By")
+            enumUpdate = propGrid.AppendSubCategory(enumGenerate, PropertyIdEnumeration.General, "Count By")
 
             ' The text is formatted in the current culture, for example "-999 to 999", or "-9,999
             ' to 9,999" for start-at. It must be kept in step with the PropertyValidator ranges on
@@ -181,30 +181,30 @@ Namespace Numeration
             Dim validCountBy As String = (-999).ToString("N0", System.Globalization.CultureInfo.CurrentCulture) & " to " & 999.ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
             Dim subEnumUpdate As PropertyEnumerator = Nothing
 
-            subEnumUpdate = propGrid.AppendProperty(enumUpdate, 1, "Range High", Me, "CountByHigh", "")
+            subEnumUpdate = propGrid.AppendProperty(enumUpdate, PropertyIdEnumeration.General, "Range High", Me, "CountByHigh", "")
             subEnumUpdate.Property.Comment = "Sets the high end of the count-by value range. Valid values: " & validCountBy
             ' Count-by and start-at are tagged ExerciseSetGenerate because only GenerateNewData
             ' reads them. A change needs new random draws rather than an update of the existing
             ' sets.
             subEnumUpdate.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            subEnumUpdate = propGrid.AppendProperty(enumUpdate, 1, "Range Low", Me, "CountByLow", "")
+            subEnumUpdate = propGrid.AppendProperty(enumUpdate, PropertyIdEnumeration.General, "Range Low", Me, "CountByLow", "")
             subEnumUpdate.Property.Comment = "Sets the low end of the count-by value range. Valid values: " & validCountBy
             subEnumUpdate.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
             '"Start At" - Generate.
-            enumUpdate = propGrid.AppendSubCategory(enumGenerate, 1, "Start At")
+            enumUpdate = propGrid.AppendSubCategory(enumGenerate, PropertyIdEnumeration.General, "Start At")
             Dim validStartAt As String = (-9999).ToString("N0", System.Globalization.CultureInfo.CurrentCulture) & " to " & 9999.ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
-            subEnumUpdate = propGrid.AppendProperty(enumUpdate, 1, "Range High", Me, "StartAtHigh", "")
+            subEnumUpdate = propGrid.AppendProperty(enumUpdate, PropertyIdEnumeration.General, "Range High", Me, "StartAtHigh", "")
             subEnumUpdate.Property.Comment = "Sets the high end of the start-at value range. Valid values: " & validStartAt
             subEnumUpdate.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            subEnumUpdate = propGrid.AppendProperty(enumUpdate, 1, "Range Low", Me, "StartAtLow", "")
+            subEnumUpdate = propGrid.AppendProperty(enumUpdate, PropertyIdEnumeration.General, "Range Low", Me, "StartAtLow", "")
             subEnumUpdate.Property.Comment = "Sets the low end of the start-at value range. Valid values: " & validStartAt
             subEnumUpdate.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
             '"Hints" - Generate
-            enumUpdate = propGrid.AppendProperty(enumGenerate, 1, "Hints", Me, "Hints", "")
+            enumUpdate = propGrid.AppendProperty(enumGenerate, PropertyIdEnumeration.General, "Hints", Me, "Hints", "")
             enumUpdate.Property.Feel = propGrid.GetRegisteredFeel("list")
             enumUpdate.Property.Comment = "Sets the pecentage of solution hints."
             ' Hints is tagged as an update because SetHints runs in ExerciseSetUpdate on the sets
@@ -212,7 +212,7 @@ Namespace Numeration
             enumUpdate.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
 
             ' "Table" category - Refresh
-            enumUpdate = propGrid.AppendProperty(enumGenerate, 5, "Cell Size", Me, "CellSize", "")
+            enumUpdate = propGrid.AppendProperty(enumGenerate, PropertyIdEnumeration.UpDownButton5, "Cell Size", Me, "CellSize", "")
             enumUpdate.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             enumUpdate.Property.Comment = "Sets the cell size in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 25 - 100"
             ' Cell size only changes layout, which RefreshStructure applies.

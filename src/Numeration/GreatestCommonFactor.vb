@@ -80,7 +80,7 @@ Public Class GreatestCommonFactor : Inherits ExerciseSet
 
         propEnum = GetInitialProperties(propGrid)
 
-        currEnum = propGrid.AppendProperty(propEnum, 2, "Answer Lines", _
+        currEnum = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.CheckBox, "Answer Lines", _
                                            Me, "AnswerLine", "")
         currEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         currEnum.Property.Value.Look = New PropertyCheckboxLook
@@ -95,16 +95,16 @@ Public Class GreatestCommonFactor : Inherits ExerciseSet
         Dim upperRange As String = 999.ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
         Dim allowedRange As String = lowerRange & rangeDivider & upperRange
 
-        currEnum = propGrid.AppendProperty(propEnum, 1, "Range High", Me, "RangeHigh", "")
+        currEnum = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         currEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & allowedRange
         currEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         'Range Low
-        currEnum = propGrid.AppendProperty(propEnum, 1, "Range Low", Me, "RangeLow", "")
+        currEnum = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         currEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & allowedRange
         currEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        currEnum = propGrid.AppendProperty(propEnum, 3, "Distribution", Me, _
+        currEnum = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.RadioButton, "Distribution", Me, _
                                            "Distribution", "")
         currEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         currEnum.Property.Value.Look = New PropertyRadioButtonLook
@@ -115,7 +115,7 @@ Public Class GreatestCommonFactor : Inherits ExerciseSet
             "Determines whether numbers have a normal or balanced distribution of values across the selected range."
         currEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        currEnum = propGrid.AppendProperty(propEnum, 2, "Include 1 and Number", _
+        currEnum = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.CheckBox, "Include 1 and Number", _
                                            Me, "IncludeOneAndNumber", "")
         currEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         currEnum.Property.Value.Look = New PropertyCheckboxLook

@@ -79,7 +79,7 @@ Namespace Numeration
 
             ' Append customized properties
 
-            i = propGrid.AppendProperty(e, 2, "Answer Lines", Me, "AnswerLine", String.Empty)
+            i = propGrid.AppendProperty(e, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", String.Empty)
             i.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             i.Property.Value.Look = New PropertyCheckboxLook()
             i.Property.Tag = PropertyTagEnumeration.DocumentRefresh
@@ -91,15 +91,15 @@ Namespace Numeration
                                         " to " & _
                                         (999).ToString("N0", CultureInfo.CurrentCulture)
 
-            i = propGrid.AppendProperty(e, 1, "Range High", Me, "RangeHigh", String.Empty)
+            i = propGrid.AppendProperty(e, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", String.Empty)
             i.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeValues
             i.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            i = propGrid.AppendProperty(e, 1, "Range Low", Me, "RangeLow", String.Empty)
+            i = propGrid.AppendProperty(e, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", String.Empty)
             i.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeValues
             i.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            i = propGrid.AppendProperty(e, 3, "Distribution", Me, "Distribution", String.Empty)
+            i = propGrid.AppendProperty(e, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", String.Empty)
             i.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
             i.Property.Value.Look = New PropertyRadioButtonLook()
             ' One row per displayed choice (Normal, Balanced), so each radio button is visible.
@@ -107,7 +107,7 @@ Namespace Numeration
             i.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
             i.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            i = propGrid.AppendProperty(e, 4, "Number of Multiples", Me, "NumberOfMultiples", String.Empty)
+            i = propGrid.AppendProperty(e, PropertyIdEnumeration.UpDownButton1, "Number of Multiples", Me, "NumberOfMultiples", String.Empty)
             i.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             ' Tagged as an update rather than a generate, so changing it keeps the current numbers
             ' and only recalculates solutions.

@@ -118,7 +118,7 @@ Public Class SecretTrails
         PE = GetInitialProperties(propGrid)
 
         'Operation
-        MyProp = propGrid.AppendProperty(PE, 3, "Operation", Me, "Operation", "")
+        MyProp = propGrid.AppendProperty(PE, PropertyIdEnumeration.RadioButton, "Operation", Me, "Operation", "")
         MyProp.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         MyProp.Property.Value.Look = New Vh.PropertyRadioButtonLook
         ' One row per displayed value, so each radio button gets its own line.
@@ -127,7 +127,7 @@ Public Class SecretTrails
         MyProp.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         'Trail Size
-        MyProp = propGrid.AppendProperty(PE, 3, "Trail Size", Me, "TrailSize", "")
+        MyProp = propGrid.AppendProperty(PE, PropertyIdEnumeration.RadioButton, "Trail Size", Me, "TrailSize", "")
         MyProp.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         MyProp.Property.Value.Look = New Vh.PropertyRadioButtonLook
         MyProp.Property.HeightMultiplier = MyProp.Property.Value.GetDisplayedValues.Length
@@ -139,12 +139,12 @@ Public Class SecretTrails
         Dim joiner As String = " to "
         Dim High As String = CInt(999).ToString("N0", CultureInfo.CurrentCulture)
         Dim Allowed As String = Low & joiner & High
-        MyProp = propGrid.AppendProperty(PE, 1, "Range High", Me, "RangeHigh", "")
+        MyProp = propGrid.AppendProperty(PE, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         MyProp.Property.Comment = "Sets the high end of the value range. Valid values: " & Allowed
         MyProp.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         'Range Low
-        MyProp = propGrid.AppendProperty(PE, 1, "Range Low", Me, "RangeLow", "")
+        MyProp = propGrid.AppendProperty(PE, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         MyProp.Property.Comment = "Sets the low end of the value range. Valid values: " & Allowed
         MyProp.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
@@ -154,7 +154,7 @@ Public Class SecretTrails
         MyProp.Property.Comment = "Sets the number of decimal places."
 
         'Cell Size
-        MyProp = propGrid.AppendProperty(PE, 5, "Cell Size", Me, "CellSize", "")
+        MyProp = propGrid.AppendProperty(PE, PropertyIdEnumeration.UpDownButton5, "Cell Size", Me, "CellSize", "")
         MyProp.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         ' 40 hundredths of an inch is 0.4 inch, about 1.02 cm. The 25 to 100 here must match the
         ' CellSize validator.

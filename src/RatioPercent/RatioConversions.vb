@@ -149,13 +149,13 @@ Public Class RatioConversions
         '------------------------------------------------------------------------
 
         'Edit Updown feel
-        p = propGrid.AppendProperty(enum1, 5, "Number of Conversions", Me, _
+        p = propGrid.AppendProperty(enum1, Enums.PropertyIdEnumeration.UpDownButton5, "Number of Conversions", Me, _
                                   "NumberOfConversions", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         p.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         p.Property.Comment = "Sets the number of conversions in each exercise. Range 1 to 20."
 
-        p = propGrid.AppendProperty(enum1, 3, "Ratio As", Me, "RatioAs", "")
+        p = propGrid.AppendProperty(enum1, Enums.PropertyIdEnumeration.RadioButton, "Ratio As", Me, "RatioAs", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         p.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook
         ' One row per radio button: two for Ratio As and, below, five for Displayed Values.
@@ -164,7 +164,7 @@ Public Class RatioConversions
         "whole) or a part-to-part comparison (compare the first part to the second part)."
         p.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
-        p = propGrid.AppendProperty(enum1, 3, "Displayed Values", Me, "DisplayedValues", "")
+        p = propGrid.AppendProperty(enum1, Enums.PropertyIdEnumeration.RadioButton, "Displayed Values", Me, "DisplayedValues", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         p.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook
         p.Property.HeightMultiplier = p.Property.Value.GetDisplayedValues.Length
@@ -172,21 +172,21 @@ Public Class RatioConversions
         p.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
         'range high
-        p = propGrid.AppendProperty(enum1, 1, "Values Range High", Me, _
+        p = propGrid.AppendProperty(enum1, Enums.PropertyIdEnumeration.General, "Values Range High", Me, _
                            "RangeHigh", "")
         p.Property.Comment = "Sets the high end of the number value range. Valid values: " & _
             "1 to 99"
         p.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
         'range low
-        p = propGrid.AppendProperty(enum1, 1, "Values Range Low", Me, _
+        p = propGrid.AppendProperty(enum1, Enums.PropertyIdEnumeration.General, "Values Range Low", Me, _
                            "RangeLow", "")
         p.Property.Comment = "Sets the low end of the number value range. Valid values: " & _
             "1 to 99"
         p.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
         'table width
-        p = propGrid.AppendProperty(enum1, 5, "Table Width", Me, _
+        p = propGrid.AppendProperty(enum1, Enums.PropertyIdEnumeration.UpDownButton5, "Table Width", Me, _
                           "TableWidth", "")
         p.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         ' For example, 200 is 2 inches and 1400 is 14 inches.
