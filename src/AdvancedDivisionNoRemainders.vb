@@ -197,14 +197,14 @@ Public Class AdvancedDivisionNoRemainders
 
         ' Properties and base data come before the Exercises list; the two WriteEndElement calls
         ' below close Exercises, then this element.
-        writer.WriteStartElement(Me.ElementName, "http://www.zallalor.example")
+        writer.WriteStartElement(Me.ElementName, "http://www.zallalor.com")
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
         XmlUtilities.WriteProperties(writer, Me.Dividend, "Dividend")
         XmlUtilities.WriteProperties(writer, Me.Divisor, "Divisor")
         writer = MyBase.WriteElement(writer)
 
         'create Excercises root element
-        writer.WriteStartElement("Exercises", "http://www.zallalor.example")
+        writer.WriteStartElement("Exercises", "http://www.zallalor.com")
 
         For Each exercise As AdvancedDivisionNoRemaindersExercise In Me.Items
             writer = exercise.WriteXml(writer)
@@ -219,7 +219,7 @@ Public Class AdvancedDivisionNoRemainders
                               As XmlTextWriter
         If writer Is Nothing Then Throw New ArgumentNullException("writer")
 
-        writer.WriteStartElement("Options", "http://www.zallalor.example")
+        writer.WriteStartElement("Options", "http://www.zallalor.com")
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
         XmlUtilities.WriteProperties(writer, Me.Dividend, "Dividend")
         XmlUtilities.WriteProperties(writer, Me.Divisor, "Divisor")
@@ -242,7 +242,7 @@ Public Class AdvancedDivisionNoRemainders
 
         ' Namespace must match the one WriteElement uses for Exercises.
         Dim it As XPathNodeIterator = iterator.Current.SelectDescendants( _
-            "Exercises", "http://www.zallalor.example", True)
+            "Exercises", "http://www.zallalor.com", True)
         it.MoveNext()
         it = it.Current.SelectChildren(XPathNodeType.Element)
 

@@ -274,7 +274,7 @@ Public Class AdvancedDivisionRemainders : Inherits AdvancedOperations
 
         ' This namespace URI must match the one ReadElement passes to SelectDescendants, or saved
         ' exercises will not be found.
-        writer.WriteStartElement(ElementName, "http://www.worksheetpublisher.example")
+        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
 
         ' Write division properties
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
@@ -285,7 +285,7 @@ Public Class AdvancedDivisionRemainders : Inherits AdvancedOperations
         writer = MyBase.WriteElement(writer)
 
         ' Write exercises
-        writer.WriteStartElement("Exercises", "http://www.worksheetpublisher.example")
+        writer.WriteStartElement("Exercises", "http://www.zallalor.com")
         ' Exercises are written after all property sections, each inside the Exercises element.
         For Each ex As AdvancedDivisionRemaindersExercise In Items
             writer = ex.WriteXml(writer)
@@ -309,7 +309,7 @@ Public Class AdvancedDivisionRemainders : Inherits AdvancedOperations
         End If
 
         ' Options holds the same property sections as WriteElement but no exercises.
-        writer.WriteStartElement("Options", "http://www.worksheetpublisher.example")
+        writer.WriteStartElement("Options", "http://www.zallalor.com")
 
         ' Write division properties
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
@@ -344,7 +344,7 @@ Public Class AdvancedDivisionRemainders : Inherits AdvancedOperations
         MyBase.ReadElement(iterator)
 
         ' Read exercises
-        Dim nItT As XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.worksheetpublisher.example", True)
+        Dim nItT As XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.zallalor.com", True)
         ' Only the first Exercises descendant is read.
         nItT.MoveNext()
 

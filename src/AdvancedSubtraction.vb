@@ -399,7 +399,7 @@ Public Class AdvancedSubtraction
 		End If
 
 		' This namespace must match the one ReadElement searches for under Exercises.
-		writer.WriteStartElement(ElementName, "http://www.worksheet-publisher.example")
+		writer.WriteStartElement(ElementName, "http://www.zallalor.com")
 
 		'Write properties
 		writer = XmlUtilities.WriteProperties(writer, Me, "General")
@@ -411,7 +411,7 @@ Public Class AdvancedSubtraction
 		writer = MyBase.WriteElement(writer)
 
 		'Write exercises
-		writer.WriteStartElement("Exercises", "http://www.worksheet-publisher.example")
+		writer.WriteStartElement("Exercises", "http://www.zallalor.com")
 		For Each _ex As AdvancedSubtractionExercise In Items
 			writer = _ex.WriteXml(writer)
 		Next
@@ -430,7 +430,7 @@ Public Class AdvancedSubtraction
 			Throw New ArgumentNullException("writer")
 		End If
 
-		writer.WriteStartElement("Options", "http://www.worksheet-publisher.example")
+		writer.WriteStartElement("Options", "http://www.zallalor.com")
 
 		'Write properties
 		writer = XmlUtilities.WriteProperties(writer, Me, "General")
@@ -460,7 +460,7 @@ Public Class AdvancedSubtraction
 			MyBase.ReadElement(iterator)
 
 			'Read exercises
-			Dim children As XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.worksheet-publisher.example", True)
+			Dim children As XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.zallalor.com", True)
 
 			'Do for each group
 			children.MoveNext()

@@ -742,7 +742,7 @@ Public Module ApplicationSettings
 
 		' The namespace is declared as the default, without a prefix. Child elements therefore
 		' carry bare names that match the Case labels in LoadAppSettings.
-		writer.WriteStartElement("ApplicationSettings", "http://www.zallalor.example")
+		writer.WriteStartElement("ApplicationSettings", "http://www.zallalor.com")
 		' These comments are written inside the root element. The loader skips them because it
 		' selects element children only.
 		writer.WriteComment(My.Resources.TextCompanyWebsite)
@@ -774,7 +774,7 @@ Public Module ApplicationSettings
 	''' </summary>
 	Private Function WriteVersion(ByVal writer As XmlTextWriter) As XmlTextWriter
 
-		writer.WriteStartElement("Version", "http://www.zallalor.example")
+		writer.WriteStartElement("Version", "http://www.zallalor.com")
 		writer.WriteElementString("Major", My.Application.Info.Version.Major)
 		writer.WriteElementString("Minor", My.Application.Info.Version.Minor)
 		writer.WriteElementString("Build", My.Application.Info.Version.Build)
@@ -790,7 +790,7 @@ Public Module ApplicationSettings
 	''' </summary>
 	Private Function WriteMainWindowDimensions(ByVal writer As XmlTextWriter) As XmlTextWriter
 
-		writer.WriteStartElement("MainWindowDimensions", "http://www.zallalor.example")
+		writer.WriteStartElement("MainWindowDimensions", "http://www.zallalor.com")
 		writer.WriteElementString("Width", MainWindowDimensions.Width)
 		writer.WriteElementString("Height", MainWindowDimensions.Height)
 		writer.WriteElementString("Left", MainWindowDimensions.Left)
@@ -807,7 +807,7 @@ Public Module ApplicationSettings
 	''' </summary>
 	Private Function WriteTreeViewFolders(ByVal writer As XmlTextWriter) As XmlTextWriter
 
-		writer.WriteStartElement("TreeViewFolders", "http://www.zallalor.example")
+		writer.WriteStartElement("TreeViewFolders", "http://www.zallalor.com")
 		writer.WriteElementString("Algebra", TreeViewFolders.Algebra)
 		writer.WriteElementString("AdvancedNumberOperations", TreeViewFolders.AdvancedNumberOperations)
 		writer.WriteElementString("BasicNumberOperations", TreeViewFolders.BasicNumberOperations)
@@ -835,7 +835,7 @@ Public Module ApplicationSettings
 	''' </summary>
 	Private Function WritePrintCopySettings(ByVal writer As XmlTextWriter) As XmlTextWriter
 
-		writer.WriteStartElement("PrintCopySettings", "http://www.zallalor.example")
+		writer.WriteStartElement("PrintCopySettings", "http://www.zallalor.com")
 		writer.WriteElementString("SaveCopySettings", PrintCopySettings.SaveCopySettings)
 		writer.WriteElementString("Documents", PrintCopySettings.Documents)
 		writer.WriteElementString("Keys", PrintCopySettings.Keys)
@@ -852,14 +852,14 @@ Public Module ApplicationSettings
 	''' </summary>
 	Private Function WriteRecentDocuments(ByVal writer As XmlTextWriter) As XmlTextWriter
 
-		writer.WriteStartElement("RecentDocuments", "http://www.zallalor.example")
+		writer.WriteStartElement("RecentDocuments", "http://www.zallalor.com")
 		Dim counterRecentDocuments As Integer = 0
 
 		' Runs from index 0 to Count - 1. With Count 0 the condition is already true, and the
 		' body never runs.
 		Do Until counterRecentDocuments > RecentDocuments.Count - 1
 
-			writer.WriteStartElement("RecentDocument", "http://www.zallalor.example")
+			writer.WriteStartElement("RecentDocument", "http://www.zallalor.com")
 			writer.WriteElementString("FilePath", RecentDocuments.Item(counterRecentDocuments).FilePath)
 			writer.WriteEndElement()
 			counterRecentDocuments += 1

@@ -358,14 +358,14 @@ Public Class Factors
         End If
 
         ' Write Properties
-        writer.WriteStartElement(ElementName, "http://www.zallalor.example")
+        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
 
         ' Write the base properties
         writer = MyBase.WriteElement(writer)
 
         ' Create and write the list values
-        writer.WriteStartElement("ValueSets", "http://www.zallalor.example")
+        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
         For Each valueset As FactorsValueSet In ValueSets
             writer = valueset.WriteXml(writer)
         Next
@@ -381,7 +381,7 @@ Public Class Factors
         End If
 
         ' Write Properties
-        writer.WriteStartElement("Options", "http://www.zallalor.example")
+        writer.WriteStartElement("Options", "http://www.zallalor.com")
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
 
         ' Write the base properties
@@ -408,7 +408,7 @@ Public Class Factors
         Dim iterator2 As XPathNodeIterator
         ' Only the first ValueSets element is used. Each child element is one value set, and its
         ' own child elements are passed to ReadXml.
-        iterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.example", True)
+        iterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
         iterator.MoveNext()
         iterator = iterator.Current.SelectChildren(XPathNodeType.Element)
         If iterator.Count > 0 Then

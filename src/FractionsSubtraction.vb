@@ -240,7 +240,7 @@ Public Class FractionsSubtraction
 
     Public Overrides Function WriteElement(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
         If writer Is Nothing Then Throw New ArgumentNullException("writer")
-        writer.WriteStartElement(ElementName, "http://www.mathsheets.example")
+        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
 
         writer = Properties.XmlUtilities.WriteProperties(writer, Me, "General")
         Properties.XmlUtilities.WriteProperties(writer, WholeNumbers, "WholeNumbers")
@@ -248,7 +248,7 @@ Public Class FractionsSubtraction
 
         Dim exer As FractionsSubtractionExercise
         ' ReadElement finds this element by name and namespace.
-        writer.WriteStartElement("Exercises", "http://www.mathsheets.example")
+        writer.WriteStartElement("Exercises", "http://www.zallalor.com")
         For Each exer In Me.Items
             writer = exer.WriteXml(writer)
         Next
@@ -264,7 +264,7 @@ Public Class FractionsSubtraction
             ' Only InvalidOperationException is caught below, so a null writer still throws to the
             ' caller.
             If writer Is Nothing Then Throw New ArgumentNullException("writer")
-            writer.WriteStartElement("Options", "http://www.mathsheets.example")
+            writer.WriteStartElement("Options", "http://www.zallalor.com")
             writer = Properties.XmlUtilities.WriteProperties(writer, Me, "General")
             Properties.XmlUtilities.WriteProperties(writer, WholeNumbers, "WholeNumbers")
             writer = MyBase.WriteOptions(writer)
@@ -283,7 +283,7 @@ Public Class FractionsSubtraction
 
         Dim fraction As Fractions.Fraction
         Dim fractionGrp As Fractions.FractionGroup
-        Dim iterExercices As System.Xml.XPath.XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.mathsheets.example", True)
+        Dim iterExercices As System.Xml.XPath.XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.zallalor.com", True)
 
         iterExercices.MoveNext()
         ' Each child element of Exercises is one exercise; each of its child elements is one

@@ -742,7 +742,7 @@ Public Class MagicSquares
 
         ' The namespace must match the one ReadElement searches for, or saved value sets will
         ' not be found on load.
-        writer.WriteStartElement(Me.ElementName, "http://www.worksheets.example")
+        writer.WriteStartElement(Me.ElementName, "http://www.zallalor.com")
         ' Write Properties
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
 
@@ -751,7 +751,7 @@ Public Class MagicSquares
 
         ' Now write this class's elements
         ' Value Sets
-        writer.WriteStartElement("ValueSets", "http://www.worksheets.example")
+        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
         ' Each value set writes its own element inside ValueSets. ReadElement treats every
         ' child element of ValueSets as one set.
         For Each valueSet In Me.ValueSets
@@ -770,7 +770,7 @@ Public Class MagicSquares
             Throw New ArgumentNullException("writer")
         End If
 
-        writer.WriteStartElement("Options", "http://www.worksheets.example")
+        writer.WriteStartElement("Options", "http://www.zallalor.com")
         ' Write Properties
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
 
@@ -797,7 +797,7 @@ Public Class MagicSquares
         MyBase.ReadElement(iterator)
 
         ' Value Sets
-        i1 = iterator.Current.SelectDescendants("ValueSets", "http://www.worksheets.example", True)
+        i1 = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
         i1.MoveNext()
         i1 = i1.Current.SelectChildren(System.Xml.XPath.XPathNodeType.Element)
         If i1.Count > 0 Then

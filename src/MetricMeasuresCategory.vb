@@ -19,7 +19,7 @@ Public Class MetricMeasuresCategory
     ''' attributes by position.
     ''' </summary>
     Public Function WriteXml(ByVal writer As XmlTextWriter) As XmlTextWriter
-        writer.WriteStartElement("measuresCategory", "http://www.publisher.example")
+        writer.WriteStartElement("measuresCategory", "http://www.zallalor.com")
         writer.WriteAttributeString("name", Name)
         writer.WriteAttributeString("checked", CStr(Checked))
         writer.WriteAttributeString("isExpanded", CStr(IsExpanded))

@@ -937,7 +937,7 @@ Public Class NumberPatterns
     Public Overrides Function WriteElement(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
         If writer Is Nothing Then Throw New ArgumentNullException("writer")
         'element start
-        writer.WriteStartElement(ElementName, "http://www.worksheet-maker.example")
+        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
 
         'properties
         writer = WriteProperties(writer, Me, "General")
@@ -946,7 +946,7 @@ Public Class NumberPatterns
         writer = MyBase.WriteElement(writer)
 
         'value sets
-        writer.WriteStartElement("ValueSets", "http://www.worksheet-maker.example")
+        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
         ' Each value set writes its own element. ReadElement treats every child element of
         ' ValueSets as one value set.
         For Each item As NumberPatternsValueSet In ValueSets
@@ -963,7 +963,7 @@ Public Class NumberPatterns
     Public Overrides Function WriteOptions(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
         If writer Is Nothing Then Throw New ArgumentNullException("writer")
         'element start
-        writer.WriteStartElement("Options", "http://www.worksheet-maker.example")
+        writer.WriteStartElement("Options", "http://www.zallalor.com")
         'properties
         writer = WriteProperties(writer, Me, "General")
 
@@ -988,7 +988,7 @@ Public Class NumberPatterns
         MyBase.ReadElement(iterator)
 
         'read all value sets
-        Dim iterator1 As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.worksheet-maker.example", True)
+        Dim iterator1 As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
         ' Moves to the first ValueSets element found at or below the current node. Only that
         ' element's children are read.
         iterator1.MoveNext()

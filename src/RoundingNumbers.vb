@@ -618,14 +618,14 @@ Public Class RoundingNumbers
 
         ' Readers select elements by this same namespace, so any change must be made in the
         ' read methods as well.
-        writer.WriteStartElement(Me.ElementName, "http://www.mathworksheetpublisher.example")
+        writer.WriteStartElement(Me.ElementName, "http://www.zallalor.com")
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
         writer = MyBase.WriteElement(writer)
         writer = WriteRoundTosCollection(writer)
 
         ' Value sets are written last and in collection order, so exercises reload in the same
         ' order they were saved.
-        writer.WriteStartElement("ValueSets", "http://www.mathworksheetpublisher.example")
+        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
         Dim valueSet As RoundingNumbersValueSet
         For Each valueSet In Me.ValueSets
             writer = valueSet.WriteXml(writer)
@@ -642,7 +642,7 @@ Public Class RoundingNumbers
 
         If writer Is Nothing Then Throw New ArgumentNullException("writer")
 
-        writer.WriteStartElement("Options", "http://www.mathworksheetpublisher.example")
+        writer.WriteStartElement("Options", "http://www.zallalor.com")
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
         writer = MyBase.WriteOptions(writer)
         writer = WriteRoundTosCollection(writer)
@@ -659,12 +659,12 @@ Public Class RoundingNumbers
         XmlUtilities.ReadProperties(iterator, Me, "General")
         MyBase.ReadElement(iterator)
 
-        Dim iteratorRoundToSelections As XPathNodeIterator = iterator.Current.SelectDescendants("RoundToSelections", "http://www.mathworksheetpublisher.example", True)
+        Dim iteratorRoundToSelections As XPathNodeIterator = iterator.Current.SelectDescendants("RoundToSelections", "http://www.zallalor.com", True)
         ReadRoundTosCollection(iteratorRoundToSelections)
 
         Dim iteratorValueSet As XPathNodeIterator
         Dim iterator2 As XPathNodeIterator
-        iterator2 = iterator.Current.SelectDescendants("ValueSets", "http://www.mathworksheetpublisher.example", True)
+        iterator2 = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
         iterator2.MoveNext()
         ' Each child element of the first ValueSets element becomes one value set, in document
         ' order.
@@ -686,7 +686,7 @@ Public Class RoundingNumbers
         If iterator Is Nothing Then Exit Sub
 
         ' Round-to selections are read before the general properties.
-        Dim iteratorRoundToSelections As XPathNodeIterator = iterator.Current.SelectDescendants("RoundToSelections", "http://www.mathworksheetpublisher.example", True)
+        Dim iteratorRoundToSelections As XPathNodeIterator = iterator.Current.SelectDescendants("RoundToSelections", "http://www.zallalor.com", True)
         ReadRoundTosCollection(iteratorRoundToSelections)
         XmlUtilities.ReadProperties(iterator, Me, "General")
         MyBase.ReadOptions(iterator)
@@ -695,7 +695,7 @@ Public Class RoundingNumbers
 
     Private Function WriteRoundTosCollection(ByVal writer As XmlTextWriter) As XmlTextWriter
 
-        writer.WriteStartElement("RoundToSelections", "http://www.mathworksheetpublisher.example")
+        writer.WriteStartElement("RoundToSelections", "http://www.zallalor.com")
         Dim item As PatternItem
 
         ' Only the Active flag is written, not the place name, so the reader can match entries

@@ -168,7 +168,7 @@ Public Class TableDrillAddition
 
         ' The group names written below (General, Addend1, Addend2) must match the names
         ' ReadElement and ReadOptions look for.
-        writer.WriteStartElement(Me.ElementName, "http://www.zallalor.example")
+        writer.WriteStartElement(Me.ElementName, "http://www.zallalor.com")
 
         'WRITE THE EXERCISE OPTIONS
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
@@ -179,7 +179,7 @@ Public Class TableDrillAddition
         writer = MyBase.WriteElement(writer)
 
         'WRITE EACH EXERCISE ITEM XML
-        writer.WriteStartElement("Exercises", "http://www.zallalor.example")
+        writer.WriteStartElement("Exercises", "http://www.zallalor.com")
 
         ' Every item is cast to TableDrillAdditionExercise, so Items must hold only that type
         ' here.
@@ -204,7 +204,7 @@ Public Class TableDrillAddition
         Try
             If writer Is Nothing Then Throw New ArgumentNullException("writer")
 
-            writer.WriteStartElement("Options", "http://www.zallalor.example")
+            writer.WriteStartElement("Options", "http://www.zallalor.com")
 
             writer = XmlUtilities.WriteProperties(writer, Me, "General")
             XmlUtilities.WriteProperties(writer, Me.Addend1, "Addend1")
@@ -243,7 +243,7 @@ Public Class TableDrillAddition
         MyBase.ReadElement(iterator)
 
         'Read the exercises
-        Dim XPathIter As XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.zallalor.example", True)
+        Dim XPathIter As XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.zallalor.com", True)
         XPathIter.MoveNext()
 
         Dim iter As XPathNodeIterator = XPathIter.Current.SelectChildren(XPathNodeType.Element)

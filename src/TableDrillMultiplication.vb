@@ -163,7 +163,7 @@ Public Class TableDrillMultiplication
         End If
 
         'Add activity bookmark.
-        writer.WriteStartElement(ElementName, "http://www.mathresources.example")
+        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
 
         'Write class properties.
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
@@ -175,7 +175,7 @@ Public Class TableDrillMultiplication
         writer = MyBase.WriteElement(writer)
 
         'Add exercise set (option) bookmark.
-        writer.WriteStartElement("Exercises", "http://www.mathresources.example")
+        writer.WriteStartElement("Exercises", "http://www.zallalor.com")
         ' The loop casts each item, so Items must hold only TableDrillMultiplicationExercise
         ' objects or an InvalidCastException is thrown.
         Dim myExercise As TableDrillMultiplicationExercise
@@ -200,7 +200,7 @@ Public Class TableDrillMultiplication
         End If
 
         'Add activity bookmark.
-        writer.WriteStartElement("Options", "http://www.mathresources.example")
+        writer.WriteStartElement("Options", "http://www.zallalor.com")
 
         'Write class properties.
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
@@ -235,7 +235,7 @@ Public Class TableDrillMultiplication
             MyBase.ReadElement(iterator)
 
             'Create a new iterator to sort out local exercisegroup nodes.
-            Dim exercisenodes As XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.mathresources.example", True)
+            Dim exercisenodes As XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.zallalor.com", True)
 
             'Loop thru local exercisegroup nodes.
             exercisenodes.MoveNext()

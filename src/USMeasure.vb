@@ -1419,7 +1419,7 @@ Public Class USMeasure
     Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
         If writer Is Nothing Then Throw New ArgumentNullException("writer")
         ' Write the Start Tag of USMeasure
-        writer.WriteStartElement(Me.ElementName, "http://www.publisher.example")
+        writer.WriteStartElement(Me.ElementName, "http://www.zallalor.com")
 
         ' Write Properties Element
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
@@ -1428,7 +1428,7 @@ Public Class USMeasure
         writer = MyBase.WriteElement(writer)
 
         ' Write Measures
-        writer.WriteStartElement("Measures", "http://www.publisher.example")
+        writer.WriteStartElement("Measures", "http://www.zallalor.com")
         For Each category As MeasuresCategory In Me.Measures
             writer = category.WriteXml(writer)
         Next
@@ -1436,7 +1436,7 @@ Public Class USMeasure
         writer.WriteEndElement()
 
         ' Write Valuesets
-        writer.WriteStartElement("ValueSets", "http://www.publisher.example")
+        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
         For Each valueset As USMeasureValueSet In ValueSets
             writer = valueset.WriteXml(writer)
         Next
@@ -1459,7 +1459,7 @@ Public Class USMeasure
         If writer Is Nothing Then Throw New ArgumentNullException("writer")
 
         ' Write Start Tag
-        writer.WriteStartElement("Options", "http://www.publisher.example")
+        writer.WriteStartElement("Options", "http://www.zallalor.com")
 
         ' Write the Properties Element
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
@@ -1468,7 +1468,7 @@ Public Class USMeasure
         writer = MyBase.WriteOptions(writer)
 
         ' Write Measures
-        writer.WriteStartElement("Measures", "http://www.publisher.example")
+        writer.WriteStartElement("Measures", "http://www.zallalor.com")
         For Each category As MeasuresCategory In Me.Measures
             writer = category.WriteXml(writer)
         Next
@@ -1496,7 +1496,7 @@ Public Class USMeasure
         Dim baseIterator As XPathNodeIterator
 
         ' Read Measures
-        baseIterator = iterator.Current.SelectDescendants("Measures", "http://www.publisher.example", True)
+        baseIterator = iterator.Current.SelectDescendants("Measures", "http://www.zallalor.com", True)
         baseIterator.MoveNext()
         childNodes = baseIterator.Current.SelectChildren(XPathNodeType.Element)
         If childNodes.Count > 0 Then
@@ -1512,7 +1512,7 @@ Public Class USMeasure
 
         ' Value sets are appended in file order; ValueSets is not cleared here. SetupAfterOpen
         ' later rebuilds solutions and exercises from them.
-        baseIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.publisher.example", True)
+        baseIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
         baseIterator.MoveNext()
         childNodes = baseIterator.Current.SelectChildren(XPathNodeType.Element)
 
@@ -1539,7 +1539,7 @@ Public Class USMeasure
         Dim currentIterator As XPathNodeIterator
 
         ' Read Measures
-        currentIterator = iterator.Current.SelectDescendants("Measures", "http://www.publisher.example", True)
+        currentIterator = iterator.Current.SelectDescendants("Measures", "http://www.zallalor.com", True)
         currentIterator.MoveNext()
         childNodes = currentIterator.Current.SelectChildren(XPathNodeType.Element)
         If childNodes.Count > 0 Then

@@ -584,10 +584,10 @@ Public Class NumberProblems
     ''' </summary>
     Public Overrides Function WriteElement(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
         If writer Is Nothing Then Throw New System.ArgumentNullException("writer")
-        writer.WriteStartElement(Me.ElementName, "http://www.publisher.example")
+        writer.WriteStartElement(Me.ElementName, "http://www.zallalor.com")
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
         writer = MyBase.WriteElement(writer)
-        writer.WriteStartElement("ValueSets", "http://www.publisher.example")
+        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
         Dim valueSet As NumberProblemsValueSet
         Dim number As NumberProblem
         For Each valueSet In Me.ValueSets
@@ -595,7 +595,7 @@ Public Class NumberProblems
         Next
         writer.WriteEndElement()
 
-        writer.WriteStartElement("Problems", "http://www.publisher.example")
+        writer.WriteStartElement("Problems", "http://www.zallalor.com")
         For Each number In Me.Problems
             writer = number.WriteXml(writer)
         Next
@@ -611,10 +611,10 @@ Public Class NumberProblems
     ''' </summary>
     Public Overrides Function WriteOptions(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
         If writer Is Nothing Then Throw New System.ArgumentNullException("writer")
-        writer.WriteStartElement("Options", "http://www.publisher.example")
+        writer.WriteStartElement("Options", "http://www.zallalor.com")
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
         writer = MyBase.WriteOptions(writer)
-        writer.WriteStartElement("Problems", "http://www.publisher.example")
+        writer.WriteStartElement("Problems", "http://www.zallalor.com")
         Dim number As NumberProblem
         For Each number In Me.Problems
             writer = number.WriteXml(writer)
@@ -632,7 +632,7 @@ Public Class NumberProblems
             Dim valueSetNodes As System.Xml.XPath.XPathNodeIterator
             ' The ValueSets element is searched for among all descendants, not only direct
             ' children.
-            valueSetNodes = iterator.Current.SelectDescendants("ValueSets", "http://www.publisher.example", True)
+            valueSetNodes = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
             valueSetNodes.MoveNext()
             valueSetNodes = valueSetNodes.Current.SelectChildren(XPathNodeType.Element)
             If valueSetNodes.Count > 0 Then
@@ -647,7 +647,7 @@ Public Class NumberProblems
             End If
 
             Dim problemNodes As System.Xml.XPath.XPathNodeIterator
-            problemNodes = iterator.Current.SelectDescendants("Problems", "http://www.publisher.example", True)
+            problemNodes = iterator.Current.SelectDescendants("Problems", "http://www.zallalor.com", True)
             ' The Problems section may be missing. In that case Problems stays empty and
             ' GenerateNewData loads the defaults.
             If problemNodes.Count > 0 Then
@@ -675,7 +675,7 @@ Public Class NumberProblems
             XmlUtilities.ReadProperties(iterator, Me, "General")
             MyBase.ReadOptions(iterator)
             Dim problemNodes As System.Xml.XPath.XPathNodeIterator
-            problemNodes = iterator.Current.SelectDescendants("Problems", "http://www.publisher.example", True)
+            problemNodes = iterator.Current.SelectDescendants("Problems", "http://www.zallalor.com", True)
             If problemNodes.Count > 0 Then
                 problemNodes.MoveNext()
                 problemNodes = problemNodes.Current.SelectChildren(XPathNodeType.Element)

@@ -330,12 +330,12 @@ Namespace CircleDrills
 #Region "xml Methods"
         Public Overrides Function WriteElement(ByVal writer As Xml.XmlTextWriter) As Xml.XmlTextWriter
             If writer Is Nothing Then Throw New System.ArgumentNullException("writer")
-            writer.WriteStartElement(Me.ElementName, "http://www.worksheetmaker.example")
+            writer.WriteStartElement(Me.ElementName, "http://www.zallalor.com")
             writer = Properties.XmlUtilities.WriteProperties(writer, Me, "General")
             ' Own properties come first, then the base element, then ValueSets. ReadElement reads
             ' in the same order.
             writer = MyBase.WriteElement(writer)
-            writer.WriteStartElement("ValueSets", "http://www.worksheetmaker.example")
+            writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
             For Each vs As CircleDrillValueSet In Me.ValueSets
                 writer = vs.WriteXml(writer)
             Next
@@ -345,7 +345,7 @@ Namespace CircleDrills
         End Function
         Public Overrides Function WriteOptions(ByVal writer As Xml.XmlTextWriter) As Xml.XmlTextWriter
             If writer Is Nothing Then Throw New System.ArgumentNullException("writer")
-            writer.WriteStartElement("Options", "http://www.worksheetmaker.example")
+            writer.WriteStartElement("Options", "http://www.zallalor.com")
             writer = Properties.XmlUtilities.WriteProperties(writer, Me, "General")
             writer = MyBase.WriteOptions(writer)
             writer.WriteEndElement()
@@ -361,7 +361,7 @@ Namespace CircleDrills
             ' Passing True includes the current node itself in the search. Only the first
             ' ValueSets element found is read, and each of its element children becomes one value
             ' set.
-            Dim i As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.worksheetmaker.example", True)
+            Dim i As XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
             i.MoveNext()
             i = i.Current.SelectChildren(XPathNodeType.Element)
             If i.Count > 0 Then

@@ -284,7 +284,7 @@ Namespace Coordinates
         Public Overrides Function WriteElement(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
             If writer Is Nothing Then Throw New ArgumentNullException("writer")
 
-            writer.WriteStartElement(ElementName, "http://www.worksheets.example")
+            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
 
             'write properties
             writer = ZallaLor.MathResourceStudio.Properties.XmlUtilities.WriteProperties(writer, Me, "General")
@@ -293,7 +293,7 @@ Namespace Coordinates
             writer = MyBase.WriteElement(writer)
 
             'write value sets
-            writer.WriteStartElement("ValueSets", "http://www.worksheets.example")
+            writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
             Dim objValueSet As RectangularCoordinatesValueSet
             For Each objValueSet In _valueSets
                 writer = objValueSet.WriteXml(writer)
@@ -310,7 +310,7 @@ Namespace Coordinates
         Public Overrides Function WriteOptions(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
             If writer Is Nothing Then Throw New ArgumentNullException("writer")
 
-            writer.WriteStartElement("Options", "http://www.worksheets.example")
+            writer.WriteStartElement("Options", "http://www.zallalor.com")
 
             'write properties
             writer = ZallaLor.MathResourceStudio.Properties.XmlUtilities.WriteProperties(writer, Me, "General")
@@ -337,7 +337,7 @@ Namespace Coordinates
                 ' The first ValueSets element is found by searching descendants, including the
                 ' current node. Each child element of it is one value set, and that child's own
                 ' elements are its fields.
-                valueSets = iterator.Current.SelectDescendants("ValueSets", "http://www.worksheets.example", True)
+                valueSets = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
                 valueSets.MoveNext()
 
                 valueSets = valueSets.Current.SelectChildren(XPathNodeType.Element)

@@ -227,7 +227,7 @@ Public Class FractionLineElement : Inherits DesignElement
             Throw New ArgumentNullException("writer")
         End If
 
-        writer.WriteStartElement(Me.ElementName, "http://www.publisher.example")
+        writer.WriteStartElement(Me.ElementName, "http://www.zallalor.com")
         ' Save and load both use the category "General", and Padding follows it in both. Keep the
         ' two in step, or written values will not be read back.
         writer = ZallaLor.MathResourceStudio.Properties.XmlUtilities.WriteProperties(writer, Me, "General")
@@ -243,7 +243,7 @@ Public Class FractionLineElement : Inherits DesignElement
             Throw New ArgumentNullException("writer")
         End If
 
-        writer.WriteStartElement(Me.ElementName, "http://www.publisher.example")
+        writer.WriteStartElement(Me.ElementName, "http://www.zallalor.com")
         writer = ZallaLor.MathResourceStudio.Properties.XmlUtilities.WriteProperties(writer, Me, "General")
 
         writer = Me.Padding.WriteProperties(writer)

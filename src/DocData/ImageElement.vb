@@ -187,7 +187,7 @@ Namespace DocData
             End If
 
             'write the root element
-            writer.WriteStartElement(ElementName, "http://www.publisher.example")
+            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
 
             'write the general properties
             writer = Properties.XmlUtilities.WriteProperties(writer, Me, "General")
@@ -210,7 +210,7 @@ Namespace DocData
             End If
 
             ' This writes the same content, in the same order, as WriteElement.
-            writer.WriteStartElement(ElementName, "http://www.publisher.example")
+            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
 
             'write the general properties
             writer = Properties.XmlUtilities.WriteProperties(writer, Me, "General")

@@ -130,7 +130,7 @@ Namespace DocData
             End If
 
             'write the root element
-            writer.WriteStartElement(ElementName, "http://www.publisher.example")
+            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
 
             'write the general properties
             writer = Properties.XmlUtilities.WriteProperties(writer, Me, "General")
@@ -146,7 +146,7 @@ Namespace DocData
                 Throw New ArgumentNullException("writer")
             End If
 
-            writer.WriteStartElement(ElementName, "http://www.publisher.example")
+            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
 
             'write the general properties
             writer = Properties.XmlUtilities.WriteProperties(writer, Me, "General")

@@ -321,7 +321,7 @@ Namespace DocData
             ' Only the General properties and the padding are saved, in that order, and
             ' ReadElement reads the same two groups. Border is left out, so a loaded element keeps
             ' the border set by the constructor.
-            writer.WriteStartElement(ElementName, "http://www.mathpublisher.example")
+            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
             ' General
             writer = XmlUtilities.WriteProperties(writer, Me, "General")
             ' Base classes
@@ -344,7 +344,7 @@ Namespace DocData
 
             ' Options carry exactly the same content as a saved element, so the defaults template
             ' and a document share one format.
-            writer.WriteStartElement(ElementName, "http://www.mathpublisher.example")
+            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
             ' General
             writer = XmlUtilities.WriteProperties(writer, Me, "General")
             ' Base classes

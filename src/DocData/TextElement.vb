@@ -303,7 +303,7 @@ Namespace DocData
 
             ' General properties, border and padding are written in this order, and ReadElement
             ' and ReadOptions read the same three groups in the same order.
-            writer.WriteStartElement(ElementName, "http://www.mathpublisher.example")
+            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
             ' General
             writer = XmlUtilities.WriteProperties(writer, Me, "General")
             ' Base classes
@@ -327,7 +327,7 @@ Namespace DocData
             If writer Is Nothing Then Throw New ArgumentNullException("writer")
             ' Options carry the same content as a saved element, so the defaults template and a
             ' document share one format.
-            writer.WriteStartElement(ElementName, "http://www.mathpublisher.example")
+            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
             ' General
             writer = XmlUtilities.WriteProperties(writer, Me, "General")
             ' Base classes

@@ -357,10 +357,10 @@ Public Class ComparingFractions
     Public Overrides Function WriteElement(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter
         If writer Is Nothing Then Throw New ArgumentNullException("writer")
 
-        writer.WriteStartElement(Me.ElementName, "http://www.exercises.example")
+        writer.WriteStartElement(Me.ElementName, "http://www.zallalor.com")
         writer = Properties.XmlUtilities.WriteProperties(writer, Me, "General")
         writer = MyBase.WriteElement(writer)
-        writer.WriteStartElement("Exercises", "http://www.exercises.example")
+        writer.WriteStartElement("Exercises", "http://www.zallalor.com")
         For Each ex As ComparingFractionsExercise In Me.Items
             writer = ex.WriteXml(writer)
         Next
@@ -371,7 +371,7 @@ Public Class ComparingFractions
     Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
         If writer Is Nothing Then Throw New ArgumentNullException("writer")
 
-        writer.WriteStartElement("Options", "http://www.exercises.example")
+        writer.WriteStartElement("Options", "http://www.zallalor.com")
         writer = Properties.XmlUtilities.WriteProperties(writer, Me, "General")
         writer = MyBase.WriteOptions(writer)
         writer.WriteEndElement() '/Options
@@ -389,7 +389,7 @@ Public Class ComparingFractions
         Dim fraction As Fraction
         Dim group As FractionGroup
 
-        Dim iterExercises As XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.exercises.example", True)
+        Dim iterExercises As XPathNodeIterator = iterator.Current.SelectDescendants("Exercises", "http://www.zallalor.com", True)
         iterExercises.MoveNext()
         iterExercises = iterExercises.Current.SelectChildren(XPathNodeType.Element)
 

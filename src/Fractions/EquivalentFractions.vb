@@ -356,13 +356,13 @@ Public Class EquivalentFractions
 
         With writer
 
-            .WriteStartElement(Me.ElementName, "http://www.mathworksheets.example")
+            .WriteStartElement(Me.ElementName, "http://www.zallalor.com")
             writer = XmlUtilities.WriteProperties(writer, Me, "General")
 
             writer = MyBase.WriteElement(writer)
 
             ' ReadElement looks for this ValueSets element and reads each child as one value set.
-            .WriteStartElement("ValueSets", "http://www.mathworksheets.example")
+            .WriteStartElement("ValueSets", "http://www.zallalor.com")
             Dim vs As EquivalentFractionsValueSet
             For Each vs In ValueSets
                 writer = vs.WriteXml(writer)
@@ -381,7 +381,7 @@ Public Class EquivalentFractions
 
         Try
             If writer Is Nothing Then Throw New ArgumentNullException("writer")
-            writer.WriteStartElement("Options", "http://www.mathworksheets.example")
+            writer.WriteStartElement("Options", "http://www.zallalor.com")
             writer = XmlUtilities.WriteProperties(writer, Me, "General")
             writer = MyBase.WriteOptions(writer)
             writer.WriteEndElement()
@@ -408,7 +408,7 @@ Public Class EquivalentFractions
 
             ' Each child element of ValueSets is one value set. Its own child elements are passed
             ' to ReadXml, and new sets are appended to ValueSets.
-            Dim i As System.Xml.XPath.XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.mathworksheets.example", True)
+            Dim i As System.Xml.XPath.XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
             i.MoveNext()
             Dim j As System.Xml.XPath.XPathNodeIterator
             i = i.Current().SelectChildren(System.Xml.XPath.XPathNodeType.Element)

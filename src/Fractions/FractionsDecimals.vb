@@ -345,13 +345,13 @@ Namespace Fractions
 
       ' The namespace must match the one ReadElement searches for, or the value sets are not found
       ' on load.
-      writer.WriteStartElement(ElementName, "http://www.worksheets.example")
+      writer.WriteStartElement(ElementName, "http://www.zallalor.com")
       writer = XmlUtilities.WriteProperties(writer, Me, "General")
 
       writer = MyBase.WriteElement(writer)
 
       'Write value sets
-      writer.WriteStartElement("ValueSets", "http://www.worksheets.example")
+      writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
       For Each valueSet In ValueSets
         writer = valueSet.WriteXml(writer)
       Next
@@ -366,7 +366,7 @@ Namespace Fractions
 
       If writer Is Nothing Then Throw New ArgumentNullException("writer")
 
-      writer.WriteStartElement("Options", "http://www.worksheets.example")
+      writer.WriteStartElement("Options", "http://www.zallalor.com")
 
       writer = XmlUtilities.WriteProperties(writer, Me, "General")
       writer = MyBase.WriteOptions(writer)
@@ -387,7 +387,7 @@ Namespace Fractions
 
         ' Each child element of ValueSets is one value set; its own child elements go to ReadXml.
         ' Value sets are added without clearing ValueSets first.
-        parentIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.worksheets.example", True)
+        parentIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
         parentIterator.MoveNext()
         parentIterator = parentIterator.Current.SelectChildren(XPathNodeType.Element)
 

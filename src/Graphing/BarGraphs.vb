@@ -387,7 +387,7 @@ Namespace Graphing
             If writer Is Nothing Then Throw New ArgumentNullException("writer")
             ' Element and options use the same namespace URI and the same "General" property
             ' category.
-            writer.WriteStartElement(ElementName, "http://www.mathresources.example")
+            writer.WriteStartElement(ElementName, "http://www.zallalor.com")
 
             ' Write the properties of this element.
             writer = XmlUtilities.WriteProperties(writer, Me, "General")
@@ -403,7 +403,7 @@ Namespace Graphing
         Public Overrides Function WriteOptions(ByVal writer As XmlTextWriter) As XmlTextWriter
             If writer Is Nothing Then Throw New ArgumentNullException("writer")
 
-            writer.WriteStartElement("Options", "http://www.mathresources.example")
+            writer.WriteStartElement("Options", "http://www.zallalor.com")
             writer = XmlUtilities.WriteProperties(writer, Me, "General")
 
             writer = MyBase.WriteOptions(writer)

@@ -97,7 +97,7 @@ Public Class CountingMoneyValueSet
             writer.WriteAttributeString("solution", Solution)
 
             ' ReadXml looks up "units" with this same namespace, so the two must match.
-            writer.WriteStartElement("units", "http://www.mathsheets.example")
+            writer.WriteStartElement("units", "http://www.zallalor.com")
             For Each unit As MoneyUnit In MoneyUnits
                 writer = unit.WriteXml(writer)
             Next
@@ -124,7 +124,7 @@ Public Class CountingMoneyValueSet
             iterator.Current.MoveToParent()
 
             ' Setup the group iterators.
-            unitIterator = iterator.Current.SelectDescendants("units", "http://www.mathsheets.example", True)
+            unitIterator = iterator.Current.SelectDescendants("units", "http://www.zallalor.com", True)
 
             ' Read the unit elements.
             If (unitIterator.Count > 0) Then

@@ -439,11 +439,11 @@ Public Class GreatestCommonFactor : Inherits ExerciseSet
 
         ' The same namespace string is used by ReadElement to find ValueSets, so the two must
         ' match.
-        writer.WriteStartElement(ElementName, "http://www.worksheets.example")
+        writer.WriteStartElement(ElementName, "http://www.zallalor.com")
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
         writer = MyBase.WriteElement(writer)
 
-        writer.WriteStartElement("ValueSets", "http://www.worksheets.example")
+        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
         For Each valueSet In _valueSets
             writer = valueSet.WriteXml(writer)
         Next
@@ -458,7 +458,7 @@ Public Class GreatestCommonFactor : Inherits ExerciseSet
         'Returns the document options element, filled with the attributes.
         If writer Is Nothing Then Throw New ArgumentNullException("writer")
 
-        writer.WriteStartElement("Options", "http://www.worksheets.example")
+        writer.WriteStartElement("Options", "http://www.zallalor.com")
         writer = XmlUtilities.WriteProperties(writer, Me, "General")
         writer = MyBase.WriteOptions(writer)
         writer.WriteEndElement()
@@ -478,7 +478,7 @@ Public Class GreatestCommonFactor : Inherits ExerciseSet
 
         ' Only the first ValueSets element is read. Each of its element children becomes one value
         ' set, filled from that child's own elements.
-        nodes1 = iterator.Current.SelectDescendants("ValueSets", "http://www.worksheets.example", True)
+        nodes1 = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
         nodes1.MoveNext()
         nodes1 = nodes1.Current.SelectChildren(XPathNodeType.Element)
 

@@ -689,7 +689,7 @@ generate:
 #End Region
 
         ' Write starting element.
-        writer.WriteStartElement(Me.ElementName, "http://www.worksheetmaker.example")
+        writer.WriteStartElement(Me.ElementName, "http://www.zallalor.com")
 
         ' Write properties.
         writer = Properties.XmlUtilities.WriteProperties(writer, Me, "General")
@@ -698,7 +698,7 @@ generate:
         writer = MyBase.WriteElement(writer)
 
         ' Write the ValueSets element.
-        writer.WriteStartElement("ValueSets", "http://www.worksheetmaker.example")
+        writer.WriteStartElement("ValueSets", "http://www.zallalor.com")
 
         ' Write the value sets.
         For Each valueSet As AcrossDownsValueSet In ValueSets
@@ -729,7 +729,7 @@ generate:
 #End Region
 
         ' Write starting element.
-        writer.WriteStartElement("Options", "http://www.worksheetmaker.example")
+        writer.WriteStartElement("Options", "http://www.zallalor.com")
 
         ' Write properties.
         writer = Properties.XmlUtilities.WriteProperties(writer, Me, "General")
@@ -766,7 +766,7 @@ generate:
         MyBase.ReadElement(iterator)
 
         ' Select the ValueSets element.
-        Dim valueSetsIterator As System.Xml.XPath.XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.worksheetmaker.example", True)
+        Dim valueSetsIterator As System.Xml.XPath.XPathNodeIterator = iterator.Current.SelectDescendants("ValueSets", "http://www.zallalor.com", True)
         valueSetsIterator.MoveNext()
         ' Each child element of ValueSets is one value set.
         valueSetsIterator = valueSetsIterator.Current.SelectChildren(System.Xml.XPath.XPathNodeType.Element)
