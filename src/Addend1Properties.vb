@@ -69,20 +69,20 @@ Public Class Addend1Properties
         Dim SubCategory As PropertyEnumerator = Nothing
         Dim pEnum As PropertyEnumerator = Nothing
 
-        SubCategory = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        SubCategory = propGrid.AppendSubCategory(categoryEnum, Enums.PropertyIdEnumeration.General, subcategoryName)
         ' Limits text in the user's culture, e.g. -9,999,999,999,999,999 to 9,999,999,999,999,999
         ' under en-US. It must stay in step with the validator limits on RangeHigh and RangeLow.
         Dim highRange As String = (-9999999999999999L).ToString("N0", System.Globalization.CultureInfo.CurrentCulture) & " to " & (9999999999999999L).ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
 
-        pEnum = propGrid.AppendProperty(SubCategory, 1, "Range High", Me, "RangeHigh", "")
+        pEnum = propGrid.AppendProperty(SubCategory, Enums.PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         pEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & highRange
         pEnum.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
-        pEnum = propGrid.AppendProperty(SubCategory, 1, "Range Low", Me, "RangeLow", "")
+        pEnum = propGrid.AppendProperty(SubCategory, Enums.PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         pEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & highRange
         pEnum.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
-        pEnum = propGrid.AppendProperty(SubCategory, 3, "Distribution", Me, "Distribution", "")
+        pEnum = propGrid.AppendProperty(SubCategory, Enums.PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         pEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         pEnum.Property.Value.Look = New PropertyRadioButtonLook
         ' One row per displayed choice, so each of the two radio buttons gets its own line.
@@ -92,7 +92,7 @@ Public Class Addend1Properties
 
         ' Round is tagged ExerciseSetUpdate, unlike the range and distribution settings, which are
         ' tagged ExerciseSetGenerate.
-        pEnum = propGrid.AppendProperty(SubCategory, 2, "Round", Me, "Round", "")
+        pEnum = propGrid.AppendProperty(SubCategory, Enums.PropertyIdEnumeration.CheckBox, "Round", Me, "Round", "")
         pEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         pEnum.Property.Value.Look = New PropertyCheckboxLook
         pEnum.Property.Comment = "Determines whether numbers are rounded down to highest value. Example: 289 becomes 200."

@@ -81,7 +81,7 @@ Public Class Addend2Properties
         Dim subCatEnum As PropertyEnumerator = Nothing
         Dim propEnum As PropertyEnumerator = Nothing
 
-        subCatEnum = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        subCatEnum = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
         ' N0 in the current culture adds group separators, e.g. 9,999,999,999,999,999 in en-US.
         Dim minString As String = (-9999999999999999).ToString("N0", _
                                     CultureInfo.CurrentCulture)
@@ -89,19 +89,19 @@ Public Class Addend2Properties
                                     CultureInfo.CurrentCulture)
         Dim rangeString As String = minString & " to " & maxString
 
-        propEnum = propGrid.AppendProperty(subCatEnum, 1, "Range High", _
+        propEnum = propGrid.AppendProperty(subCatEnum, PropertyIdEnumeration.General, "Range High", _
             Me, "RangeHigh", "")
         propEnum.Property.Comment = "Sets the high end of the value range. " & _
             "Valid values: " & rangeString
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subCatEnum, 1, "Range Low", _
+        propEnum = propGrid.AppendProperty(subCatEnum, PropertyIdEnumeration.General, "Range Low", _
             Me, "RangeLow", "")
         propEnum.Property.Comment = "Sets the low end of the value range. " & _
             "Valid values: " & rangeString
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subCatEnum, 3, "Distribution", _
+        propEnum = propGrid.AppendProperty(subCatEnum, PropertyIdEnumeration.RadioButton, "Distribution", _
             Me, "Distribution", "")
 
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
@@ -113,7 +113,7 @@ Public Class Addend2Properties
             "or balanced distribution of values across the selected range."
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subCatEnum, 2, "Round", _
+        propEnum = propGrid.AppendProperty(subCatEnum, PropertyIdEnumeration.CheckBox, "Round", _
             Me, "Round", "")
 
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")

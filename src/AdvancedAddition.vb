@@ -90,7 +90,7 @@ Public Class AdvancedAddition
         ' settings.
         secondary = Me.GetSecondaryProperties(propGrid)
         currentRef = propGrid.AppendProperty( _
-            secondary, 6, "Currency", Me, "Currency", String.Empty)
+            secondary, PropertyIdEnumeration.CurrencyCheckBox, "Currency", Me, "Currency", String.Empty)
         currentRef.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         currentRef.Property.Value.Look = New PropertyCheckboxLook
         currentRef.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate

@@ -117,14 +117,14 @@ Public Class AdvancedDivision
         propDictionary = MyBase.GetSecondaryProperties(propGrid)
 
         'Format as Currency
-        propEnumerator = propGrid.AppendProperty(propDictionary, 6, "Currency", Me, "Currency", "")
+        propEnumerator = propGrid.AppendProperty(propDictionary, Enums.PropertyIdEnumeration.CurrencyCheckBox, "Currency", Me, "Currency", "")
         propEnumerator.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEnumerator.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         propEnumerator.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetUpdate
         propEnumerator.Property.Comment = "Determines whether exercises are formatted as currency."
 
         'Round Answer
-        propEnumerator = propGrid.AppendProperty(propDictionary, 1, "Round Answers", Me, "RoundAnswers", "")
+        propEnumerator = propGrid.AppendProperty(propDictionary, Enums.PropertyIdEnumeration.General, "Round Answers", Me, "RoundAnswers", "")
         propEnumerator.Property.Feel = propGrid.GetRegisteredFeel("list")
         propEnumerator.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetUpdate
         propEnumerator.Property.Comment = "Determines how many decimal places the answers are rounded to."

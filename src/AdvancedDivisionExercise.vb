@@ -627,7 +627,7 @@ Public Class DividendProperties : Implements ICloneable
         Dim lengthCategoryEnumerator As PropertyEnumerator = Nothing
         Dim propertyEnumerator As PropertyEnumerator = Nothing
 
-        lengthCategoryEnumerator = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        lengthCategoryEnumerator = propGrid.AppendSubCategory(categoryEnum, Enums.PropertyIdEnumeration.General, subcategoryName)
 
         ' This text must be kept in step with the PropertyValidator bounds on RangeHigh and
         ' RangeLow. It is formatted in the current culture so the group separators match what the
@@ -637,17 +637,17 @@ Public Class DividendProperties : Implements ICloneable
             9999999999999.ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
 
         'range high
-        propertyEnumerator = propGrid.AppendProperty(lengthCategoryEnumerator, 1, "Range High", Me, "RangeHigh", "")
+        propertyEnumerator = propGrid.AppendProperty(lengthCategoryEnumerator, Enums.PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         propertyEnumerator.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeText
         propertyEnumerator.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
         'range low
-        propertyEnumerator = propGrid.AppendProperty(lengthCategoryEnumerator, 1, "Range Low", Me, "RangeLow", "")
+        propertyEnumerator = propGrid.AppendProperty(lengthCategoryEnumerator, Enums.PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         propertyEnumerator.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeText
         propertyEnumerator.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
         'distribution
-        propertyEnumerator = propGrid.AppendProperty(lengthCategoryEnumerator, 3, "Distribution", Me, "Distribution", "")
+        propertyEnumerator = propGrid.AppendProperty(lengthCategoryEnumerator, Enums.PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         propertyEnumerator.property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         propertyEnumerator.property.Value.Look = New PropertyRadioButtonLook
 
@@ -665,7 +665,7 @@ Public Class DividendProperties : Implements ICloneable
         If isCurrency Then propGrid.EnableProperty(propertyEnumerator, False)
 
         'round
-        propertyEnumerator = propGrid.AppendProperty(lengthCategoryEnumerator, 2, "Round", Me, "Round", "")
+        propertyEnumerator = propGrid.AppendProperty(lengthCategoryEnumerator, Enums.PropertyIdEnumeration.CheckBox, "Round", Me, "Round", "")
         propertyEnumerator.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propertyEnumerator.Property.Value.Look = New PropertyCheckboxLook
 
@@ -762,7 +762,7 @@ Public Class DivisorProperties : Implements ICloneable
         Dim lengthCategoryEnumerator As PropertyEnumerator = Nothing
         Dim propertyEnumerator As PropertyEnumerator = Nothing
 
-        lengthCategoryEnumerator = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        lengthCategoryEnumerator = propGrid.AppendSubCategory(categoryEnum, Enums.PropertyIdEnumeration.General, subcategoryName)
 
         ' This text must be kept in step with the ±99999 validator bounds above.
         Dim rangeText As String = _
@@ -770,17 +770,17 @@ Public Class DivisorProperties : Implements ICloneable
             99999.ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
 
         'range high
-        propertyEnumerator = propGrid.AppendProperty(lengthCategoryEnumerator, 1, "Range High", Me, "RangeHigh", "")
+        propertyEnumerator = propGrid.AppendProperty(lengthCategoryEnumerator, Enums.PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         propertyEnumerator.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeText
         propertyEnumerator.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
         'range low
-        propertyEnumerator = propGrid.AppendProperty(lengthCategoryEnumerator, 1, "Range Low", Me, "RangeLow", "")
+        propertyEnumerator = propGrid.AppendProperty(lengthCategoryEnumerator, Enums.PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         propertyEnumerator.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeText
         propertyEnumerator.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
         'distribution
-        propertyEnumerator = propGrid.AppendProperty(lengthCategoryEnumerator, 3, "Distribution", Me, "Distribution", "")
+        propertyEnumerator = propGrid.AppendProperty(lengthCategoryEnumerator, Enums.PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         propertyEnumerator.property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         propertyEnumerator.property.Value.Look = New PropertyRadioButtonLook
 
@@ -795,7 +795,7 @@ Public Class DivisorProperties : Implements ICloneable
         propertyEnumerator.Property.Comment = "Sets the number of decimal places in each number."
 
         'round
-        propertyEnumerator = propGrid.AppendProperty(lengthCategoryEnumerator, 2, "Round", Me, "Round", "")
+        propertyEnumerator = propGrid.AppendProperty(lengthCategoryEnumerator, Enums.PropertyIdEnumeration.CheckBox, "Round", Me, "Round", "")
         propertyEnumerator.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propertyEnumerator.Property.Value.Look = New PropertyCheckboxLook
 

@@ -607,17 +607,17 @@ Public Class RemaindersDividendProperties
 		Else
 			Dim subcategoryEnum As VisualHint.SmartPropertyGrid.PropertyEnumerator = Nothing
 			Dim propertyEnum As VisualHint.SmartPropertyGrid.PropertyEnumerator = Nothing
-			subcategoryEnum = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+			subcategoryEnum = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
 			' This text repeats the validator bounds on RangeHigh and RangeLow, so a change to
 			' one must be made in both places.
 			Dim rangeText As String = (-9999999999999L).ToString("N0", CultureInfo.CurrentCulture) & " to " & (9999999999999L).ToString("N0", CultureInfo.CurrentCulture)
-			propertyEnum = propGrid.AppendProperty(subcategoryEnum, 1, "Range High", Me, "RangeHigh", "")
+			propertyEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
 			propertyEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeText
 			propertyEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-			propertyEnum = propGrid.AppendProperty(subcategoryEnum, 1, "Range Low", Me, "RangeLow", "")
+			propertyEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
 			propertyEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeText
 			propertyEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-			propertyEnum = propGrid.AppendProperty(subcategoryEnum, 3, "Distribution", Me, "Distribution", "")
+			propertyEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
 			propertyEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
 			propertyEnum.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook()
 			' The row is made one line tall per displayed value, so each radio button gets its
@@ -625,7 +625,7 @@ Public Class RemaindersDividendProperties
 			propertyEnum.Property.HeightMultiplier = propertyEnum.Property.Value.GetDisplayedValues().Length
 			propertyEnum.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
 			propertyEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-			propertyEnum = propGrid.AppendProperty(subcategoryEnum, 2, "Round", Me, "Round", "")
+			propertyEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.CheckBox, "Round", Me, "Round", "")
 			propertyEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
 			propertyEnum.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook()
 			propertyEnum.Property.Comment = "Determines whether numbers are rounded down to highest value. Example: 289 becomes 200."
@@ -714,23 +714,23 @@ Public Class RemaindersDivisorProperties
 		Else
 			Dim subcategoryEnum As VisualHint.SmartPropertyGrid.PropertyEnumerator = Nothing
 			Dim propertyEnum As VisualHint.SmartPropertyGrid.PropertyEnumerator = Nothing
-			subcategoryEnum = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+			subcategoryEnum = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
 			' This text repeats the validator bounds of plus or minus 99,999 on RangeHigh and
 			' RangeLow.
 			Dim rangeText As String = (-99999).ToString("N0", CultureInfo.CurrentCulture) & " to " & (99999).ToString("N0", CultureInfo.CurrentCulture)
-			propertyEnum = propGrid.AppendProperty(subcategoryEnum, 1, "Range High", Me, "RangeHigh", "")
+			propertyEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
 			propertyEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeText
 			propertyEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-			propertyEnum = propGrid.AppendProperty(subcategoryEnum, 1, "Range Low", Me, "RangeLow", "")
+			propertyEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
 			propertyEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeText
 			propertyEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-			propertyEnum = propGrid.AppendProperty(subcategoryEnum, 3, "Distribution", Me, "Distribution", "")
+			propertyEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
 			propertyEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
 			propertyEnum.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook()
 			propertyEnum.Property.HeightMultiplier = propertyEnum.Property.Value.GetDisplayedValues().Length
 			propertyEnum.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
 			propertyEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-			propertyEnum = propGrid.AppendProperty(subcategoryEnum, 2, "Round", Me, "Round", "")
+			propertyEnum = propGrid.AppendProperty(subcategoryEnum, PropertyIdEnumeration.CheckBox, "Round", Me, "Round", "")
 			propertyEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
 			propertyEnum.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook()
 			propertyEnum.Property.Comment = "Determines whether numbers are rounded down to highest value. Example: 289 becomes 200."

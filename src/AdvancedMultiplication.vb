@@ -59,7 +59,7 @@ Public Class AdvancedMultiplication
         Dim pi As PropertyEnumerator = Nothing
 
         pe = Me.GetSecondaryProperties(propGrid)
-        pi = propGrid.AppendProperty(pe, 6, "Currency", Me, "Currency", "")
+        pi = propGrid.AppendProperty(pe, Enums.PropertyIdEnumeration.CurrencyCheckBox, "Currency", Me, "Currency", "")
         pi.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         pi.Property.Value.Look = New PropertyCheckboxLook
         pi.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetUpdate

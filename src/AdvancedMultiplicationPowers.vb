@@ -67,7 +67,7 @@ Public Class AdvancedMultiplicationPowers : Inherits AdvancedOperations
 
         psec = GetSecondaryProperties(propGrid)
 
-        pitem = propGrid.AppendProperty(psec, 2, "Multipliers", Me, "Multipliers", "")
+        pitem = propGrid.AppendProperty(psec, Enums.PropertyIdEnumeration.CheckBox, "Multipliers", Me, "Multipliers", "")
         pitem.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         pitem.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         ' One row per displayed value, so all six multiplier checkboxes are visible at once.
@@ -76,13 +76,13 @@ Public Class AdvancedMultiplicationPowers : Inherits AdvancedOperations
         pitem.Property.Comment = "Sets the multipliers for the exercise set. " & _
         "NOTE: If no multiplier is selected, the activity will use 10 as the multiplier."
 
-        pitem = propGrid.AppendProperty(psec, 2, "Include Multiples", Me, "IncludeMultiples", "")
+        pitem = propGrid.AppendProperty(psec, Enums.PropertyIdEnumeration.CheckBox, "Include Multiples", Me, "IncludeMultiples", "")
         pitem.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         pitem.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         pitem.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         pitem.Property.Comment = "Determines whether multiples of the selected multipliers are included."
 
-        pitem = propGrid.AppendProperty(psec, 6, "Currency", Me, "Currency", "")
+        pitem = propGrid.AppendProperty(psec, Enums.PropertyIdEnumeration.CurrencyCheckBox, "Currency", Me, "Currency", "")
         pitem.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         pitem.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         pitem.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetUpdate

@@ -35,7 +35,7 @@ Public MustInherit Class AdvancedOperations
 
     'append secondary properties to the initial ones
     prop = GetInitialProperties(propGrid) 'get primary properties first
-    propEnum = propGrid.AppendProperty(prop, 3, "Orientation", Me, "Orientation", "")
+    propEnum = propGrid.AppendProperty(prop, PropertyIdEnumeration.RadioButton, "Orientation", Me, "Orientation", "")
     propEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
     propEnum.Property.Value.Look = New PropertyRadioButtonLook
     ' One display row per radio button option.
@@ -43,7 +43,7 @@ Public MustInherit Class AdvancedOperations
     propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
     propEnum.Property.Comment = "Sets the exercise orientation."
 
-    propEnum = propGrid.AppendProperty(prop, 2, "Answer Lines", Me, "AnswerLine", "")
+    propEnum = propGrid.AppendProperty(prop, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
     propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
     propEnum.Property.Value.Look = New PropertyCheckboxLook
     propEnum.Property.Tag = PropertyTagEnumeration.DocumentRefresh

@@ -94,7 +94,7 @@ Public Class AdvancedSubtraction
 		propEnum = GetSecondaryProperties(propGrid)
 		' Decimals is disabled when Currency is on, because SetDecimalPlaces then forces two
 		' places and ignores Decimals.
-		entry = propGrid.AppendProperty(propEnum, 6, "Currency", Me, "Currency", "")
+		entry = propGrid.AppendProperty(propEnum, Enums.PropertyIdEnumeration.CurrencyCheckBox, "Currency", Me, "Currency", "")
 		entry.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
 		entry.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
 		entry.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetUpdate
@@ -109,7 +109,7 @@ Public Class AdvancedSubtraction
 		End If
 
 		'Additional properties
-		entry = propGrid.AppendProperty(propEnum, 2, "Allow Negative Differences", Me, "AllowNegativeDifferences", "")
+		entry = propGrid.AppendProperty(propEnum, Enums.PropertyIdEnumeration.CheckBox, "Allow Negative Differences", Me, "AllowNegativeDifferences", "")
 		entry.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
 		entry.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
 		entry.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate

@@ -86,7 +86,7 @@ Public Class Angles
         props = GetInitialProperties(propGrid)
 
         ' Answer Lines and Angle Size only change the layout, so they carry the refresh tag.
-        prop = propGrid.AppendProperty(props, 2, "Answer Lines", Me, "AnswerLine", "")
+        prop = propGrid.AppendProperty(props, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         prop.Property.Value.Look = New PropertyCheckboxLook()
         prop.Property.Tag = PropertyTagEnumeration.DocumentRefresh
@@ -95,7 +95,7 @@ Public Class Angles
         ' Task only changes the solutions, so it carries the update tag and keeps the same angles.
         ' Angle Type and Increments change which sweeps can be drawn, so they carry the generate
         ' tag.
-        prop = propGrid.AppendProperty(props, 3, "Task", Me, "Task", "")
+        prop = propGrid.AppendProperty(props, PropertyIdEnumeration.RadioButton, "Task", Me, "Task", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         prop.Property.Value.Look = New PropertyRadioButtonLook()
         ' Gives each radio option its own row in the grid.
@@ -103,21 +103,21 @@ Public Class Angles
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
         prop.Property.Comment = "Sets the specific task for this activity."
 
-        prop = propGrid.AppendProperty(props, 3, "Angle Type", Me, "AngleType", "")
+        prop = propGrid.AppendProperty(props, PropertyIdEnumeration.RadioButton, "Angle Type", Me, "AngleType", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         prop.Property.Value.Look = New PropertyRadioButtonLook()
         prop.Property.HeightMultiplier = prop.Property.Value.GetDisplayedValues.Length
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         prop.Property.Comment = "Sets the angle type."
 
-        prop = propGrid.AppendProperty(props, 3, "Increments", Me, "Increments", "")
+        prop = propGrid.AppendProperty(props, PropertyIdEnumeration.RadioButton, "Increments", Me, "Increments", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         prop.Property.Value.Look = New PropertyRadioButtonLook()
         prop.Property.HeightMultiplier = prop.Property.Value.GetDisplayedValues.Length
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         prop.Property.Comment = "Sets the increment parameters for the generated angle degrees."
 
-        prop = propGrid.AppendProperty(props, 5, "Angle Size", Me, "AngleSize", "")
+        prop = propGrid.AppendProperty(props, PropertyIdEnumeration.UpDownButton5, "Angle Size", Me, "AngleSize", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         prop.Property.Tag = PropertyTagEnumeration.DocumentRefresh
         prop.Property.Comment = "Sets the size of the space in which the angle is drawn in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid range is 50 to 500."

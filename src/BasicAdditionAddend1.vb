@@ -73,22 +73,22 @@ Imports VisualHint.SmartPropertyGrid
         Dim propEnum As PropertyEnumerator = Nothing
 
         'Append a sub category to the category
-        subCategoryEnum = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        subCategoryEnum = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
 
         'Build the valid range text
         Dim rangeHigh As String = 0.ToString("N0", CultureInfo.CurrentCulture) & " to " & _
             9999.ToString("N0", CultureInfo.CurrentCulture)
 
         'Add properties to subcategory
-        propEnum = propGrid.AppendProperty(subCategoryEnum, 1, "Range High", Me, "RangeHigh", "")
+        propEnum = propGrid.AppendProperty(subCategoryEnum, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         propEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeHigh
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subCategoryEnum, 1, "Range Low", Me, "RangeLow", "")
+        propEnum = propGrid.AppendProperty(subCategoryEnum, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         propEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeHigh
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subCategoryEnum, 3, "Distribution", Me, "Distribution", "")
+        propEnum = propGrid.AppendProperty(subCategoryEnum, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         propEnum.Property.Value.Look = New PropertyRadioButtonLook
         ' One row per displayed choice, so the two values "Normal" and "Balanced" each get a

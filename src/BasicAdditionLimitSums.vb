@@ -70,24 +70,24 @@ Imports VisualHint.SmartPropertyGrid
         Dim propEnum As PropertyEnumerator = Nothing
 
         'Append a sub category to the category
-        subCategoryEnum = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        subCategoryEnum = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
 
         'Build the valid range text
         Dim validValues As String = 0.ToString("N0", CultureInfo.CurrentCulture) & " to " & _
             19998.ToString("N0", CultureInfo.CurrentCulture)
 
         'Add properties to subcategory
-        propEnum = propGrid.AppendProperty(subCategoryEnum, 2, "Limit", Me, "Limit", "")
+        propEnum = propGrid.AppendProperty(subCategoryEnum, PropertyIdEnumeration.CheckBox, "Limit", Me, "Limit", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEnum.Property.Value.Look = New PropertyCheckboxLook
         propEnum.Property.Comment = "Determines whether the sum of each exercise is kept between the minimum and maximum sum."
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subCategoryEnum, 1, "Maximum Sum", Me, "MaximumSum", "")
+        propEnum = propGrid.AppendProperty(subCategoryEnum, PropertyIdEnumeration.General, "Maximum Sum", Me, "MaximumSum", "")
         propEnum.Property.Comment = "Sets the largest sum allowed when sums are limited. Valid values: " & validValues
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subCategoryEnum, 1, "Minimum Sum", Me, "MinimumSum", "")
+        propEnum = propGrid.AppendProperty(subCategoryEnum, PropertyIdEnumeration.General, "Minimum Sum", Me, "MinimumSum", "")
         propEnum.Property.Comment = "Sets the smallest sum allowed when sums are limited. Valid values: " & validValues
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 

@@ -92,22 +92,22 @@ Public Class BasicAdditionRegroupingAddend1
 
 
         'We'll create a Subcategory named "Subcategory" and put all the properties in it
-        subcategory = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        subcategory = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
 
         ' Must match the validator bounds of 0 and 9999. N0 adds the culture's group separator,
         ' for example "0 to 9,999".
         Dim rangeString As String = 0.ToString("N0", System.Globalization.CultureInfo.CurrentCulture) & " to " & 9999.ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
 
         'We'll add some properties
-        prop = propGrid.AppendProperty(subcategory, 1, "Range High", Me, "RangeHigh")
+        prop = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh")
         prop.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeString
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        prop = propGrid.AppendProperty(subcategory, 1, "Range Low", Me, "RangeLow")
+        prop = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow")
         prop.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeString
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        prop = propGrid.AppendProperty(subcategory, 3, "Distribution", Me, "Distribution")
+        prop = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution")
         prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         prop.Property.Value.Look = New PropertyRadioButtonLook
         ' One row per displayed value, so the two radio buttons each get their own line.

@@ -93,22 +93,22 @@ Public Class BasicAdditionRegroupingAddend2
 
 
         'We'll create a Subcategory named "Subcategory" and put all the properties in it
-        subcategory = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        subcategory = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
 
         ' Kept in step with the validator bounds, so it reads "0 to 9,999" under a culture that
         ' groups with commas.
         Dim rangeString As String = 0.ToString("N0", System.Globalization.CultureInfo.CurrentCulture) & " to " & 9999.ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
 
         'We'll add some properties
-        prop = propGrid.AppendProperty(subcategory, 1, "Range High", Me, "RangeHigh")
+        prop = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh")
         prop.Property.Comment = "Sets the high end of the value range. Values may be overridden by regrouping settings. Valid values: " & rangeString
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        prop = propGrid.AppendProperty(subcategory, 1, "Range Low", Me, "RangeLow")
+        prop = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow")
         prop.Property.Comment = "Sets the low end of the value range. Values may be overridden by regrouping settings. Valid values: " & rangeString
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        prop = propGrid.AppendProperty(subcategory, 3, "Distribution", Me, "Distribution")
+        prop = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution")
         prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         prop.Property.Value.Look = New PropertyRadioButtonLook
         ' Row height follows the count of displayed values, two here, so both radio buttons fit.

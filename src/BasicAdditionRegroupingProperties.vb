@@ -98,11 +98,11 @@ Public Class BasicAdditionRegroupingProperties
         Dim prop As PropertyEnumerator = Nothing
 
         'We'll create a Subcategory named "Subcategory" and put all the properties in it
-        subcategory = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+        subcategory = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
 
         ' The last argument binds by property name, so each string must stay equal to the matching
         ' RegroupingN property.
-        prop = propGrid.AppendProperty(subcategory, 3, "Regrouping on 1s", Me, "Regrouping1")
+        prop = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.RadioButton, "Regrouping on 1s", Me, "Regrouping1")
         prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         prop.Property.Value.Look = New PropertyRadioButtonLook
         ' Unlike the addend distribution, RegroupingEnumeration has no PropertyValueDisplayedAs
@@ -112,21 +112,21 @@ Public Class BasicAdditionRegroupingProperties
         prop.Property.Comment = "Specifies regrouping for the ones column where regrouping is possible. May override range settings for addends."
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        prop = propGrid.AppendProperty(subcategory, 3, "Regrouping on 10s", Me, "Regrouping10")
+        prop = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.RadioButton, "Regrouping on 10s", Me, "Regrouping10")
         prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         prop.Property.Value.Look = New PropertyRadioButtonLook
         prop.Property.HeightMultiplier = prop.Property.Value.GetDisplayedValues.Length
         prop.Property.Comment = "Specifies regrouping for the tens column where regrouping is possible. May override range settings for addends."
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        prop = propGrid.AppendProperty(subcategory, 3, "Regrouping on 100s", Me, "Regrouping100")
+        prop = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.RadioButton, "Regrouping on 100s", Me, "Regrouping100")
         prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         prop.Property.Value.Look = New PropertyRadioButtonLook
         prop.Property.HeightMultiplier = prop.Property.Value.GetDisplayedValues.Length
         prop.Property.Comment = "Specifies regrouping for the hundreds column where regrouping is possible. May override range settings for addends."
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        prop = propGrid.AppendProperty(subcategory, 3, "Regrouping on 1000s", Me, "Regrouping1000")
+        prop = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.RadioButton, "Regrouping on 1000s", Me, "Regrouping1000")
         prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         prop.Property.Value.Look = New PropertyRadioButtonLook
         prop.Property.HeightMultiplier = prop.Property.Value.GetDisplayedValues.Length

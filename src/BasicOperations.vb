@@ -44,7 +44,7 @@ Public MustInherit Class BasicOperations
         previousEnumerator = GetInitialProperties(propGrid)
 
         ' Orientation
-        currentEnumerator = propGrid.AppendProperty(previousEnumerator, 3, "Orientation", Me, "Orientation", "")
+        currentEnumerator = propGrid.AppendProperty(previousEnumerator, PropertyIdEnumeration.RadioButton, "Orientation", Me, "Orientation", "")
         currentEnumerator.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         currentEnumerator.Property.Value.Look = New PropertyRadioButtonLook()
         ' One row per radio button, so the grid row is as tall as the number of displayed choices.
@@ -56,7 +56,7 @@ Public MustInherit Class BasicOperations
         currentEnumerator.Property.Comment = "Sets the exercise orientation."
 
         ' Hidden Value
-        currentEnumerator = propGrid.AppendProperty(previousEnumerator, 1, "Hidden Value", Me, "HiddenValue", "")
+        currentEnumerator = propGrid.AppendProperty(previousEnumerator, PropertyIdEnumeration.General, "Hidden Value", Me, "HiddenValue", "")
         currentEnumerator.Property.Feel = propGrid.GetRegisteredFeel("list")
         currentEnumerator.Property.Comment = "Sets the hidden values in the questions."
         ' ExerciseSetUpdate reruns GenerateHiddenValues, so a change here takes effect on the
@@ -64,7 +64,7 @@ Public MustInherit Class BasicOperations
         currentEnumerator.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
 
         ' Hidden Value Style
-        currentEnumerator = propGrid.AppendProperty(previousEnumerator, 1, "Hidden Value Style", Me, "HiddenValueStyle", "")
+        currentEnumerator = propGrid.AppendProperty(previousEnumerator, PropertyIdEnumeration.General, "Hidden Value Style", Me, "HiddenValueStyle", "")
         currentEnumerator.Property.Feel = propGrid.GetRegisteredFeel("list")
         currentEnumerator.Property.Comment = "Sets the display style of the hidden values."
         currentEnumerator.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate

@@ -93,7 +93,7 @@ Public Class BeforeAfterBetween : Inherits GeneralOperations
     Dim catGeneral As PropertyEnumerator = GetSecondaryProperties(propGrid)
     Dim p As PropertyEnumerator
 
-    p = propGrid.AppendProperty(catGeneral, 2, "Activity Types", Me, "ActivityTypes", "")
+    p = propGrid.AppendProperty(catGeneral, PropertyIdEnumeration.CheckBox, "Activity Types", Me, "ActivityTypes", "")
     p.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
     p.Property.Value.Look = New PropertyCheckboxLook
     p.Property.HeightMultiplier = p.Property.Value.GetDisplayedValues.Length
@@ -103,15 +103,15 @@ Public Class BeforeAfterBetween : Inherits GeneralOperations
     Const min As Integer = 0
     Const max As Integer = 999999
     Dim s As String = min.ToString("N0", CultureInfo.CurrentCulture) & " to " & max.ToString("N0", CultureInfo.CurrentCulture)
-    p = propGrid.AppendProperty(catGeneral, 1, "Range High", Me, "RangeHigh", "")
+    p = propGrid.AppendProperty(catGeneral, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
     p.Property.Comment = "Sets the high end of the value range. Valid values: " & s
     p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-    p = propGrid.AppendProperty(catGeneral, 1, "Range Low", Me, "RangeLow", "")
+    p = propGrid.AppendProperty(catGeneral, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
     p.Property.Comment = "Sets the low end of the value range. Valid values: " & s
     p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-    p = propGrid.AppendProperty(catGeneral, 3, "Distribution", Me, "Distribution", "")
+    p = propGrid.AppendProperty(catGeneral, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
     p.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
     p.Property.Value.Look = New PropertyRadioButtonLook
     p.Property.HeightMultiplier = p.Property.Value.GetDisplayedValues.Length

@@ -178,14 +178,14 @@ Public Class Circles
         ptye_general = GetInitialProperties(propGrid)
 
         ' The last argument names the property on Me and must match its declared name exactly.
-        ptye_refresh = propGrid.AppendProperty(ptye_general, 2, "Answer Lines", Me, "AnswerLine")
+        ptye_refresh = propGrid.AppendProperty(ptye_general, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine")
         ptye_refresh.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         ptye_refresh.Property.Value.Look = New PropertyCheckboxLook
         ptye_refresh.Property.Tag = PropertyTagEnumeration.DocumentRefresh
         ptye_refresh.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
 
-        ptye_update = propGrid.AppendProperty(ptye_general, 3, "Task", Me, "Task")
+        ptye_update = propGrid.AppendProperty(ptye_general, PropertyIdEnumeration.RadioButton, "Task", Me, "Task")
         ptye_update.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         ptye_update.Property.Value.Look = New PropertyRadioButtonLook
         ' One row per displayed option, so all three Task radio buttons are visible.
@@ -193,7 +193,7 @@ Public Class Circles
         ptye_update.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
         ptye_update.Property.Comment = "Sets the specific task for this activity."
 
-        ptye_update = propGrid.AppendProperty(ptye_general, 1, "Value of Pi", Me, "PiValue")
+        ptye_update = propGrid.AppendProperty(ptye_general, PropertyIdEnumeration.General, "Value of Pi", Me, "PiValue")
         ptye_update.Property.Feel = propGrid.GetRegisteredFeel("list")
         ptye_update.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
         ptye_update.Property.Comment = "Sets the value of Pi."
@@ -204,15 +204,15 @@ Public Class Circles
         ' PropertyValidatorMinMax bounds on RangeHigh and RangeLow, so change them together.
         validNumbers = 1.ToString("N0", Globalization.CultureInfo.CurrentCulture) & " to " & 999.ToString("N0", Globalization.CultureInfo.CurrentCulture)
 
-        ptye_generate = propGrid.AppendProperty(ptye_general, 1, "Radius Range High", Me, "RangeHigh")
+        ptye_generate = propGrid.AppendProperty(ptye_general, PropertyIdEnumeration.General, "Radius Range High", Me, "RangeHigh")
         ptye_generate.Property.Comment = "Sets the high end of the value range. Valid values: " & validNumbers
         ptye_generate.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        ptye_generate = propGrid.AppendProperty(ptye_general, 1, "Radius Range Low", Me, "RangeLow")
+        ptye_generate = propGrid.AppendProperty(ptye_general, PropertyIdEnumeration.General, "Radius Range Low", Me, "RangeLow")
         ptye_generate.Property.Comment = "Sets the low end of the value range. Valid values: " & validNumbers
         ptye_generate.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        ptye_generate = propGrid.AppendProperty(ptye_general, 3, "Distribution", Me, "Distribution")
+        ptye_generate = propGrid.AppendProperty(ptye_general, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution")
         ptye_generate.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         ptye_generate.Property.Value.Look = New PropertyRadioButtonLook
         ptye_generate.Property.HeightMultiplier = ptye_generate.Property.Value.GetDisplayedValues.Length
@@ -223,19 +223,19 @@ Public Class Circles
         ptye_generate.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         ptye_generate.Property.Comment = "Sets the number of decimal places in each number."
 
-        ptye_refresh = propGrid.AppendProperty(ptye_general, 5, "Circle Display Size", Me, "CircleDisplaySize")
+        ptye_refresh = propGrid.AppendProperty(ptye_general, PropertyIdEnumeration.UpDownButton5, "Circle Display Size", Me, "CircleDisplaySize")
         ptye_refresh.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         ptye_refresh.Property.Tag = PropertyTagEnumeration.DocumentRefresh
         ptye_refresh.Property.Comment = "Sets the size of the space in which the circle is drawn in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid range is 50 to 500."
 
-        ptye_update = propGrid.AppendProperty(ptye_general, 3, "Displayed Values", Me, "DisplayedValues")
+        ptye_update = propGrid.AppendProperty(ptye_general, PropertyIdEnumeration.RadioButton, "Displayed Values", Me, "DisplayedValues")
         ptye_update.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         ptye_update.Property.Value.Look = New PropertyRadioButtonLook
         ptye_update.Property.HeightMultiplier = ptye_update.Property.Value.GetDisplayedValues.Length
         ptye_update.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
         ptye_update.Property.Comment = "Sets the displayed values."
 
-        ptye_update = propGrid.AppendProperty(ptye_general, 1, "Measurement Units", Me, "MeasurementUnits")
+        ptye_update = propGrid.AppendProperty(ptye_general, PropertyIdEnumeration.General, "Measurement Units", Me, "MeasurementUnits")
         ptye_update.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
         ptye_update.Property.Comment = "Sets the unit of measurement."
 

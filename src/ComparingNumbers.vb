@@ -104,11 +104,11 @@ Public Class ComparingNumbers : Inherits GeneralOperations
 		stringValue += " to "
 		stringValue += (2000000000).ToString("N0", CultureInfo.CurrentCulture)
 
-		propertyEnum = propGrid.AppendProperty(category, 1, "Range High", Me, "RangeHigh", "")
+		propertyEnum = propGrid.AppendProperty(category, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
 		propertyEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & stringValue
 		propertyEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-		propertyEnum = propGrid.AppendProperty(category, 1, "Range Low", Me, "RangeLow", "")
+		propertyEnum = propGrid.AppendProperty(category, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
 		propertyEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & stringValue
 		propertyEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
@@ -118,7 +118,7 @@ Public Class ComparingNumbers : Inherits GeneralOperations
 		propertyEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
 		propertyEnum.Property.Comment = "Sets the number of decimal places in each number."
 
-		propertyEnum = propGrid.AppendProperty(category, 3, "Distribution", Me, "Distribution", "")
+		propertyEnum = propGrid.AppendProperty(category, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
 		propertyEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
 		propertyEnum.Property.Value.Look = New PropertyRadioButtonLook()
 		' One row per displayed value (Normal, Balanced), so every radio button fits.

@@ -79,33 +79,33 @@ Public Class CountingTable
 
         myCategory = MyBase.GetSecondaryProperties(propGrid)
 
-        mySubCategory = propGrid.AppendSubCategory(myCategory, 1, "Start At")
+        mySubCategory = propGrid.AppendSubCategory(myCategory, PropertyIdEnumeration.General, "Start At")
 
         ' This uses the user's culture, e.g. "-1,000 to 1,000" under en-US.
         Dim rangeOfStartAt As String = CInt(-1000).ToString("N0", CultureInfo.CurrentCulture) & " to " & CInt(1000).ToString("N0", CultureInfo.CurrentCulture)
 
         'Set the Start At High
-        myProperty = propGrid.AppendProperty(mySubCategory, 1, "Range High", Me, "StartAtHigh", "")
+        myProperty = propGrid.AppendProperty(mySubCategory, PropertyIdEnumeration.General, "Range High", Me, "StartAtHigh", "")
         myProperty.Property.Comment = "Sets the high end of the start-at value range. Valid values: " & rangeOfStartAt
         ' All four range properties carry the same ExerciseSetGenerate tag.
         myProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         'Set the Start At Low
-        myProperty = propGrid.AppendProperty(mySubCategory, 1, "Range Low", Me, "StartAtLow", "")
+        myProperty = propGrid.AppendProperty(mySubCategory, PropertyIdEnumeration.General, "Range Low", Me, "StartAtLow", "")
         myProperty.Property.Comment = "Sets the low end of the start-at value range. Valid values: " & rangeOfStartAt
         myProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         'Sub-category Count By
-        mySubCategory = propGrid.AppendSubCategory(myCategory, 1, "Count By")
+        mySubCategory = propGrid.AppendSubCategory(myCategory, PropertyIdEnumeration.General, "Count By")
 
         'Set the Count By High
         Dim rangeOfCountBy As String = CInt(-1000).ToString("N0", CultureInfo.CurrentCulture) & " to " & CInt(1000).ToString("N0", CultureInfo.CurrentCulture)
-        myProperty = propGrid.AppendProperty(mySubCategory, 1, "Range High", Me, "CountByHigh", "")
+        myProperty = propGrid.AppendProperty(mySubCategory, PropertyIdEnumeration.General, "Range High", Me, "CountByHigh", "")
         myProperty.Property.Comment = "Sets the high end of the count-by value range. Valid values: " & rangeOfCountBy
         myProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         'Set the Count By Low
-        myProperty = propGrid.AppendProperty(mySubCategory, 1, "Range Low", Me, "CountByLow", "")
+        myProperty = propGrid.AppendProperty(mySubCategory, PropertyIdEnumeration.General, "Range Low", Me, "CountByLow", "")
         myProperty.Property.Comment = "Sets the low end of the count-by value range. Valid values: " & rangeOfCountBy
         myProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 

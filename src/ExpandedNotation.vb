@@ -51,28 +51,28 @@ Public Class ExpandedNotation
 		Dim pe1 As PropertyEnumerator = Nothing
 		pe0 = Me.GetInitialProperties(propGrid)
 
-		pe1 = propGrid.AppendProperty(pe0, 2, "Answer Lines", Me, "AnswerLine", "")
+		pe1 = propGrid.AppendProperty(pe0, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
 		pe1.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
 		pe1.Property.Value.Look = New PropertyCheckboxLook
 		pe1.Property.Tag = PropertyTagEnumeration.DocumentRefresh
 		pe1.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
-		pe1 = propGrid.AppendProperty(pe0, 1, "Task", Me, "Task", "")
+		pe1 = propGrid.AppendProperty(pe0, PropertyIdEnumeration.General, "Task", Me, "Task", "")
 		pe1.Property.Feel = propGrid.GetRegisteredFeel("list")
 		pe1.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
 		pe1.Property.Comment = "Sets the activity task."
 
 		' This text repeats the validator limits on RangeHigh and RangeLow; change them together.
 		Dim range As String = (1).ToString("N0", CultureInfo.CurrentCulture) & " to " & 9999999999999L.ToString("N0", CultureInfo.CurrentCulture)
-		pe1 = propGrid.AppendProperty(pe0, 1, "Range High", Me, "RangeHigh", "")
+		pe1 = propGrid.AppendProperty(pe0, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
 		pe1.Property.Comment = "Sets the high end of the value range. Valid values: " & range
 		pe1.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-		pe1 = propGrid.AppendProperty(pe0, 1, "Range Low", Me, "RangeLow", "")
+		pe1 = propGrid.AppendProperty(pe0, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
 		pe1.Property.Comment = "Sets the low end of the value range. Valid values: " & range
 		pe1.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-		pe1 = propGrid.AppendProperty(pe0, 3, "Distribution", Me, "Distribution", "")
+		pe1 = propGrid.AppendProperty(pe0, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
 		pe1.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
 		pe1.Property.Value.Look = New PropertyRadioButtonLook
 		' The row height equals the number of displayed choices.
@@ -84,7 +84,7 @@ Public Class ExpandedNotation
 		pe1.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 		pe1.Property.Comment = "Sets the number of decimal places."
 
-		pe1 = propGrid.AppendProperty(pe0, 5, "Text Wrapping", Me, "ExpandedWidth", "")
+		pe1 = propGrid.AppendProperty(pe0, PropertyIdEnumeration.TextWrapping, "Text Wrapping", Me, "ExpandedWidth", "")
 		pe1.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
 		pe1.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
 		pe1.Property.Comment = "Controls the wrapping of the text in the column. If using two-column sections, set at a number lower than 500. For a one column section, with the page set to Landscape, use a setting higher than 500. Valid range is 200 to 1400."

@@ -46,7 +46,7 @@ Public Class Exponents : Inherits DocData.ExerciseSet
         Dim pBefore As VisualHint.SmartPropertyGrid.PropertyEnumerator
         Dim pAfter As VisualHint.SmartPropertyGrid.PropertyEnumerator
         pBefore = MyBase.GetInitialProperties(propGrid)
-        pAfter = propGrid.AppendProperty(pBefore, 2, "Answer Lines", Me, "AnswerLine", "")
+        pAfter = propGrid.AppendProperty(pBefore, Enums.PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
         pAfter.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         pAfter.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         pAfter.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
@@ -58,16 +58,16 @@ Public Class Exponents : Inherits DocData.ExerciseSet
                                     " to " & _
                                     CInt(999).ToString("N0", _
                                                        System.Globalization.CultureInfo.CurrentCulture)
-        pAfter = propGrid.AppendProperty(pBefore, 1, "Exponents", Me, "Exponents", "")
+        pAfter = propGrid.AppendProperty(pBefore, Enums.PropertyIdEnumeration.General, "Exponents", Me, "Exponents", "")
         pAfter.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         pAfter.Property.Comment = "Sets the number of exponents."
-        pAfter = propGrid.AppendProperty(pBefore, 1, "Range High", Me, "RangeHigh", "")
+        pAfter = propGrid.AppendProperty(pBefore, Enums.PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         pAfter.Property.Comment = "Sets the high end of the value range. Valid values: " & RangeString
         pAfter.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
-        pAfter = propGrid.AppendProperty(pBefore, 1, "Range Low", Me, "RangeLow", "")
+        pAfter = propGrid.AppendProperty(pBefore, Enums.PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         pAfter.Property.Comment = "Sets the low end of the value range. Valid values: " & RangeString
         pAfter.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
-        pAfter = propGrid.AppendProperty(pBefore, 3, "Distribution", Me, "Distribution", "")
+        pAfter = propGrid.AppendProperty(pBefore, Enums.PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         pAfter.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         pAfter.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook
         ' One row per displayed value, so both the "Normal" and "Balanced" radio buttons are

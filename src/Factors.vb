@@ -95,7 +95,7 @@ Public Class Factors
         Dim np As PropertyEnumerator = Nothing
 
         pe = GetInitialProperties(propGrid)
-        np = propGrid.AppendProperty(pe, 2, "Answer Lines", Me, "AnswerLine", "")
+        np = propGrid.AppendProperty(pe, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
         np.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         np.Property.Value.Look = New PropertyCheckboxLook()
         np.Property.Tag = PropertyTagEnumeration.DocumentRefresh
@@ -105,15 +105,15 @@ Public Class Factors
         ' PropertyValidatorMinMax attributes on RangeHigh and RangeLow.
         rangeString = (0).ToString("N0", CultureInfo.CurrentCulture) & " to " & (9999).ToString("N0", CultureInfo.CurrentCulture)
 
-        np = propGrid.AppendProperty(pe, 1, "Range High", Me, "RangeHigh", "")
+        np = propGrid.AppendProperty(pe, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         np.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeString
         np.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        np = propGrid.AppendProperty(pe, 1, "Range Low", Me, "RangeLow", "")
+        np = propGrid.AppendProperty(pe, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         np.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeString
         np.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        np = propGrid.AppendProperty(pe, 3, "Distribution", Me, "Distribution", "")
+        np = propGrid.AppendProperty(pe, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         np.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         np.Property.Value.Look = New PropertyRadioButtonLook()
         ' One row per displayed value ("Normal" and "Balanced" give a height of 2), so each radio
@@ -122,7 +122,7 @@ Public Class Factors
         np.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
         np.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        np = propGrid.AppendProperty(pe, 2, "Include 1 and Number", Me, "IncludeOneAndNumber", "")
+        np = propGrid.AppendProperty(pe, PropertyIdEnumeration.CheckBox, "Include 1 and Number", Me, "IncludeOneAndNumber", "")
         np.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         np.Property.Value.Look = New PropertyCheckboxLook()
         ' This is tagged for update, not generate: ExerciseSetUpdate reapplies the flag through

@@ -91,7 +91,7 @@ Public MustInherit Class FractionOperations
 		parentEnumerator = GetInitialProperties(propGrid)
 
 		'answerLine
-		newEnumerator = propGrid.AppendProperty(parentEnumerator, 2, "Answer Lines", _
+		newEnumerator = propGrid.AppendProperty(parentEnumerator, Enums.PropertyIdEnumeration.CheckBox, "Answer Lines", _
 					Me, "AnswerLine", "")
 		newEnumerator.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
 		newEnumerator.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
@@ -99,12 +99,12 @@ Public MustInherit Class FractionOperations
 		newEnumerator.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
 		'denominators
-		newEnumerator = propGrid.AppendProperty(parentEnumerator, 1, "Denominators", Me, "Denominators", "")
+		newEnumerator = propGrid.AppendProperty(parentEnumerator, Enums.PropertyIdEnumeration.General, "Denominators", Me, "Denominators", "")
 		newEnumerator.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 		newEnumerator.Property.Comment = "Sets the possible denominator values."
 
 		'commonDenominators
-		newEnumerator = propGrid.AppendProperty(parentEnumerator, 2, "Common Denominators", _
+		newEnumerator = propGrid.AppendProperty(parentEnumerator, Enums.PropertyIdEnumeration.CheckBox, "Common Denominators", _
 					Me, "CommonDenominators", "")
 		newEnumerator.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
 		newEnumerator.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
@@ -112,7 +112,7 @@ Public MustInherit Class FractionOperations
 		newEnumerator.Property.Comment = "Specifies whether denominators are common in each exercise."
 
 		'lowestTerms
-		newEnumerator = propGrid.AppendProperty(parentEnumerator, 2, "Lowest Terms", _
+		newEnumerator = propGrid.AppendProperty(parentEnumerator, Enums.PropertyIdEnumeration.CheckBox, "Lowest Terms", _
 					Me, "LowestTerms", "")
 		newEnumerator.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
 		newEnumerator.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook

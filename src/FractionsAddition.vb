@@ -22,7 +22,7 @@ Public Class FractionsAddition
 
 
         wholeNumbersProperty = Me.GetSecondaryProperties(propGrid)
-        orientationProperty = propGrid.AppendProperty(wholeNumbersProperty, 3, "Orientation", Me, "Orientation", "")
+        orientationProperty = propGrid.AppendProperty(wholeNumbersProperty, PropertyIdEnumeration.RadioButton, "Orientation", Me, "Orientation", "")
         orientationProperty.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         orientationProperty.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook()
         ' One row per radio option so every orientation choice is visible.

@@ -112,19 +112,19 @@ Imports ZallaLor.MathResourceStudio.Enums
         Dim propEnum As PropertyEnumerator = Nothing
 
         ' All three properties go under one new subcategory named by the caller.
-        subCatEnum = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
-        propEnum = propGrid.AppendProperty(subCatEnum, 2, "Use Whole Numbers", Me, "UseWholeNumbers", String.Empty)
+        subCatEnum = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
+        propEnum = propGrid.AppendProperty(subCatEnum, PropertyIdEnumeration.CheckBox, "Use Whole Numbers", Me, "UseWholeNumbers", String.Empty)
         ' The flag is edited as a checkbox rather than as a True/False text value.
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             propEnum.Property.Value.Look = New PropertyCheckboxLook
             propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             propEnum.Property.Comment = "Specifies whether whole numbers are used to generate mixed numbers."
 
-        propEnum = propGrid.AppendProperty(subCatEnum, 1, "Range High", Me, "RangeHigh", String.Empty)
+        propEnum = propGrid.AppendProperty(subCatEnum, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", String.Empty)
         propEnum.Property.Comment = "Sets the high end of the value range. Valid values: 1 to 99."
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        propEnum = propGrid.AppendProperty(subCatEnum, 1, "Range Low", Me, "RangeLow", String.Empty)
+        propEnum = propGrid.AppendProperty(subCatEnum, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", String.Empty)
         propEnum.Property.Comment = "Sets the low end of the value range. Valid values: 1 to 99."
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 

@@ -68,16 +68,16 @@ Public Class FractionsMultiplicationNumberProperties
         If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
         Dim ioEnum As PropertyEnumerator = Nothing
         Dim propEnum As PropertyEnumerator = Nothing
-        ioEnum = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
-        propEnum = propGrid.AppendProperty(ioEnum, 2, "Use Whole Numbers", Me, "UseWholeNumbers", "")
+        ioEnum = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
+        propEnum = propGrid.AppendProperty(ioEnum, PropertyIdEnumeration.CheckBox, "Use Whole Numbers", Me, "UseWholeNumbers", "")
         propEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEnum.Property.Value.Look = New PropertyCheckboxLook
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         propEnum.Property.Comment = "Specifies whether whole numbers are used to generate mixed numbers."
-        propEnum = propGrid.AppendProperty(ioEnum, 1, "Range High", Me, "RangeHigh", "")
+        propEnum = propGrid.AppendProperty(ioEnum, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         propEnum.Property.Comment = "Sets the high end of the value range. Valid values: 1 to 99."
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        propEnum = propGrid.AppendProperty(ioEnum, 1, "Range Low", Me, "RangeLow", "")
+        propEnum = propGrid.AppendProperty(ioEnum, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         propEnum.Property.Comment = "Sets the low end of the value range. Valid values: 1 to 99."
         propEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
     End Sub

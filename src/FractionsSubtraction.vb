@@ -17,7 +17,7 @@ Public Class FractionsSubtraction
         secondaryCat = GetSecondaryProperties(propGrid)
 
         '    <FirstNumber> - orientation
-        primaryCatItm = propGrid.AppendProperty(secondaryCat, 3, "Orientation", Me, "Orientation", "")
+        primaryCatItm = propGrid.AppendProperty(secondaryCat, Enums.PropertyIdEnumeration.RadioButton, "Orientation", Me, "Orientation", "")
         primaryCatItm.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         primaryCatItm.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook
         primaryCatItm.Property.HeightMultiplier = primaryCatItm.Property.Value.GetDisplayedValues.Length
