@@ -167,7 +167,7 @@ Namespace AdvancedOps
             pe = GetInitialProperties(propGrid)
 
             'Answer line
-            p = propGrid.AppendProperty(pe, 2, "Answer Lines", Me, "AnswerLine", "")
+            p = propGrid.AppendProperty(pe, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
             p.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             p.Property.Value.Look = New PropertyCheckboxLook
             p.Property.Tag = PropertyTagEnumeration.DocumentRefresh
@@ -180,12 +180,12 @@ Namespace AdvancedOps
             Dim rangeHelpCmd As String = lowEnd & rangeTo & highEnd
 
             'High end of the range
-            p = propGrid.AppendProperty(pe, 1, "Range High", Me, "RangeHigh", "")
+            p = propGrid.AppendProperty(pe, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
             p.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeHelpCmd
             p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
             'Low end of the range
-            p = propGrid.AppendProperty(pe, 1, "Range Low", Me, "RangeLow", "")
+            p = propGrid.AppendProperty(pe, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
             p.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeHelpCmd
             p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
@@ -195,7 +195,7 @@ Namespace AdvancedOps
             p.Property.Comment = "Sets the number of decimal places in the decimal values."
 
             'Maximum decimal places
-            p = propGrid.AppendProperty(pe, 1, "Round Fractional Answers", Me, "MaxDecimalPlaces", "")
+            p = propGrid.AppendProperty(pe, PropertyIdEnumeration.General, "Round Fractional Answers", Me, "MaxDecimalPlaces", "")
             p.Property.Feel = propGrid.GetRegisteredFeel("list")
             ' This setting is tagged for update rather than generate, so changing the rounding
             ' keeps the current problems.
@@ -203,12 +203,12 @@ Namespace AdvancedOps
             p.Property.Comment = "Sets the number of decimal places to round fractional answers to."
 
             'Exponents.
-            p = propGrid.AppendProperty(pe, 1, "Exponents", Me, "Exponents", "")
+            p = propGrid.AppendProperty(pe, PropertyIdEnumeration.General, "Exponents", Me, "Exponents", "")
             p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             p.Property.Comment = "Sets the number of exponents."
 
             'Edit patterns button
-            p = propGrid.AppendProperty(pe, 12, "Edit Patterns", Me, "EditPatterns", "")
+            p = propGrid.AppendProperty(pe, PropertyIdEnumeration.ButtonEditElement, "Edit Patterns", Me, "EditPatterns", "")
             p.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
             p.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             p.Property.Comment = "Opens the patterns editor."

@@ -217,7 +217,7 @@ Public Class EquationsDefinedVariable
         ' expressions.
         propEnum = GetInitialProperties(propGrid)
 
-        additional = propGrid.AppendProperty(propEnum, 2, "Answer Lines", Me, "AnswerLine", "")
+        additional = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
         additional.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         additional.Property.Value.Look = New PropertyCheckboxLook()
         additional.Property.Tag = PropertyTagEnumeration.DocumentRefresh
@@ -231,11 +231,11 @@ Public Class EquationsDefinedVariable
         Dim max As Integer = 99
         range = min & separator & max.ToString("N0", CultureInfo.CurrentCulture)
 
-        additional = propGrid.AppendProperty(propEnum, 1, "Range High", Me, "RangeHigh", "")
+        additional = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         additional.Property.Comment = "Sets the high end of the value range. Valid values: " & range
         additional.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        additional = propGrid.AppendProperty(propEnum, 1, "Range Low", Me, "RangeLow", "")
+        additional = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         additional.Property.Comment = "Sets the low end of the value range. Valid values: " & range
         additional.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
@@ -243,27 +243,27 @@ Public Class EquationsDefinedVariable
         additional.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         additional.Property.Comment = "Sets the number of decimal places in the decimal values."
 
-        additional = propGrid.AppendProperty(propEnum, 4, "Decimals in Solution", Me, "MaxDecimalPlaces", "")
+        additional = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.UpDownButton1, "Decimals in Solution", Me, "MaxDecimalPlaces", "")
         additional.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         additional.Property.Comment = "Limits the number of decimal places appearing in the solution."
         additional.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        additional = propGrid.AppendProperty(propEnum, 1, "Exponents", Me, "Exponents", "")
+        additional = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.General, "Exponents", Me, "Exponents", "")
         additional.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         additional.Property.Comment = "Sets the number of exponents."
 
-        additional = propGrid.AppendProperty(propEnum, 12, "Edit Patterns", Me, "EditPatterns", "")
+        additional = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.ButtonEditElement, "Edit Patterns", Me, "EditPatterns", "")
         additional.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
         additional.Property.Tag = PropertyTagEnumeration.DocumentRefresh
         additional.Property.Comment = "Opens the patterns editor."
 
-        additional = propGrid.AppendProperty(propEnum, 2, "Limit Negative Solutions", Me, "LimitNegativeSolutions", "")
+        additional = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.CheckBox, "Limit Negative Solutions", Me, "LimitNegativeSolutions", "")
         additional.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         additional.Property.Value.Look = New PropertyCheckboxLook()
         additional.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         additional.Property.Comment = "Limits negative solutions where possible."
 
-        additional = propGrid.AppendProperty(propEnum, 2, "Limit Fractional Solutions", Me, "LimitFractionalSolutions", "")
+        additional = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.CheckBox, "Limit Fractional Solutions", Me, "LimitFractionalSolutions", "")
         additional.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         additional.Property.Value.Look = New PropertyCheckboxLook()
         additional.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
@@ -271,18 +271,18 @@ Public Class EquationsDefinedVariable
 
         ' Tagged for generation because the instructions text that names the letter is only
         ' rewritten by GenerateNewData.
-        additional = propGrid.AppendProperty(propEnum, 1, "Variable Letter", Me, "VariableLetter", "")
+        additional = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.General, "Variable Letter", Me, "VariableLetter", "")
         additional.Property.Feel = propGrid.GetRegisteredFeel("list")
         additional.Property.Comment = "Sets the letter to represent the variable."
         additional.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-        additional = propGrid.AppendProperty(propEnum, 2, "Use Dot for Multiplication", Me, "DotForMultiplication", "")
+        additional = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.CheckBox, "Use Dot for Multiplication", Me, "DotForMultiplication", "")
         additional.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         additional.Property.Value.Look = New PropertyCheckboxLook()
         additional.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
         additional.Property.Comment = "Determines whether a dot is used rather than the common multiplication symbol to indicate multiplication."
 
-        additional = propGrid.AppendProperty(propEnum, 2, "Prevent Consecutive Symbols", Me, "PreventConsecutiveSymbols", "")
+        additional = propGrid.AppendProperty(propEnum, PropertyIdEnumeration.CheckBox, "Prevent Consecutive Symbols", Me, "PreventConsecutiveSymbols", "")
         additional.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         additional.Property.Value.Look = New PropertyCheckboxLook()
         additional.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate

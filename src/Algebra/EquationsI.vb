@@ -190,7 +190,7 @@ Public Class EquationsI
         Dim iteratorParent As VisualHint.SmartPropertyGrid.PropertyEnumerator = Nothing
         iterator = GetInitialProperties(propGrid)
 
-        iteratorParent = propGrid.AppendProperty(iterator, 2, "Answer Lines", Me, "AnswerLine", "")
+        iteratorParent = propGrid.AppendProperty(iterator, Enums.PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
         iteratorParent.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         iteratorParent.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         iteratorParent.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
@@ -199,52 +199,52 @@ Public Class EquationsI
         ' Get specific properties for the document's elements
         '
         Dim strRangeLow As String = (-99).ToString("N0", System.Globalization.CultureInfo.CurrentCulture) + " to " + (99).ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
-        iteratorParent = propGrid.AppendProperty(iterator, 1, "Range High", Me, "RangeHigh", "")
+        iteratorParent = propGrid.AppendProperty(iterator, Enums.PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         iteratorParent.Property.Comment = "Sets the high end of the value range. Valid values: " + strRangeLow
         iteratorParent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
-        iteratorParent = propGrid.AppendProperty(iterator, 1, "Range Low", Me, "RangeLow", "")
+        iteratorParent = propGrid.AppendProperty(iterator, Enums.PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         iteratorParent.Property.Comment = "Sets the low end of the value range. Valid values: " + strRangeLow
         iteratorParent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
         iteratorParent = propGrid.AppendProperty(iterator, 8001, "Decimals", Me, "DecimalPlaces", "")
         iteratorParent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         iteratorParent.Property.Comment = "Sets the number of decimal places in the decimal values."
-        iteratorParent = propGrid.AppendProperty(iterator, 4, "Decimals in Solution", Me, "MaxDecimalPlaces", "")
+        iteratorParent = propGrid.AppendProperty(iterator, Enums.PropertyIdEnumeration.UpDownButton1, "Decimals in Solution", Me, "MaxDecimalPlaces", "")
         iteratorParent.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         iteratorParent.Property.Comment = "Limits the number of decimal places appearing in the solution."
         iteratorParent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
-        iteratorParent = propGrid.AppendProperty(iterator, 1, "Exponents", Me, "Exponents", "")
+        iteratorParent = propGrid.AppendProperty(iterator, Enums.PropertyIdEnumeration.General, "Exponents", Me, "Exponents", "")
         iteratorParent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         iteratorParent.Property.Comment = "Sets the number of exponents."
 
-        iteratorParent = propGrid.AppendProperty(iterator, 12, "Edit Patterns", Me, "EditPatterns", "")
+        iteratorParent = propGrid.AppendProperty(iterator, Enums.PropertyIdEnumeration.ButtonEditElement, "Edit Patterns", Me, "EditPatterns", "")
         iteratorParent.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
         iteratorParent.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         iteratorParent.Property.Comment = "Opens the patterns editor."
 
-        iteratorParent = propGrid.AppendProperty(iterator, 1, "Variable Side", Me, "VariableSide", "")
+        iteratorParent = propGrid.AppendProperty(iterator, Enums.PropertyIdEnumeration.General, "Variable Side", Me, "VariableSide", "")
         iteratorParent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetUpdate
         iteratorParent.Property.Comment = "Sets the side of the equation that the variable will be placed."
-        iteratorParent = propGrid.AppendProperty(iterator, 2, "Limit Negative Solutions", Me, "LimitNegativeSolutions", "")
+        iteratorParent = propGrid.AppendProperty(iterator, Enums.PropertyIdEnumeration.CheckBox, "Limit Negative Solutions", Me, "LimitNegativeSolutions", "")
         iteratorParent.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         iteratorParent.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         iteratorParent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         iteratorParent.Property.Comment = "Limits negative solutions where possible."
-        iteratorParent = propGrid.AppendProperty(iterator, 2, "Limit Fractional Solutions", Me, "LimitFractionalSolutions", "")
+        iteratorParent = propGrid.AppendProperty(iterator, Enums.PropertyIdEnumeration.CheckBox, "Limit Fractional Solutions", Me, "LimitFractionalSolutions", "")
         iteratorParent.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         iteratorParent.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         iteratorParent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         iteratorParent.Property.Comment = "Limits fractional solutions where possible."
 
-        iteratorParent = propGrid.AppendProperty(iterator, 1, "Variable Letters", Me, "VariableLetters", "")
+        iteratorParent = propGrid.AppendProperty(iterator, Enums.PropertyIdEnumeration.General, "Variable Letters", Me, "VariableLetters", "")
         iteratorParent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetUpdate
         iteratorParent.Property.Comment = "Sets the letters to represent the variables."
-        iteratorParent = propGrid.AppendProperty(iterator, 2, "Use Dot for Multiplication", Me, "DotForMultiplication", "")
+        iteratorParent = propGrid.AppendProperty(iterator, Enums.PropertyIdEnumeration.CheckBox, "Use Dot for Multiplication", Me, "DotForMultiplication", "")
         iteratorParent.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         iteratorParent.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         iteratorParent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetUpdate
         iteratorParent.Property.Comment = "Determines whether a dot is used rather than the common multiplication symbol to indicate multiplication."
-        iteratorParent = propGrid.AppendProperty(iterator, 2, "Prevent Consecutive Symbols", Me, "PreventConsecutiveSymbols", "")
+        iteratorParent = propGrid.AppendProperty(iterator, Enums.PropertyIdEnumeration.CheckBox, "Prevent Consecutive Symbols", Me, "PreventConsecutiveSymbols", "")
         iteratorParent.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         iteratorParent.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         iteratorParent.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetUpdate

@@ -144,14 +144,14 @@ Namespace Algebra
 
             e = GetInitialProperties(propGrid)
 
-            pe = propGrid.AppendProperty(e, 2, "Answer Lines", Me, "AnswerLine", "")
+            pe = propGrid.AppendProperty(e, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
             pe.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             pe.Property.Value.Look = New PropertyCheckboxLook
             pe.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             pe.Property.Comment = _
               "Determines whether an answer line is provided for each exercise."
 
-            pe = propGrid.AppendProperty(e, 2, "Operations", Me, "Operations", "")
+            pe = propGrid.AppendProperty(e, PropertyIdEnumeration.CheckBox, "Operations", Me, "Operations", "")
             pe.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             pe.Property.Value.Look = New PropertyCheckboxLook
             ' Gives the property one row per displayed value, so every checkbox is visible.
@@ -161,7 +161,7 @@ Namespace Algebra
               "Sets the operations for the exercise set. " & _
                 "NOTE: If no operation is selected, the activity will default to addition."
 
-            pe = propGrid.AppendProperty(e, 1, "Variable Side", Me, "VariableSide", "")
+            pe = propGrid.AppendProperty(e, PropertyIdEnumeration.General, "Variable Side", Me, "VariableSide", "")
             pe.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
             pe.Property.Value.Look = New PropertyRadioButtonLook
             pe.Property.HeightMultiplier = pe.Property.Value.GetDisplayedValues.Length
@@ -176,21 +176,21 @@ Namespace Algebra
               " to " & _
               (999).ToString("N0", CultureInfo.CurrentCulture) & _
               "."
-            pe = propGrid.AppendProperty(e, 1, "Number Range High", Me, "RangeHigh", "")
+            pe = propGrid.AppendProperty(e, PropertyIdEnumeration.General, "Number Range High", Me, "RangeHigh", "")
             pe.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             pe.Property.Comment = _
               "Sets the high end of the number value range. " & _
                 "Valid values: " & validRange & " " & _
                 "The values for minuends and dividends may be greater than the selected range."
 
-            pe = propGrid.AppendProperty(e, 1, "Number Range Low", Me, "RangeLow", "")
+            pe = propGrid.AppendProperty(e, PropertyIdEnumeration.General, "Number Range Low", Me, "RangeLow", "")
             pe.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             pe.Property.Comment = _
               "Sets the low end of the number value range. " & _
                 "Valid values: " & validRange & " " & _
                 "The values for minuends and dividends may be greater than the selected range."
 
-            pe = propGrid.AppendProperty(e, 1, "Decimals", Me, "Decimals", "")
+            pe = propGrid.AppendProperty(e, PropertyIdEnumeration.General, "Decimals", Me, "Decimals", "")
             pe.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
             pe.Property.Value.Look = New PropertyRadioButtonLook
             pe.Property.HeightMultiplier = pe.Property.Value.GetDisplayedValues.Length
@@ -198,7 +198,7 @@ Namespace Algebra
             pe.Property.Comment = _
               "Sets whether numbers include decimal values."
 
-            pe = propGrid.AppendProperty(e, 1, "Variable Letters", Me, "VariableLetters", "")
+            pe = propGrid.AppendProperty(e, PropertyIdEnumeration.General, "Variable Letters", Me, "VariableLetters", "")
             ' Tagged for update, not generate: changing letters only re-runs CalculateSolutions
             ' and keeps the numbers.
             pe.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate

@@ -126,7 +126,7 @@ Namespace BasicNumberOperations
 
             ' Number of MatchUps
             enumerator1 = propGrid.AppendProperty(enumerator, _
-            5, "Number of Match-Ups", _
+            PropertyIdEnumeration.UpDownButton5, "Number of Match-Ups", _
             Me, "NumberOfMatchUps", "")
             enumerator1.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             ' The ExerciseSetGenerate tag means a change to this property produces new problems.
@@ -138,7 +138,7 @@ Namespace BasicNumberOperations
 
             ' Operation(s)
             enumerator1 = propGrid.AppendProperty(enumerator, _
-            2, "Operation", Me, "Operation", "")
+            PropertyIdEnumeration.CheckBox, "Operation", Me, "Operation", "")
             enumerator1.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             enumerator1.Property.Value.Look = New PropertyCheckboxLook
             enumerator1.Property.HeightMultiplier = enumerator1.Property.Value.GetDisplayedValues.Length
@@ -149,36 +149,36 @@ Namespace BasicNumberOperations
             'First Value Range
             Dim enumerator2 As PropertyEnumerator = Nothing
 
-            enumerator1 = propGrid.AppendSubCategory(enumerator, 1, "First Value")
+            enumerator1 = propGrid.AppendSubCategory(enumerator, PropertyIdEnumeration.General, "First Value")
             enumerator2 = propGrid.AppendProperty(enumerator1, _
-            1, "Range High", Me, "FirstValueRangeHigh", "")
+            PropertyIdEnumeration.General, "Range High", Me, "FirstValueRangeHigh", "")
             enumerator2.Property.Comment = "Sets the high end of the value range." & _
             " Valid values: 1 to 999."
             enumerator2.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
             enumerator2 = propGrid.AppendProperty(enumerator1, _
-            1, "Range Low", Me, "FirstValueRangeLow", "")
+            PropertyIdEnumeration.General, "Range Low", Me, "FirstValueRangeLow", "")
             enumerator2.Property.Comment = "Sets the low end of the value range." & _
             " Valid values: 1 to 999."
             enumerator2.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
             'Second Value Range
-            enumerator1 = propGrid.AppendSubCategory(enumerator, 1, "Second Value")
+            enumerator1 = propGrid.AppendSubCategory(enumerator, PropertyIdEnumeration.General, "Second Value")
             enumerator2 = propGrid.AppendProperty(enumerator1, _
-            1, "Range High", Me, "SecondValueRangeHigh", "")
+            PropertyIdEnumeration.General, "Range High", Me, "SecondValueRangeHigh", "")
             enumerator2.Property.Comment = "Sets the high end of the value range." & _
             " Valid values: 1 to 999."
             enumerator2.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
             enumerator2 = propGrid.AppendProperty(enumerator1, _
-            1, "Range Low", Me, "SecondValueRangeLow", "")
+            PropertyIdEnumeration.General, "Range Low", Me, "SecondValueRangeLow", "")
             enumerator2.Property.Comment = "Sets the low end of the value range." & _
             " Valid values: 1 to 999."
             enumerator2.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
             ' Matching Options
             enumerator1 = propGrid.AppendProperty(enumerator, _
-            3, "Matching Options", _
+            PropertyIdEnumeration.RadioButton, "Matching Options", _
             Me, "MatchingOptions", "")
             enumerator1.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
             enumerator1.Property.Value.Look = New PropertyRadioButtonLook
@@ -188,7 +188,7 @@ Namespace BasicNumberOperations
 
             ' Match Up Width
             enumerator1 = propGrid.AppendProperty(enumerator, _
-            5, "Width", Me, "MatchUpWidth", "")
+            PropertyIdEnumeration.UpDownButton5, "Width", Me, "MatchUpWidth", "")
             enumerator1.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             ' Width is in hundredths of an inch, so the default 700 is 7 inches.
             enumerator1.Property.Comment = "Sets the width of each match-up exercise in 100's of an inch" & _

@@ -159,7 +159,7 @@ Namespace CircleDrills
                 " to " & (9999).ToString("N0", Globalization.CultureInfo.CurrentCulture)
             ' The label uses the "N0" format in the current culture, giving "-9,999 to 9,999"
             ' under en-US.
-            eProp = propGrid.AppendProperty(e, 1, "Target Number", Me, "Target", "")
+            eProp = propGrid.AppendProperty(e, Enums.PropertyIdEnumeration.General, "Target Number", Me, "Target", "")
             ' The validator takes Decimal bounds to match the Decimal Target property.
             eProp.Property.Value.Validator = New VisualHint.SmartPropertyGrid.PropertyValidatorMinMax(CType(-9999, Decimal), CType(9999, Decimal))
             eProp.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
@@ -168,14 +168,14 @@ Namespace CircleDrills
 
             rangeLabel = (-999).ToString("N0", Globalization.CultureInfo.CurrentCulture) & _
                " to " & (999).ToString("N0", Globalization.CultureInfo.CurrentCulture)
-            eProp = propGrid.AppendProperty(e, 1, "Range High", Me, "RangeHigh", "")
+            eProp = propGrid.AppendProperty(e, Enums.PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
             eProp.Property.Comment = "Sets the high end of the value range. Valid range: " & rangeLabel
             eProp.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
-            eProp = propGrid.AppendProperty(e, 1, "Range Low", Me, "RangeLow", "")
+            eProp = propGrid.AppendProperty(e, Enums.PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
             eProp.Property.Comment = "Sets the low end of the value range. Valid range: " & rangeLabel
             eProp.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
-            eProp = propGrid.AppendProperty(e, 3, "Distribution", Me, "Distribution", "")
+            eProp = propGrid.AppendProperty(e, Enums.PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
             eProp.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
             eProp.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook
             ' Gives one row per displayed choice. With the two labels "Normal" and "Balanced" the
@@ -189,7 +189,7 @@ Namespace CircleDrills
             eProp.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
             eProp.Property.Comment = "Sets the number of decimal places in each number."
 
-            eProp = propGrid.AppendProperty(e, 5, "Drill Diameter", Me, "CircleDrillDisplaySize", "")
+            eProp = propGrid.AppendProperty(e, Enums.PropertyIdEnumeration.UpDownButton5, "Drill Diameter", Me, "CircleDrillDisplaySize", "")
             eProp.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             eProp.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
             eProp.Property.Comment = "Sets the diameter of the circle drill in 100's of an inch " & _

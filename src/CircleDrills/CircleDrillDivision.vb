@@ -97,7 +97,7 @@ Namespace CircleDrills
             sMaxRange = " to "
             iRange = 9999
             sMaxRange += iRange.ToString("N0", CultureInfo.CurrentCulture)
-            pe = propGrid.AppendProperty(pEn, 1, "Target Number", Me, "Target", "")
+            pe = propGrid.AppendProperty(pEn, Enums.PropertyIdEnumeration.General, "Target Number", Me, "Target", "")
             pe.Property.Value.Validator = New PropertyValidatorMinMax(New Decimal(-9999), New Decimal(9999))
             pe.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
             pe.Property.Comment = "Sets the target value in the center of the circle. Decimal values are allowed. Valid range: " & sMinRange & sMaxRange
@@ -107,17 +107,17 @@ Namespace CircleDrills
             sMaxRange = " to "
             iRange = 999
             sMaxRange += iRange.ToString("N0", CultureInfo.CurrentCulture)
-            pe = propGrid.AppendProperty(pEn, 1, "Range High", Me, "RangeHigh", "")
+            pe = propGrid.AppendProperty(pEn, Enums.PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
             pe.Property.Comment = "Sets the high end of the value range. Valid range: " & sMinRange & sMaxRange
             pe.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
             ' This reuses the -999 to 999 text built for Range High, which matches the
             ' PropertyValidatorMinMax attribute on both properties.
-            pe = propGrid.AppendProperty(pEn, 1, "Range Low", Me, "RangeLow", "")
+            pe = propGrid.AppendProperty(pEn, Enums.PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
             pe.Property.Comment = "Sets the low end of the value range. Valid range: " & sMinRange & sMaxRange
             pe.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
-            pe = propGrid.AppendProperty(pEn, 3, "Distribution", Me, "Distribution", "")
+            pe = propGrid.AppendProperty(pEn, Enums.PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
             pe.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
             pe.Property.Value.Look = New PropertyRadioButtonLook
             ' This gives one row per displayed value, two here (Normal and Balanced), so each
@@ -130,7 +130,7 @@ Namespace CircleDrills
             pe.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
             pe.Property.Comment = "Sets the number of decimal places in each number."
 
-            pe = propGrid.AppendProperty(pEn, 5, "Drill Diameter", Me, "CircleDrillDisplaySize", "")
+            pe = propGrid.AppendProperty(pEn, Enums.PropertyIdEnumeration.UpDownButton5, "Drill Diameter", Me, "CircleDrillDisplaySize", "")
             pe.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             pe.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
             pe.Property.Comment = "Sets the diameter of the circle drill in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 100 - 700."

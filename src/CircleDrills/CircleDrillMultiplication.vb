@@ -104,7 +104,7 @@ Public Class CircleDrillMultiplication
         Dim validRange As String = lowText & " to " & highText
         'Add derived class properties here.
         'Target
-        propEnumDerived = propGrid.AppendProperty(propEnumerator, 1, "Target Number", Me, "Target", "")
+        propEnumDerived = propGrid.AppendProperty(propEnumerator, PropertyIdEnumeration.General, "Target Number", Me, "Target", "")
         ' Target has no validator attribute, so its -9999 to 9999 limit is set here. RangeHigh and
         ' RangeLow use the -999 to 999 attributes instead.
         propEnumDerived.Property.Value.Validator = New PropertyValidatorMinMax(New Decimal(-9999), New Decimal(9999))
@@ -116,17 +116,17 @@ Public Class CircleDrillMultiplication
         lowText = (-999).ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
         highText = (999).ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
         validRange = lowText & " to " & highText
-        propEnumDerived = propGrid.AppendProperty(propEnumerator, 1, "Range High", Me, "RangeHigh", "")
+        propEnumDerived = propGrid.AppendProperty(propEnumerator, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
         propEnumDerived.Property.Comment = "Sets the high end of the value range. " & _
                                          "Valid range: " & validRange
         propEnumDerived.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         'RangeLow
-        propEnumDerived = propGrid.AppendProperty(propEnumerator, 1, "Range Low", Me, "RangeLow", "")
+        propEnumDerived = propGrid.AppendProperty(propEnumerator, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
         propEnumDerived.Property.Comment = "Sets the low end of the value range. " & _
                                          "Valid range: " & validRange
         propEnumDerived.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         'Distribution
-        propEnumDerived = propGrid.AppendProperty(propEnumerator, 3, "Distribution", Me, "Distribution", "")
+        propEnumDerived = propGrid.AppendProperty(propEnumerator, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         propEnumDerived.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         propEnumDerived.Property.Value.Look = New PropertyRadioButtonLook()
         ' Gives each radio button its own row. With "Normal" and "Balanced", the height is 2.
@@ -138,7 +138,7 @@ Public Class CircleDrillMultiplication
         propEnumDerived.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         propEnumDerived.Property.Comment = "Sets the number of decimal places in each number."
         'CircleDrillDisplaySize
-        propEnumDerived = propGrid.AppendProperty(propEnumerator, 5, "Drill Diameter", Me, "CircleDrillDisplaySize", "")
+        propEnumDerived = propGrid.AppendProperty(propEnumerator, PropertyIdEnumeration.UpDownButton5, "Drill Diameter", Me, "CircleDrillDisplaySize", "")
         propEnumDerived.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         ' Unlike the value settings above, which are tagged for regeneration, changing the
         ' diameter is tagged only for a document refresh.

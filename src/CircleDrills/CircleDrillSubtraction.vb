@@ -119,7 +119,7 @@ Inherits DocData.ExerciseSet
         Dim rangeDescription As String = minString & " to " & maxString
 
         ' Target
-        prop = propGrid.AppendProperty(pe, 1, _
+        prop = propGrid.AppendProperty(pe, PropertyIdEnumeration.General, _
             "Target Number", Me, "Target", "")
         ' Target has no validator attribute, so its -9999 to 9999 limit is set here on the grid
         ' value; it matches the 9999 cap in CircleDrillEditor.
@@ -135,20 +135,20 @@ Inherits DocData.ExerciseSet
         rangeDescription = (-999).ToString("N0", Globalization.CultureInfo.CurrentCulture) & " to " _
             & (999).ToString("N0", Globalization.CultureInfo.CurrentCulture)
         ' Range High & Low
-        prop = propGrid.AppendProperty(pe, 1, "Range High", Me, _
+        prop = propGrid.AppendProperty(pe, PropertyIdEnumeration.General, "Range High", Me, _
                         "RangeHigh", "")
 
         prop.Property.Comment = "Sets the high end " _
             & "of the value range. Valid range: " & rangeDescription
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-        prop = propGrid.AppendProperty(pe, 1, "Range Low", Me, _
+        prop = propGrid.AppendProperty(pe, PropertyIdEnumeration.General, "Range Low", Me, _
                         "RangeLow", "")
         prop.Property.Comment = "Sets the low end " _
             & "of the value range. Valid range: " & rangeDescription
         prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
         ' Distribution
-        prop = propGrid.AppendProperty(pe, 3, "Distribution", Me, "Distribution", "")
+        prop = propGrid.AppendProperty(pe, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         prop.Property.Value.Look = New PropertyRadioButtonLook()
         ' One row per displayed value (two: Normal and Balanced), so every radio button gets its
@@ -165,7 +165,7 @@ Inherits DocData.ExerciseSet
         prop.Property.Comment = "Sets the number of decimal places in each number."
 
         ' diameter
-        prop = propGrid.AppendProperty(pe, 5, "Drill Diameter", Me, _
+        prop = propGrid.AppendProperty(pe, PropertyIdEnumeration.UpDownButton5, "Drill Diameter", Me, _
                         "CircleDrillDisplaySize", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         ' Diameter only changes the drawing, so it is tagged for a refresh, not for regenerating

@@ -62,24 +62,24 @@ Namespace Coordinates
 
             pEnum = GetInitialProperties(propGrid)
 
-            pPointer = propGrid.AppendProperty(pEnum, 2, "Answer Lines", Me, "AnswerLine", "")
+            pPointer = propGrid.AppendProperty(pEnum, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
             pPointer.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             pPointer.Property.Value.Look = New PropertyCheckboxLook
             pPointer.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             pPointer.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
-            pPointer = propGrid.AppendProperty(pEnum, 5, "Grid Size", Me, "GridSize", "")
+            pPointer = propGrid.AppendProperty(pEnum, PropertyIdEnumeration.UpDownButton5, "Grid Size", Me, "GridSize", "")
             pPointer.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             pPointer.Property.Comment = "Sets the grid size in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 200 - 800."
             pPointer.Property.Tag = PropertyTagEnumeration.DocumentRefresh
 
-            pPointer = propGrid.AppendProperty(pEnum, 2, "Show Axes Values", Me, "ShowAxes", "")
+            pPointer = propGrid.AppendProperty(pEnum, PropertyIdEnumeration.CheckBox, "Show Axes Values", Me, "ShowAxes", "")
             pPointer.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             pPointer.Property.Value.Look = New PropertyCheckboxLook
             pPointer.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             pPointer.Property.Comment = "Determines whether the axes values are shown on the grid."
 
-            pPointer = propGrid.AppendProperty(pEnum, 2, "Show Points", Me, "ShowCoordinates", "")
+            pPointer = propGrid.AppendProperty(pEnum, PropertyIdEnumeration.CheckBox, "Show Points", Me, "ShowCoordinates", "")
             pPointer.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             pPointer.Property.Value.Look = New PropertyCheckboxLook
             pPointer.Property.Tag = PropertyTagEnumeration.DocumentRefresh
