@@ -101,13 +101,13 @@ Public Class ComparingFractions
         Dim prop As PropertyEnumerator = Nothing
         parent = GetInitialProperties(propGrid)
 
-        prop = propGrid.AppendProperty(parent, 2, "Answer Lines", Me, "AnswerLine", "")
+        prop = propGrid.AppendProperty(parent, Enums.PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         prop.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         prop.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         prop.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
-        prop = propGrid.AppendProperty(parent, 2, "Fraction Formats", Me, "IncludeOptions", "")
+        prop = propGrid.AppendProperty(parent, Enums.PropertyIdEnumeration.CheckBox, "Fraction Formats", Me, "IncludeOptions", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         prop.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         ' One row per displayed checkbox value, four here.
@@ -115,21 +115,21 @@ Public Class ComparingFractions
         prop.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         prop.Property.Comment = "Sets optional fraction values and formats. NOTE: If no fraction formats are selected, the activity will default to proper fractions."
 
-        prop = propGrid.AppendProperty(parent, 1, "Denominators", Me, "Denominators", "")
+        prop = propGrid.AppendProperty(parent, Enums.PropertyIdEnumeration.General, "Denominators", Me, "Denominators", "")
         prop.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         prop.Property.Comment = "Sets the possible denominator values."
 
-        prop = propGrid.AppendProperty(parent, 2, "Common Denominators", Me, "CommonDenominators", "")
+        prop = propGrid.AppendProperty(parent, Enums.PropertyIdEnumeration.CheckBox, "Common Denominators", Me, "CommonDenominators", "")
         prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         prop.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
         prop.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
         prop.Property.Comment = "Specifies whether denominators are common in each exercise."
 
-        prop = propGrid.AppendProperty(parent, 1, "Whole Number High", Me, "RangeHigh", "")
+        prop = propGrid.AppendProperty(parent, Enums.PropertyIdEnumeration.General, "Whole Number High", Me, "RangeHigh", "")
         prop.Property.Comment = "Sets the high end of the value range. Valid values: 1 to 99."
         prop.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 
-        prop = propGrid.AppendProperty(parent, 1, "Whole Number Low", Me, "RangeLow", "")
+        prop = propGrid.AppendProperty(parent, Enums.PropertyIdEnumeration.General, "Whole Number Low", Me, "RangeLow", "")
         prop.Property.Comment = "Sets the low end of the value range. Valid values: 1 to 99."
         prop.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 

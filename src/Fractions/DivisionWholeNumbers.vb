@@ -91,14 +91,14 @@ Public Class DivisionWholeNumbers
       Dim iset As PropertyEnumerator
 
       'ANSWER LINE
-      iset = propGrid.AppendProperty(segment, 2, "Answer Lines", Me, "AnswerLine", "")
+      iset = propGrid.AppendProperty(segment, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
       iset.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
       iset.Property.Value.Look = New PropertyCheckboxLook
       iset.Property.Tag = PropertyTagEnumeration.DocumentRefresh
       iset.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
       'TASK
-      iset = propGrid.AppendProperty(segment, 3, "Task", Me, "Task", "")
+      iset = propGrid.AppendProperty(segment, PropertyIdEnumeration.RadioButton, "Task", Me, "Task", "")
       iset.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
       iset.Property.Value.Look = New PropertyRadioButtonLook
       ' The row height grows with the number of radio choices. Three displayed values give three
@@ -108,18 +108,18 @@ Public Class DivisionWholeNumbers
       iset.Property.Comment = "Sets the task for this activity."
 
       'DENOMINATORS
-      iset = propGrid.AppendProperty(segment, 1, "Denominators", Me, "Denominators", "")
+      iset = propGrid.AppendProperty(segment, PropertyIdEnumeration.General, "Denominators", Me, "Denominators", "")
       iset.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
       iset.Property.Comment = "Sets the possible denominator values."
 
       'WHOLE NUMBER RANGE
       Dim rangeDisplayText As String = 1.ToString("N0", CultureInfo.CurrentCulture) & " to " & 99999.ToString("N0", CultureInfo.CurrentCulture)
       'high
-      iset = propGrid.AppendProperty(segment, 1, "Whole Number High", Me, "RangeHigh", "")
+      iset = propGrid.AppendProperty(segment, PropertyIdEnumeration.General, "Whole Number High", Me, "RangeHigh", "")
       iset.Property.Comment = String.Concat("Sets the high end of the value range. Valid values: ", rangeDisplayText)
       iset.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
       'low
-      iset = propGrid.AppendProperty(segment, 1, "Whole Number Low", Me, "RangeLow", "")
+      iset = propGrid.AppendProperty(segment, PropertyIdEnumeration.General, "Whole Number Low", Me, "RangeLow", "")
       iset.Property.Comment = String.Concat("Sets the low end of the value range. Valid values: ", rangeDisplayText)
       iset.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 

@@ -89,7 +89,7 @@ Public Class EquivalentFractions
         ' NumberOfEquivalentFractions and Denominators are tagged ExerciseSetGenerate, so changing
         ' them creates new numbers. HiddenValues is tagged ExerciseSetUpdate, so changing it keeps
         ' the numbers and only re-hides values.
-        pi = propGrid.AppendProperty(groupEnumerator, 3, "Equivalent Fractions", Me, "NumberOfEquivalentFractions", "")
+        pi = propGrid.AppendProperty(groupEnumerator, PropertyIdEnumeration.RadioButton, "Equivalent Fractions", Me, "NumberOfEquivalentFractions", "")
         pi.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         pi.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook
         ' One row per radio option, e.g. three displayed values give a height of three rows.
@@ -97,14 +97,14 @@ Public Class EquivalentFractions
         pi.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         pi.Property.Comment = "Sets the number of equivalent fractions in each exercise."
 
-        pi = propGrid.AppendProperty(groupEnumerator, 3, "Hidden Values", Me, "HiddenValues", "")
+        pi = propGrid.AppendProperty(groupEnumerator, PropertyIdEnumeration.RadioButton, "Hidden Values", Me, "HiddenValues", "")
         pi.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
         pi.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook
         pi.Property.HeightMultiplier = pi.Property.Value.GetDisplayedValues.Length
         pi.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
         pi.Property.Comment = "Determines which values are hidden."
 
-        pi = propGrid.AppendProperty(groupEnumerator, 1, "Denominators", Me, "Denominators", "")
+        pi = propGrid.AppendProperty(groupEnumerator, PropertyIdEnumeration.General, "Denominators", Me, "Denominators", "")
         pi.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         pi.Property.Comment = "Sets the possible denominator values."
 

@@ -87,13 +87,13 @@ Namespace Fractions
 
       group = MyBase.GetInitialProperties(propGrid)
 
-      item = propGrid.AppendProperty(group, 2, "Answer Lines", Me, "AnswerLine", "")
+      item = propGrid.AppendProperty(group, Enums.PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
       item.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
       item.Property.Value.Look = New SmartPropertyGrid.PropertyCheckboxLook()
       item.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
       item.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
-      item = propGrid.AppendProperty(group, 3, "Conversion", Me, "Conversion", "")
+      item = propGrid.AppendProperty(group, Enums.PropertyIdEnumeration.RadioButton, "Conversion", Me, "Conversion", "")
       item.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
       item.Property.Value.Look = New SmartPropertyGrid.PropertyRadioButtonLook()
       ' Gives the radio list one row per displayed value, three here.
@@ -103,7 +103,7 @@ Namespace Fractions
       item.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetUpdate
       item.Property.Comment = "Sets the conversion type."
 
-      item = propGrid.AppendProperty(group, 1, "Denominators", Me, "Denominators", "")
+      item = propGrid.AppendProperty(group, Enums.PropertyIdEnumeration.General, "Denominators", Me, "Denominators", "")
       ' A denominator change needs new fractions, so this one regenerates the whole set.
       item.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
       item.Property.Comment = "Sets the possible denominator values."

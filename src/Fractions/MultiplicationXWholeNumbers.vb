@@ -115,7 +115,7 @@ Inherits DocData.ExerciseSet
 		cat = Me.GetInitialProperties(propGrid)
 
 		'Answer Lines
-		prop = propGrid.AppendProperty(cat, 2, "Answer Lines", Me, "AnswerLine", "")
+		prop = propGrid.AppendProperty(cat, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
 		prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
 		prop.Property.Value.Look = New PropertyCheckboxLook()
 		' Answer lines only need a layout refresh, while the settings below need regeneration.
@@ -123,7 +123,7 @@ Inherits DocData.ExerciseSet
 		prop.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
 		'Task
-		prop = propGrid.AppendProperty(cat, 3, "Task", Me, "Task", "")
+		prop = propGrid.AppendProperty(cat, PropertyIdEnumeration.RadioButton, "Task", Me, "Task", "")
 		prop.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
 		prop.Property.Value.Look = New PropertyRadioButtonLook()
 		' One row per displayed choice, so each radio button is visible.
@@ -132,7 +132,7 @@ Inherits DocData.ExerciseSet
 		prop.Property.Comment = "Sets the task for this activity."
 
 		'Denominators
-		prop = propGrid.AppendProperty(cat, 1, "Denominators", Me, "Denominators", "")
+		prop = propGrid.AppendProperty(cat, PropertyIdEnumeration.General, "Denominators", Me, "Denominators", "")
 		prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 		prop.Property.Comment = "Sets the possible denominator values."
 
@@ -141,15 +141,15 @@ Inherits DocData.ExerciseSet
 		' Culture-formatted bounds, e.g. "1 to 99,999" in en-US. They must match the validator
 		' limits on RangeHigh and RangeLow.
 		Dim rangeString As String = whole & " to " & 99999I.ToString("N0", System.Globalization.CultureInfo.CurrentCulture)
-		prop = propGrid.AppendProperty(cat, 1, "Whole Number High", Me, "RangeHigh", "")
+		prop = propGrid.AppendProperty(cat, PropertyIdEnumeration.General, "Whole Number High", Me, "RangeHigh", "")
 		prop.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeString
 		prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-		prop = propGrid.AppendProperty(cat, 1, "Whole Number Low", Me, "RangeLow", "")
+		prop = propGrid.AppendProperty(cat, PropertyIdEnumeration.General, "Whole Number Low", Me, "RangeLow", "")
 		prop.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeString
 		prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
 		'No Remainders
-		prop = propGrid.AppendProperty(cat, 2, "No Remainders", Me, "NoRemainders", "")
+		prop = propGrid.AppendProperty(cat, PropertyIdEnumeration.CheckBox, "No Remainders", Me, "NoRemainders", "")
 		prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
 		prop.Property.Value.Look = New PropertyCheckboxLook()
 		prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate

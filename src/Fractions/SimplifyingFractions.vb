@@ -56,7 +56,7 @@ Namespace Fractions
 
 			'************************************ GENERATE EXERCISES ************************************
 
-			Element = propGrid.AppendProperty(RootProperty, 2, "Answer Lines", Me, "AnswerLine", "")
+			Element = propGrid.AppendProperty(RootProperty, Enums.PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
 			Element.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
 			Element.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
 			' Answer lines only need a redraw. The options below carry the tag that regenerates
@@ -64,7 +64,7 @@ Namespace Fractions
 			Element.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
 			Element.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
-			Element = propGrid.AppendProperty(RootProperty, 2, "Fraction Formats", Me, "FractionFormatOptions", "")
+			Element = propGrid.AppendProperty(RootProperty, Enums.PropertyIdEnumeration.CheckBox, "Fraction Formats", Me, "FractionFormatOptions", "")
 			Element.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
 			Element.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
 			' One row per displayed value, so all three format checkboxes show at once.
@@ -72,11 +72,11 @@ Namespace Fractions
 			Element.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 			Element.Property.Comment = "Sets optional fraction formats. NOTE: If no fraction formats are selected, the activity will default to proper fractions."
 
-			Element = propGrid.AppendProperty(RootProperty, 1, "Denominators", Me, "Denominators", "")
+			Element = propGrid.AppendProperty(RootProperty, Enums.PropertyIdEnumeration.General, "Denominators", Me, "Denominators", "")
 			Element.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate
 			Element.Property.Comment = "Sets the possible denominator values."
 
-			Element = propGrid.AppendProperty(RootProperty, 2, "Equivalent Fractions", Me, "EquivalentFractions", "")
+			Element = propGrid.AppendProperty(RootProperty, Enums.PropertyIdEnumeration.CheckBox, "Equivalent Fractions", Me, "EquivalentFractions", "")
 			Element.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
 			Element.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
 			Element.Property.Tag = Enums.PropertyTagEnumeration.ExerciseSetGenerate

@@ -153,13 +153,13 @@ Namespace Money
             ' The tags choose how much is rebuilt on change: ExerciseSetGenerate draws new
             ' numbers, ExerciseSetUpdate only recalculates the wording, and DocumentRefresh only
             ' redraws.
-            newPe = propGrid.AppendProperty(pe, 2, "Answer Lines", Me, "AnswerLine", "") 'Do not localize.
+            newPe = propGrid.AppendProperty(pe, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "") 'Do not localize.
             newPe.Property.Feel = propGrid.GetRegisteredFeel("checkbox") 'Do not localize.
             newPe.Property.Value.Look = New PropertyCheckboxLook
             newPe.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             newPe.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
-            newPe = propGrid.AppendProperty(pe, 3, "Task", Me, "Task", "") 'Do not localize.
+            newPe = propGrid.AppendProperty(pe, PropertyIdEnumeration.RadioButton, "Task", Me, "Task", "") 'Do not localize.
             newPe.Property.Feel = propGrid.GetRegisteredFeel("radiobutton") 'Do not localize.
             newPe.Property.Value.Look = New PropertyRadioButtonLook
             ' The row height is one line per displayed choice, so each radio button gets its own
@@ -168,7 +168,7 @@ Namespace Money
             newPe.Property.Comment = "Sets the task for this activity."
             newPe.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
 
-            newPe = propGrid.AppendProperty(pe, 3, "Currency", Me, "Currency", "") 'Do not localize.
+            newPe = propGrid.AppendProperty(pe, PropertyIdEnumeration.RadioButton, "Currency", Me, "Currency", "") 'Do not localize.
             newPe.Property.Feel = propGrid.GetRegisteredFeel("radiobutton") 'Do not localize.
             newPe.Property.Value.Look = New PropertyRadioButtonLook
             newPe.Property.HeightMultiplier = newPe.Property.Value.GetDisplayedValues().Length
@@ -180,36 +180,36 @@ Namespace Money
             Dim strDigitsLow As String = 1I.ToString("N0", CultureInfo.CurrentCulture)
             Dim strDigitsHigh As String = 9999999999999L.ToString("N0", CultureInfo.CurrentCulture)
             Dim strDigits As String = strDigitsLow & " to " & strDigitsHigh
-            newPe = propGrid.AppendProperty(pe, 1, "Range High", Me, "RangeHigh", "") 'Do not localize.
+            newPe = propGrid.AppendProperty(pe, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "") 'Do not localize.
             newPe.Property.Comment = "Sets the high end of the value range. Valid values: " & strDigits
             ' Range and distribution change which numbers exist, so they regenerate the set rather
             ' than just updating it.
             newPe.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            newPe = propGrid.AppendProperty(pe, 1, "Range Low", Me, "RangeLow", "") 'Do not localize.
+            newPe = propGrid.AppendProperty(pe, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "") 'Do not localize.
             newPe.Property.Comment = "Sets the low end of the value range. Valid values: " & strDigits
             newPe.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            newPe = propGrid.AppendProperty(pe, 3, "Distribution", Me, "Distribution", "") 'Do not localize.
+            newPe = propGrid.AppendProperty(pe, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "") 'Do not localize.
             newPe.Property.Feel = propGrid.GetRegisteredFeel("radiobutton") 'Do not localize.
             newPe.Property.Value.Look = New PropertyRadioButtonLook
             newPe.Property.HeightMultiplier = newPe.Property.Value.GetDisplayedValues().Length
             newPe.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
             newPe.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-            newPe = propGrid.AppendProperty(pe, 2, "Conjunction - Hundreds and Tens", Me, "ConjunctionHundreds", "") 'Do not localize.
+            newPe = propGrid.AppendProperty(pe, PropertyIdEnumeration.CheckBox, "Conjunction - Hundreds and Tens", Me, "ConjunctionHundreds", "") 'Do not localize.
             newPe.Property.Feel = propGrid.GetRegisteredFeel("checkbox") 'Do not localize.
             newPe.Property.Value.Look = New PropertyCheckboxLook
             newPe.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
             newPe.Property.Comment = "Determines whether a conjunction is used between hundreds and tens."
 
-            newPe = propGrid.AppendProperty(pe, 2, "Conjunction - Integers and Decimals", Me, "ConjunctionDecimals", "") 'Do not localize.
+            newPe = propGrid.AppendProperty(pe, PropertyIdEnumeration.CheckBox, "Conjunction - Integers and Decimals", Me, "ConjunctionDecimals", "") 'Do not localize.
             newPe.Property.Feel = propGrid.GetRegisteredFeel("checkbox") 'Do not localize.
             newPe.Property.Value.Look = New PropertyCheckboxLook
             newPe.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
             newPe.Property.Comment = "Determines whether a conjunction is used between integer values and decimal values."
 
-            newPe = propGrid.AppendProperty(pe, 5, "Text Wrapping", Me, "ExpandedWidth", "") 'Do not localize.
+            newPe = propGrid.AppendProperty(pe, PropertyIdEnumeration.TextWrapping, "Text Wrapping", Me, "ExpandedWidth", "") 'Do not localize.
             newPe.Property.Feel = propGrid.GetRegisteredFeel("editupdown") 'Do not localize.
             newPe.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
             newPe.Property.Comment = "Controls the wrapping of the text in the column. If using two-column sections, set at a number lower than 500. For a one column section, with the page set to Landscape, use a setting higher than 500. Valid range is 200 to 1400."

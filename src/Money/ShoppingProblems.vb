@@ -215,35 +215,35 @@ Namespace Money
 			base = GetInitialProperties(propGrid)
 
 			'*** add properties specific to money exercise sets below ***
-			prop = propGrid.AppendProperty(base, 2, "Answer Lines", Me, "AnswerLine", "")
+			prop = propGrid.AppendProperty(base, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
 			prop.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
 			prop.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
 			prop.Property.Tag = PropertyTagEnumeration.DocumentRefresh
 			prop.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
-			prop = propGrid.AppendProperty(base, 12, "Select Problems", Me, "SelectProblems", "")
+			prop = propGrid.AppendProperty(base, PropertyIdEnumeration.ButtonEditElement, "Select Problems", Me, "SelectProblems", "")
 			prop.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
 			prop.Property.Tag = PropertyTagEnumeration.DocumentRefresh
 			prop.Property.Comment = "Opens the problems selector."
 
 			Dim child As VisualHint.SmartPropertyGrid.PropertyEnumerator = Nothing
-			prop = propGrid.AppendSubCategory(base, 1, "Number of Items")
-			child = propGrid.AppendProperty(prop, 1, "High", Me, "NumberOfShoppingItemsHigh", "")
+			prop = propGrid.AppendSubCategory(base, PropertyIdEnumeration.General, "Number of Items")
+			child = propGrid.AppendProperty(prop, PropertyIdEnumeration.General, "High", Me, "NumberOfShoppingItemsHigh", "")
 			child.Property.Comment = "Sets the upper range of the number of items in each problem. Valid values: 1 to 5"
 			child.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-			child = propGrid.AppendProperty(prop, 1, "Low", Me, "NumberOfShoppingItemsLow", "")
+			child = propGrid.AppendProperty(prop, PropertyIdEnumeration.General, "Low", Me, "NumberOfShoppingItemsLow", "")
 			child.Property.Comment = "Sets the low range of the number of items in each problem. Valid values: 1 to 5"
 			child.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-			prop = propGrid.AppendSubCategory(base, 1, "Item Quantity")
-			child = propGrid.AppendProperty(prop, 1, "High", Me, "ItemQuantityHigh", "")
+			prop = propGrid.AppendSubCategory(base, PropertyIdEnumeration.General, "Item Quantity")
+			child = propGrid.AppendProperty(prop, PropertyIdEnumeration.General, "High", Me, "ItemQuantityHigh", "")
 			child.Property.Comment = "Sets the upper range of the quantity of each item. Valid values: 1 to 6"
 			child.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
-			child = propGrid.AppendProperty(prop, 1, "Low", Me, "ItemQuantityLow", "")
+			child = propGrid.AppendProperty(prop, PropertyIdEnumeration.General, "Low", Me, "ItemQuantityLow", "")
 			child.Property.Comment = "Sets the lower range of the quantity of each item. Valid values: 1 to 6"
 			child.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-			prop = propGrid.AppendProperty(base, 1, "Round Prices to", Me, "RoundPrices", "")
+			prop = propGrid.AppendProperty(base, PropertyIdEnumeration.General, "Round Prices to", Me, "RoundPrices", "")
 			prop.Property.Feel = propGrid.GetRegisteredFeel("list")
 			prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 			prop.Property.Comment = "Rounds prices to the nearest selected value."
@@ -252,28 +252,28 @@ Namespace Money
 			'sets the valid range for tax and discount using the current culture
 			Dim validRange As String = 1.0R.ToString("N1", CultureInfo.CurrentCulture) & " to " & 99.0R.ToString("N1", CultureInfo.CurrentCulture)
 
-			prop = propGrid.AppendProperty(base, 1, "Sales Tax", Me, "SalesTaxRate", "")
+			prop = propGrid.AppendProperty(base, PropertyIdEnumeration.General, "Sales Tax", Me, "SalesTaxRate", "")
 			' The grid limits both rates to 1 to 99 percent.
 			prop.Property.Value.Validator = New VisualHint.SmartPropertyGrid.PropertyValidatorMinMax(1D, 99D)
 			prop.Property.Comment = "Sets the sales tax rate as a percent. Valid values: " & validRange
 			prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-			prop = propGrid.AppendProperty(base, 1, "Discount", Me, "Discount", "")
+			prop = propGrid.AppendProperty(base, PropertyIdEnumeration.General, "Discount", Me, "Discount", "")
 			prop.Property.Value.Validator = New VisualHint.SmartPropertyGrid.PropertyValidatorMinMax(1D, 99D)
 			prop.Property.Comment = "Sets the discount as a percent. Valid values: " & validRange
 			prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-			prop = propGrid.AppendProperty(base, 5, "Text Wrapping", Me, "ExpandedWidth", "")
+			prop = propGrid.AppendProperty(base, PropertyIdEnumeration.TextWrapping, "Text Wrapping", Me, "ExpandedWidth", "")
 			prop.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
 			prop.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
 			prop.Property.Comment = "Controls the wrapping of the text in the column. If using two-column sections, set at a number lower than 500. For a one column section, with the page set to Landscape, use a setting higher than 500. Valid range is 200 to 1400."
 
-			prop = propGrid.AppendProperty(base, 13, "Edit Shopping Items", Me, "EditShoppingItems", "")
+			prop = propGrid.AppendProperty(base, PropertyIdEnumeration.ButtonEditElementExtra1, "Edit Shopping Items", Me, "EditShoppingItems", "")
 			prop.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
 			prop.Property.Tag = PropertyTagEnumeration.DocumentRefresh
 			prop.Property.Comment = "Opens the shopping items editor to add or edit shopping items."
 
-			prop = propGrid.AppendProperty(base, 14, "Edit Shoppers", Me, "EditShoppers", "")
+			prop = propGrid.AppendProperty(base, PropertyIdEnumeration.ButtonEditElementExtra2, "Edit Shoppers", Me, "EditShoppers", "")
 			prop.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
 			prop.Property.Tag = PropertyTagEnumeration.DocumentRefresh
 			prop.Property.Comment = "Opens the shoppers editor to add or edit shoppers."
