@@ -88,17 +88,17 @@ Public Class MeasuringLines
 
         '===General Exercise Properties===
 
-        pi = propGrid.AppendProperty(pe, 1, "Measure to Nearest", Me, "MeasureToNearest", "")
+        pi = propGrid.AppendProperty(pe, PropertyIdEnumeration.General, "Measure to Nearest", Me, "MeasureToNearest", "")
         pi.Property.Feel = propGrid.GetRegisteredFeel("list")
         pi.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         pi.Property.Comment = "Sets the measuring task."
 
-        pi = propGrid.AppendProperty(pe, 5, "Minimum Line Length", Me, "MinLength", "")
+        pi = propGrid.AppendProperty(pe, PropertyIdEnumeration.UpDownButton5, "Minimum Line Length", Me, "MinLength", "")
         pi.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         pi.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         pi.Property.Comment = "Sets the minimum length of the lines in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 25 to 1300"
 
-        pi = propGrid.AppendProperty(pe, 5, "Maximum Line Length", Me, "MaxLength", "")
+        pi = propGrid.AppendProperty(pe, PropertyIdEnumeration.UpDownButton5, "Maximum Line Length", Me, "MaxLength", "")
         pi.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         pi.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
         pi.Property.Comment = "Sets the maximum length of the lines in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 25 to 1300"

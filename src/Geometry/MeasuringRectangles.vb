@@ -137,44 +137,44 @@ Namespace Geometry
             p1 = GetInitialProperties(propGrid)
 
             'Specific
-            p2 = propGrid.AppendProperty(p1, 1, "Measure to Nearest", Me, "MeasureToNearest", "")
+            p2 = propGrid.AppendProperty(p1, PropertyIdEnumeration.General, "Measure to Nearest", Me, "MeasureToNearest", "")
             p2.Property.Feel = propGrid.GetRegisteredFeel("list")
             p2.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             p2.Property.Comment = "Sets the measuring task."
 
-            p2 = propGrid.AppendProperty(p1, 2, "Perimeter", Me, "Perimeter", "")
+            p2 = propGrid.AppendProperty(p1, PropertyIdEnumeration.CheckBox, "Perimeter", Me, "Perimeter", "")
             p2.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             p2.Property.Value.Look = New PropertyCheckboxLook
             p2.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
             p2.Property.Comment = "Sets the additional task of calculating the perimeter of the rectangle."
 
-            p2 = propGrid.AppendProperty(p1, 2, "Area", Me, "Area", "")
+            p2 = propGrid.AppendProperty(p1, PropertyIdEnumeration.CheckBox, "Area", Me, "Area", "")
             p2.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             p2.Property.Value.Look = New PropertyCheckboxLook
             p2.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
             p2.Property.Comment = "Sets the additional task of calculating the area of the rectangle."
 
             Dim gw As PropertyEnumerator
-            sub1 = propGrid.AppendSubCategory(p1, 1, "Width")
-            gw = propGrid.AppendProperty(sub1, 5, "Minimum", Me, "MinWidth", "")
+            sub1 = propGrid.AppendSubCategory(p1, PropertyIdEnumeration.General, "Width")
+            gw = propGrid.AppendProperty(sub1, PropertyIdEnumeration.UpDownButton5, "Minimum", Me, "MinWidth", "")
             gw.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             gw.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             gw.Property.Comment = "Sets the minimum width of the rectangles as drawn on the page in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). " & _
                 "Valid values: 50 to 1300"
-            gw = propGrid.AppendProperty(sub1, 5, "Maximum", Me, "MaxWidth", "")
+            gw = propGrid.AppendProperty(sub1, PropertyIdEnumeration.UpDownButton5, "Maximum", Me, "MaxWidth", "")
             gw.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             gw.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             gw.Property.Comment = "Sets the maximum width of the rectangles as drawn on the page in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). " & _
                 "Valid values: 50 to 1300"
 
             Dim gh As PropertyEnumerator
-            sub1 = propGrid.AppendSubCategory(p1, 1, "Height")
-            gh = propGrid.AppendProperty(sub1, 5, "Minimum", Me, "MinHeight", "")
+            sub1 = propGrid.AppendSubCategory(p1, PropertyIdEnumeration.General, "Height")
+            gh = propGrid.AppendProperty(sub1, PropertyIdEnumeration.UpDownButton5, "Minimum", Me, "MinHeight", "")
             gh.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             gh.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             gh.Property.Comment = "Sets the minimum height of the rectangles as drawn on the page in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). " & _
                 "Valid values: 50 to 1300"
-            gh = propGrid.AppendProperty(sub1, 5, "Maximum", Me, "MaxHeight", "")
+            gh = propGrid.AppendProperty(sub1, PropertyIdEnumeration.UpDownButton5, "Maximum", Me, "MaxHeight", "")
             gh.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             gh.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             gh.Property.Comment = "Sets the maximum height of the rectangles as drawn on the page in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). " & _

@@ -94,14 +94,14 @@ Public Class PerimeterArea
     objClassGroup = GetInitialProperties(propGrid)
 
     'Exercise specific property group
-    objProperty = propGrid.AppendProperty(objClassGroup, 2, "Answer Lines", Me, "AnswerLine")
+    objProperty = propGrid.AppendProperty(objClassGroup, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine")
     objProperty.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
     objProperty.Property.Value.Look = New PropertyCheckboxLook
     objProperty.Property.Tag = PropertyTagEnumeration.DocumentRefresh
     objProperty.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
     'Exercise specific property group
-    objProperty = propGrid.AppendProperty(objClassGroup, 3, "Task", Me, "Task")
+    objProperty = propGrid.AppendProperty(objClassGroup, PropertyIdEnumeration.RadioButton, "Task", Me, "Task")
     objProperty.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
     objProperty.Property.Value.Look = New PropertyRadioButtonLook
     ' One row per displayed option, so each radio button gets its own line.
@@ -109,47 +109,47 @@ Public Class PerimeterArea
     objProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
     objProperty.Property.Comment = "Sets the specific task for this activity."
 
-    objProperty = propGrid.AppendProperty(objClassGroup, 2, "Polygons", Me, "Polygons")
+    objProperty = propGrid.AppendProperty(objClassGroup, PropertyIdEnumeration.CheckBox, "Polygons", Me, "Polygons")
     objProperty.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
     objProperty.Property.Value.Look = New PropertyCheckboxLook
     objProperty.Property.HeightMultiplier = objProperty.Property.Value.GetDisplayedValues.Length
     objProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
     objProperty.Property.Comment = "Sets the polygons for the activity. NOTE: If no polygons are selected, the activity will default to the rectangle."
 
-    objProperty = propGrid.AppendProperty(objClassGroup, 3, "Unit Size", Me, "UnitSize")
+    objProperty = propGrid.AppendProperty(objClassGroup, PropertyIdEnumeration.RadioButton, "Unit Size", Me, "UnitSize")
     objProperty.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
     objProperty.Property.Value.Look = New PropertyRadioButtonLook
     objProperty.Property.HeightMultiplier = objProperty.Property.Value.GetDisplayedValues.Length
     objProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
     objProperty.Property.Comment = "Adjusts the relative size of the values representing the polygon dimensions."
 
-    objProperty = propGrid.AppendProperty(objClassGroup, 3, "Fractional Values", Me, "FractionalValues")
+    objProperty = propGrid.AppendProperty(objClassGroup, PropertyIdEnumeration.RadioButton, "Fractional Values", Me, "FractionalValues")
     objProperty.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
     objProperty.Property.Value.Look = New PropertyRadioButtonLook
     objProperty.Property.HeightMultiplier = objProperty.Property.Value.GetDisplayedValues.Length
     objProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
     objProperty.Property.Comment = "Sets whether the values representing the polygon dimensions include decimal or common fractions."
 
-    objProperty = propGrid.AppendProperty(objClassGroup, 1, "Measurement Units", Me, "MeasurementUnits")
+    objProperty = propGrid.AppendProperty(objClassGroup, PropertyIdEnumeration.General, "Measurement Units", Me, "MeasurementUnits")
     objProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
     objProperty.Property.Comment = "Sets the unit of measurement."
 
-    objSubGroup = propGrid.AppendSubCategory(objClassGroup, 1, "Width")
-    objProperty = propGrid.AppendProperty(objSubGroup, 5, "Minimum", Me, "MinWidth")
+    objSubGroup = propGrid.AppendSubCategory(objClassGroup, PropertyIdEnumeration.General, "Width")
+    objProperty = propGrid.AppendProperty(objSubGroup, PropertyIdEnumeration.UpDownButton5, "Minimum", Me, "MinWidth")
     objProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
     objProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
     objProperty.Property.Comment = "Sets the minimum width of the rectangles as drawn on the page in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 50 to 1300"
-    objProperty = propGrid.AppendProperty(objSubGroup, 5, "Maximum", Me, "MaxWidth")
+    objProperty = propGrid.AppendProperty(objSubGroup, PropertyIdEnumeration.UpDownButton5, "Maximum", Me, "MaxWidth")
     objProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
     objProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
     objProperty.Property.Comment = "Sets the maximum width of the rectangles as drawn on the page in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 50 to 1300"
 
-    objSubGroup = propGrid.AppendSubCategory(objClassGroup, 1, "Height")
-    objProperty = propGrid.AppendProperty(objSubGroup, 5, "Minimum", Me, "MinHeight")
+    objSubGroup = propGrid.AppendSubCategory(objClassGroup, PropertyIdEnumeration.General, "Height")
+    objProperty = propGrid.AppendProperty(objSubGroup, PropertyIdEnumeration.UpDownButton5, "Minimum", Me, "MinHeight")
     objProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
     objProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
     objProperty.Property.Comment = "Sets the minimum height of the rectangles as drawn on the page in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 50 to 1300"
-    objProperty = propGrid.AppendProperty(objSubGroup, 5, "Maximum", Me, "MaxHeight")
+    objProperty = propGrid.AppendProperty(objSubGroup, PropertyIdEnumeration.UpDownButton5, "Maximum", Me, "MaxHeight")
     objProperty.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
     objProperty.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
     objProperty.Property.Comment = "Sets the maximum height of the rectangles as drawn on the page in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid values: 50 to 1300"

@@ -92,13 +92,13 @@ Namespace Geometry
             Dim p As VisualHint.SmartPropertyGrid.PropertyEnumerator
 
             ' Property: Answer Lines
-            p = propGrid.AppendProperty(i, 2, "Answer Lines", Me, "AnswerLine", "")
+            p = propGrid.AppendProperty(i, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
             p.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             p.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
             p.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             p.Property.Comment = "Determines whether an answer line is provided for each exercise."
             ' Property: Task
-            p = propGrid.AppendProperty(i, 3, "Task", Me, "Task", "")
+            p = propGrid.AppendProperty(i, PropertyIdEnumeration.RadioButton, "Task", Me, "Task", "")
             p.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
             p.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook
             ' One row per displayed value, two here, so each radio button gets its own line.
@@ -106,12 +106,12 @@ Namespace Geometry
             p.Property.Comment = "Sets the task for this activity."
             p.Property.Tag = PropertyTagEnumeration.ExerciseSetUpdate
             ' Property: Select Polygons
-            p = propGrid.AppendProperty(i, 13, "Polygons", Me, "SelectPolygonItems", "")
+            p = propGrid.AppendProperty(i, PropertyIdEnumeration.ButtonEditElementExtra1, "Polygons", Me, "SelectPolygonItems", "")
             p.Property.Feel = propGrid.GetRegisteredFeel("editbutton")
             p.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             p.Property.Comment = "Selects the active polygons."
             ' Property: Polygon Size
-            p = propGrid.AppendProperty(i, 5, "Polygon Size", Me, "PolygonSize", "")
+            p = propGrid.AppendProperty(i, PropertyIdEnumeration.UpDownButton5, "Polygon Size", Me, "PolygonSize", "")
             p.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             p.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             p.Property.Comment = "Sets the size of the polygon in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid range is 50 to 500."

@@ -105,14 +105,14 @@ Namespace Geometry.Pythagorean
             mainCat = Me.GetInitialProperties(propGrid)
 
             ' AnswerLine
-            mainProp = propGrid.AppendProperty(mainCat, 2, "Answer Lines", Me, "AnswerLine", "")
+            mainProp = propGrid.AppendProperty(mainCat, PropertyIdEnumeration.CheckBox, "Answer Lines", Me, "AnswerLine", "")
             mainProp.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
             mainProp.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyCheckboxLook
             mainProp.Property.Tag = PropertyTagEnumeration.DocumentRefresh
             mainProp.Property.Comment = "Determines whether an answer line is provided for each exercise."
 
             ' UnitSize
-            mainProp = propGrid.AppendProperty(mainCat, 3, "Unit Size", Me, "UnitSize", "")
+            mainProp = propGrid.AppendProperty(mainCat, PropertyIdEnumeration.RadioButton, "Unit Size", Me, "UnitSize", "")
             mainProp.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
             mainProp.Property.Value.Look = New VisualHint.SmartPropertyGrid.PropertyRadioButtonLook
             ' The row height is one row per displayed value, so the three unit sizes get three
@@ -122,16 +122,16 @@ Namespace Geometry.Pythagorean
             mainProp.Property.Comment = "Adjusts the relative size of the values representing the polygon dimensions."
 
             ' Width
-            mainProp = propGrid.AppendSubCategory(mainCat, 1, "Width")
+            mainProp = propGrid.AppendSubCategory(mainCat, PropertyIdEnumeration.General, "Width")
 
             ' MinWidth
-            prop = propGrid.AppendProperty(mainProp, 5, "Minimum", Me, "MinWidth", "")
+            prop = propGrid.AppendProperty(mainProp, PropertyIdEnumeration.UpDownButton5, "Minimum", Me, "MinWidth", "")
             prop.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             prop.Property.Comment = "Sets the minimum width of the triangles as drawn on the page in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). " & _
                                     "Valid values: 50 to 700"
             ' MaxWidth
-            prop = propGrid.AppendProperty(mainProp, 5, "Maximum", Me, "MaxWidth", "")
+            prop = propGrid.AppendProperty(mainProp, PropertyIdEnumeration.UpDownButton5, "Maximum", Me, "MaxWidth", "")
             prop.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             prop.Property.Comment = "Sets the maximum width of the triangles as drawn on the page in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). " & _
@@ -139,16 +139,16 @@ Namespace Geometry.Pythagorean
 
 
             ' Height
-            mainProp = propGrid.AppendSubCategory(mainCat, 1, "Height")
+            mainProp = propGrid.AppendSubCategory(mainCat, PropertyIdEnumeration.General, "Height")
 
             ' MinHeight
-            prop = propGrid.AppendProperty(mainProp, 5, "Minimum", Me, "MinHeight", "")
+            prop = propGrid.AppendProperty(mainProp, PropertyIdEnumeration.UpDownButton5, "Minimum", Me, "MinHeight", "")
             prop.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             prop.Property.Comment = "Sets the minimum height of the triangles as drawn on the page in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). " & _
                                     "Valid values: 50 to 700"
             ' MaxHeight
-            prop = propGrid.AppendProperty(mainProp, 5, "Maximum", Me, "MaxHeight", "")
+            prop = propGrid.AppendProperty(mainProp, PropertyIdEnumeration.UpDownButton5, "Maximum", Me, "MaxHeight", "")
             prop.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
             prop.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
             prop.Property.Comment = "Sets the maximum height of the triangles as drawn on the page in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). " & _
