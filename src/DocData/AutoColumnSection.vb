@@ -27,7 +27,7 @@ Public Class AutoColumnSection
         If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
 
         Dim root As PropertyEnumerator
-        root = propGrid.AppendRootCategory(1, "General")
+        root = propGrid.AppendRootCategory(PropertyIdEnumeration.General, "General")
         root.Property.Tag = PropertyTagEnumeration.Category
 
         Dim p As PropertyEnumerator = Nothing

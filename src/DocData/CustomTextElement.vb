@@ -125,7 +125,7 @@ Namespace DocData
 
             ' All settings go under "General", the same category name that WriteProperties and
             ' ReadProperties use.
-            Dim child As VisualHint.SmartPropertyGrid.PropertyEnumerator = propGrid.AppendRootCategory(1, "General")
+            Dim child As VisualHint.SmartPropertyGrid.PropertyEnumerator = propGrid.AppendRootCategory(Enums.PropertyIdEnumeration.General, "General")
             child.Property.Tag = Enums.PropertyTagEnumeration.Category
 
             Dim property1 As VisualHint.SmartPropertyGrid.PropertyEnumerator = Nothing

@@ -622,7 +622,7 @@ Namespace DocData
         Public Function GetInitialProperties(ByVal propGrid As PropertyGrid) As PropertyEnumerator
             If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
 
-            Dim category As PropertyEnumerator = propGrid.AppendRootCategory(1, "General")
+            Dim category As PropertyEnumerator = propGrid.AppendRootCategory(PropertyIdEnumeration.General, "General")
             category.Property.Tag = PropertyTagEnumeration.Category
 
             Dim propEnum As PropertyEnumerator
@@ -641,7 +641,7 @@ Namespace DocData
         Public Sub GetFinalProperties(ByVal propGrid As PropertyGrid)
             If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
 
-            Dim category As PropertyEnumerator = propGrid.AppendRootCategory(1, "Format")
+            Dim category As PropertyEnumerator = propGrid.AppendRootCategory(PropertyIdEnumeration.General, "Format")
             category.Property.Tag = PropertyTagEnumeration.Category
 
             Dim propEnum As PropertyEnumerator

@@ -100,7 +100,7 @@ Public Class FractionLineElement : Inherits DesignElement
 
         Dim category As VisualHint.SmartPropertyGrid.PropertyEnumerator
         Dim prop1 As VisualHint.SmartPropertyGrid.PropertyEnumerator = Nothing
-        category = propGrid.AppendRootCategory(1, "General")
+        category = propGrid.AppendRootCategory(Enums.PropertyIdEnumeration.General, "General")
         category.Property.Tag = Enums.PropertyTagEnumeration.Category
 
         ' The fifth argument must match the public property name exactly, because the grid binds

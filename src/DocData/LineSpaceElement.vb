@@ -40,7 +40,7 @@ Namespace DocData
             End If
 
             'create the general category root - this will be called first from the element position
-            Dim enumGeneral As PropertyEnumerator = propGrid.AppendRootCategory(1, "General")
+            Dim enumGeneral As PropertyEnumerator = propGrid.AppendRootCategory(PropertyIdEnumeration.General, "General")
             'tag the root category as PropertyTagEnumeration.Category - this will assist in property lookups for matching
             enumGeneral.Property.Tag = PropertyTagEnumeration.Category
 

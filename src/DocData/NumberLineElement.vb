@@ -147,7 +147,7 @@ Namespace DocData
             If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
 
             ' Create first pane
-            Dim pane As PropertyEnumerator = propGrid.AppendRootCategory(1, "General")
+            Dim pane As PropertyEnumerator = propGrid.AppendRootCategory(PropertyIdEnumeration.General, "General")
             ' The pane is tagged Category and each setting row DocumentRefresh, so the two kinds
             ' of row can be told apart by their tag.
             pane.Property.Tag = PropertyTagEnumeration.Category

@@ -28,7 +28,7 @@ Public Class OneColumnSection
             Throw New ArgumentNullException("propGrid")
         End If
 
-        Dim prpEnum As PropertyEnumerator = propGrid.AppendRootCategory(1, "General")
+        Dim prpEnum As PropertyEnumerator = propGrid.AppendRootCategory(PropertyIdEnumeration.General, "General")
         prpEnum.Property.Tag = PropertyTagEnumeration.Category
 
         Dim wPrp As PropertyEnumerator = Nothing

@@ -128,7 +128,7 @@ Namespace DocData
         Public Overrides Sub GetProperties(ByVal propGrid As VisualHint.SmartPropertyGrid.PropertyGrid)
             If propGrid Is Nothing Then Throw New ArgumentNullException("propGrid")
             'Create first pane
-            Dim pane As PropertyEnumerator = propGrid.AppendRootCategory(1, "General")
+            Dim pane As PropertyEnumerator = propGrid.AppendRootCategory(PropertyIdEnumeration.General, "General")
             ' The pane is tagged Category and each setting row DocumentRefresh.
             pane.Property.Tag = PropertyTagEnumeration.Category
             '***CATEGORY 1A: GENERAL ***

@@ -118,7 +118,7 @@ Namespace DocData
             End If
             ' The fifth argument names the bound member ("Text", "MyFont" and so on), so renaming
             ' a property means updating it here too.
-            Dim cate As PropertyEnumerator = propGrid.AppendRootCategory(1, "General")
+            Dim cate As PropertyEnumerator = propGrid.AppendRootCategory(PropertyIdEnumeration.General, "General")
             cate.Property.Tag = PropertyTagEnumeration.Category
             Dim propTitleText As PropertyEnumerator = Nothing
             propTitleText = propGrid.AppendProperty(cate, PropertyIdEnumeration.General, "Text", Me, "Text", "")

@@ -111,9 +111,9 @@ Public Class BorderProperties
 
         Dim category As PropertyEnumerator
         If underCategory Is Nothing Then
-            category = propGrid.AppendRootCategory(1, "Border")
+            category = propGrid.AppendRootCategory(Enums.PropertyIdEnumeration.General, "Border")
         Else
-            category = propGrid.AppendSubCategory(underCategory, 1, "Border")
+            category = propGrid.AppendSubCategory(underCategory, Enums.PropertyIdEnumeration.General, "Border")
         End If
         category.Property.Tag = Enums.PropertyTagEnumeration.Category
 
@@ -123,7 +123,7 @@ Public Class BorderProperties
         ' The fifth argument names the property on Me to bind, so it must match a property name
         ' exactly. The label can differ, as with "Color" bound to MyColor and "Width" bound to
         ' LineWidth.
-        propEn = propGrid.AppendProperty(category, 2, "Left", Me, "Left", "")
+        propEn = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.CheckBox, "Left", Me, "Left", "")
         ' The checkbox feel and look must be set together for a Boolean to show as a checkbox
         ' instead of a text value.
         propEn.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
@@ -131,19 +131,19 @@ Public Class BorderProperties
         propEn.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         propEn.Property.Comment = "Indicates whether a border is visible on the left side of the element."
 
-        propEn = propGrid.AppendProperty(category, 2, "Right", Me, "Right", "")
+        propEn = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.CheckBox, "Right", Me, "Right", "")
         propEn.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEn.Property.Value.Look = New PropertyCheckboxLook
         propEn.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         propEn.Property.Comment = "Indicates whether a border is visible on the right side of the element."
 
-        propEn = propGrid.AppendProperty(category, 2, "Top", Me, "Top", "")
+        propEn = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.CheckBox, "Top", Me, "Top", "")
         propEn.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEn.Property.Value.Look = New PropertyCheckboxLook
         propEn.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         propEn.Property.Comment = "Indicates whether a border is visible on the top side of the element."
 
-        propEn = propGrid.AppendProperty(category, 2, "Bottom", Me, "Bottom", "")
+        propEn = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.CheckBox, "Bottom", Me, "Bottom", "")
         propEn.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEn.Property.Value.Look = New PropertyCheckboxLook
         propEn.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
@@ -151,16 +151,16 @@ Public Class BorderProperties
 
         ' There is no feel here. The ForceEditor attribute on MyColor makes the grid open
         ' EditorColor.
-        propEn = propGrid.AppendProperty(category, 1, "Color", Me, "MyColor", "")
+        propEn = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.General, "Color", Me, "MyColor", "")
         propEn.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         propEn.Property.Comment = "The color used to display the border. Press the ellipsis button to display the color selection dialog."
 
-        propEn = propGrid.AppendProperty(category, 4, "Width", Me, "LineWidth", "")
+        propEn = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.UpDownButton1, "Width", Me, "LineWidth", "")
         propEn.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         propEn.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         propEn.Property.Comment = "Determines the width of the border line."
 
-        propEn = propGrid.AppendProperty(category, 2, "Rounded", Me, "Rounded", "")
+        propEn = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.CheckBox, "Rounded", Me, "Rounded", "")
         propEn.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
         propEn.Property.Value.Look = New PropertyCheckboxLook
         propEn.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh

@@ -81,31 +81,31 @@ Public Class PaddingProperties
         Dim category As PropertyEnumerator
 
         If underCategory Is Nothing Then
-            category = propGrid.AppendRootCategory(1, "Padding")
+            category = propGrid.AppendRootCategory(Enums.PropertyIdEnumeration.General, "Padding")
         Else
-            category = propGrid.AppendSubCategory(underCategory, 1, "Padding")
+            category = propGrid.AppendSubCategory(underCategory, Enums.PropertyIdEnumeration.General, "Padding")
         End If
         category.Property.Tag = Enums.PropertyTagEnumeration.Category
 
         Dim propEn As PropertyEnumerator = Nothing
         ' The fifth argument must match the property name exactly, because the grid binds to Me by
         ' that name.
-        propEn = propGrid.AppendProperty(category, 5, "Left", Me, "Left", "")
+        propEn = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.UpDownButton5, "Left", Me, "Left", "")
         propEn.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         propEn.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         propEn.Property.Comment = "Sets the padding between the left border of this object and the text in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid range is 0 to 100."
 
-        propEn = propGrid.AppendProperty(category, 5, "Right", Me, "Right", "")
+        propEn = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.UpDownButton5, "Right", Me, "Right", "")
         propEn.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         propEn.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         propEn.Property.Comment = "Sets the padding between the right border of this object and the text in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid range is 0 to 100."
 
-        propEn = propGrid.AppendProperty(category, 5, "Top", Me, "Top", "")
+        propEn = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.UpDownButton5, "Top", Me, "Top", "")
         propEn.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         propEn.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         propEn.Property.Comment = "Sets the padding between the top border of this object and the text in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid range is 0 to 100."
 
-        propEn = propGrid.AppendProperty(category, 5, "Bottom", Me, "Bottom", "")
+        propEn = propGrid.AppendProperty(category, Enums.PropertyIdEnumeration.UpDownButton5, "Bottom", Me, "Bottom", "")
         propEn.Property.Feel = propGrid.GetRegisteredFeel("editupdown")
         propEn.Property.Tag = Enums.PropertyTagEnumeration.DocumentRefresh
         propEn.Property.Comment = "Sets the padding between the bottom border of this object and the text in 100's of an inch (25 = 1/4 inch, 40 = 1 cm). Valid range is 0 to 100."
