@@ -86,8 +86,7 @@ Namespace AdvancedOps
         End Sub
 
         Public Function Clone() As Object Implements System.ICloneable.Clone
-            Dim tempParseComponent As ParseComponent = DirectCast(MemberwiseClone(), ParseComponent)
-            Return tempParseComponent
+            Return DirectCast(MemberwiseClone(), ParseComponent)
         End Function
 
     End Class
@@ -134,8 +133,7 @@ Namespace AdvancedOps
         ''' original.
         ''' </summary>
         Public Function Clone() As Object Implements System.ICloneable.Clone
-            Dim tempPatternItem As PatternItem = DirectCast(MemberwiseClone(), PatternItem)
-            Return tempPatternItem
+            Return DirectCast(MemberwiseClone(), PatternItem)
         End Function
 
     End Class

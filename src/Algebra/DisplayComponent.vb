@@ -191,8 +191,7 @@ Namespace Algebra
         End Sub
 
         Public Function Clone() As Object Implements System.ICloneable.Clone
-            Dim clonedComponent As DisplayComponent = CType(Me.MemberwiseClone(), DisplayComponent)
-            Return clonedComponent
+            Return CType(Me.MemberwiseClone(), DisplayComponent)
         End Function
 
     End Class

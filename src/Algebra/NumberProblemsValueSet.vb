@@ -176,8 +176,7 @@ Public Class NumberProblemsValueSet
         ' MemberwiseClone copies field values, so the copy and the original share one myRandom
         ' instance. The strings are immutable and the rest are integers, so no deeper copy is
         ' made.
-        Dim copy As NumberProblemsValueSet = CType(Me.MemberwiseClone, NumberProblemsValueSet)
-        Return copy
+        Return CType(Me.MemberwiseClone, NumberProblemsValueSet)
     End Function
 
     Private Sub Problem1000()

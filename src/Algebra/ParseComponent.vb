@@ -22,8 +22,7 @@ Public Class ParseComponent
     ''' copy shares nothing changeable.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim clon As ParseComponent = CType(MemberwiseClone(), ParseComponent)
-        Return clon
+        Return CType(MemberwiseClone(), ParseComponent)
     End Function
 
     Private _parseType As AlgebraComponentTypeEnumeration

@@ -6,8 +6,7 @@ Public Class PatternItem
     ''' The shallow copy is independent because the fields are a string and a Boolean.
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        Dim clon As PatternItem = CType(MemberwiseClone(), PatternItem)
-        Return clon
+        Return CType(MemberwiseClone(), PatternItem)
     End Function
 
     ''' <summary>

@@ -116,8 +116,7 @@ Public Class OperationValues
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' Every field is a value type or an immutable string, so the shallow copy is independent
         ' of the original.
-        Dim tempValues As OperationValues = CType(MyBase.MemberwiseClone, OperationValues)
-        Return tempValues
+        Return CType(MyBase.MemberwiseClone, OperationValues)
     End Function
 
     Public Function WriteXml(ByVal writer As XmlTextWriter) As XmlTextWriter

@@ -14,8 +14,7 @@ Public Class Coordinate
 #Region "Clone"
     Public Function Clone() As Object Implements ICloneable.Clone
         ' All members are value types, so MemberwiseClone gives a fully independent copy.
-        Dim coordinate As Coordinate = CType(Me.MemberwiseClone, Coordinate)
-        Return coordinate
+        Return CType(Me.MemberwiseClone, Coordinate)
     End Function
 #End Region
 End Class

@@ -584,9 +584,7 @@ Namespace Coordinates
 
             Public Function Clone() As Object Implements ICloneable.Clone
 
-                Dim column As Column = CType(MemberwiseClone(), Column)
-
-                Return column
+                Return CType(MemberwiseClone(), Column)
 
             End Function
 
@@ -709,9 +707,7 @@ Namespace Coordinates
 
             Public Function Clone() As Object Implements ICloneable.Clone
 
-                Dim row As Row = CType(MemberwiseClone(), Row)
-
-                Return row
+                Return CType(MemberwiseClone(), Row)
 
             End Function
 
@@ -939,9 +935,7 @@ Namespace Coordinates
 
             Public Function Clone() As Object Implements ICloneable.Clone
 
-                Dim cell As Cell = CType(MemberwiseClone(), Cell)
-
-                Return cell
+                Return CType(MemberwiseClone(), Cell)
 
             End Function
 

@@ -276,8 +276,7 @@ Public Class MeasuringRectanglesValueSet
     ''' MemberwiseClone copies shallowly; any reference-type fields are shared with the copy.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim c As MeasuringRectanglesValueSet = DirectCast(MemberwiseClone(), MeasuringRectanglesValueSet)
-        Return c
+        Return DirectCast(MemberwiseClone(), MeasuringRectanglesValueSet)
     End Function
 #End Region
 

@@ -598,9 +598,7 @@ Namespace Geometry
         Public Overloads Function Clone() As Object Implements System.ICloneable.Clone
             ' A shallow copy is enough because every field is a value type, an enumeration or a
             ' string.
-            Dim copy As PerimeterAreaValueSet = CType(Me.MemberwiseClone, PerimeterAreaValueSet)
-
-            Return copy
+            Return CType(Me.MemberwiseClone, PerimeterAreaValueSet)
         End Function
 
 #End Region

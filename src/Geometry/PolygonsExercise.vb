@@ -363,8 +363,7 @@ Public Class PolygonsValueSet
     ''' <returns>Clone of this valueSet</returns>
     Public Function Clone() As Object Implements System.ICloneable.Clone
         ' A shallow copy is enough here because every field is either a string or an Integer.
-        Dim newValueSet As PolygonsValueSet = CType(MyClass.MemberwiseClone, PolygonsValueSet)
-        Return newValueSet
+        Return CType(MyClass.MemberwiseClone, PolygonsValueSet)
     End Function
 #End Region ' Cloning
 End Class

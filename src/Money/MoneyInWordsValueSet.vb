@@ -360,8 +360,7 @@ Namespace Money
         Public Function Clone() As Object Implements System.ICloneable.Clone
             ' A shallow copy is enough here: every field is a value type or a String, so the clone
             ' shares nothing that can be changed.
-            Dim newValueSet As MoneyInWordsValueSet = DirectCast(MemberwiseClone(), MoneyInWordsValueSet)
-            Return newValueSet
+            Return DirectCast(MemberwiseClone(), MoneyInWordsValueSet)
         End Function
 
 #End Region

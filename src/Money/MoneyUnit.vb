@@ -223,8 +223,7 @@ Namespace Money
         ''' Shallow copy: the clone shares the same image objects as the original.
         ''' </summary>
         Public Function Clone() As Object Implements ICloneable.Clone
-            Dim obj As MoneyUnit = DirectCast(MemberwiseClone(), MoneyUnit)
-            Return obj
+            Return DirectCast(MemberwiseClone(), MoneyUnit)
         End Function
 
 #End Region

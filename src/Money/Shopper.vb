@@ -101,8 +101,7 @@ Namespace Money
         Public Function Clone() As Object Implements System.ICloneable.Clone
             ' A shallow copy is enough here: every field is a Boolean or a String, and strings
             ' cannot be changed in place, so editing the clone never changes the original.
-            Dim newShopper As Shopper = DirectCast(MemberwiseClone(), Shopper)
-            Return newShopper
+            Return DirectCast(MemberwiseClone(), Shopper)
         End Function
 
         Public Function WriteXml(ByVal writer As XmlTextWriter) As XmlTextWriter

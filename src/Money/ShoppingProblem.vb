@@ -35,9 +35,7 @@ Namespace Money
         ''' </summary>
         Public Function Clone() As Object Implements System.ICloneable.Clone
 
-            Dim newShoppingProblem As ShoppingProblem = TryCast(Me.MemberwiseClone(), ShoppingProblem)
-
-            Return newShoppingProblem
+            Return TryCast(Me.MemberwiseClone(), ShoppingProblem)
 
         End Function
 

@@ -209,9 +209,7 @@ Namespace Money
         ''' original's.
         ''' </summary>
         Public Function Clone() As Object Implements System.ICloneable.Clone
-            Dim valueSet As ShoppingProblemsValueSet = DirectCast(Me.MemberwiseClone, ShoppingProblemsValueSet)
-
-            Return valueSet
+            Return DirectCast(Me.MemberwiseClone, ShoppingProblemsValueSet)
         End Function
 
 #End Region
