@@ -87,20 +87,20 @@ Public Class MinuendProperties
       Dim pEnum As PropertyEnumerator = Nothing
       Dim rangeText As String
 
-      subcategory = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+      subcategory = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
       ' Formatted with the current culture, so group separators follow the user's locale. Under
       ' en-US this reads "-9,999,999,999,999,999 to 9,999,999,999,999,999".
       rangeText = (-9999999999999999L).ToString("N0", CultureInfo.CurrentCulture) & " to " & (9999999999999999L).ToString("N0", CultureInfo.CurrentCulture)
 
-      pEnum = propGrid.AppendProperty(subcategory, 1, "Range High", Me, "RangeHigh", "")
+      pEnum = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
       pEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeText
       pEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-      pEnum = propGrid.AppendProperty(subcategory, 1, "Range Low", Me, "RangeLow", "")
+      pEnum = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
       pEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeText
       pEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-      pEnum = propGrid.AppendProperty(subcategory, 3, "Distribution", Me, "Distribution", "")
+      pEnum = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
       pEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
       pEnum.Property.Value.Look = New PropertyRadioButtonLook
       ' Row height scales with the number of displayed distribution labels, two here, so every
@@ -109,7 +109,7 @@ Public Class MinuendProperties
       pEnum.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
       pEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-      pEnum = propGrid.AppendProperty(subcategory, 2, "Round", Me, "Round", "")
+      pEnum = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.CheckBox, "Round", Me, "Round", "")
       pEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
       pEnum.Property.Value.Look = New PropertyCheckboxLook
       pEnum.Property.Comment = "Determines whether numbers are rounded down to highest value. Example: 289 becomes 200."
@@ -189,19 +189,19 @@ Public Class SubtrahendProperties
       Dim pEnum As PropertyEnumerator = Nothing
       Dim rangeText As String
 
-      subcategory = propGrid.AppendSubCategory(categoryEnum, 1, subcategoryName)
+      subcategory = propGrid.AppendSubCategory(categoryEnum, PropertyIdEnumeration.General, subcategoryName)
       ' Culture-dependent text that has to match the validator limits above.
       rangeText = (-9999999999999999L).ToString("N0", CultureInfo.CurrentCulture) & " to " & (9999999999999999L).ToString("N0", CultureInfo.CurrentCulture)
 
-      pEnum = propGrid.AppendProperty(subcategory, 1, "Range High", Me, "RangeHigh", "")
+      pEnum = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.General, "Range High", Me, "RangeHigh", "")
       pEnum.Property.Comment = "Sets the high end of the value range. Valid values: " & rangeText
       pEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-      pEnum = propGrid.AppendProperty(subcategory, 1, "Range Low", Me, "RangeLow", "")
+      pEnum = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.General, "Range Low", Me, "RangeLow", "")
       pEnum.Property.Comment = "Sets the low end of the value range. Valid values: " & rangeText
       pEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-      pEnum = propGrid.AppendProperty(subcategory, 3, "Distribution", Me, "Distribution", "")
+      pEnum = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.RadioButton, "Distribution", Me, "Distribution", "")
       pEnum.Property.Feel = propGrid.GetRegisteredFeel("radiobutton")
       pEnum.Property.Value.Look = New PropertyRadioButtonLook
       ' Two radio options, so the row is two lines high.
@@ -209,7 +209,7 @@ Public Class SubtrahendProperties
       pEnum.Property.Comment = "Determines whether numbers have a normal or balanced distribution of values across the selected range."
       pEnum.Property.Tag = PropertyTagEnumeration.ExerciseSetGenerate
 
-      pEnum = propGrid.AppendProperty(subcategory, 2, "Round", Me, "Round", "")
+      pEnum = propGrid.AppendProperty(subcategory, PropertyIdEnumeration.CheckBox, "Round", Me, "Round", "")
       pEnum.Property.Feel = propGrid.GetRegisteredFeel("checkbox")
       pEnum.Property.Value.Look = New PropertyCheckboxLook
       pEnum.Property.Comment = "Determines whether numbers are rounded down to highest value. Example: 289 becomes 200."
