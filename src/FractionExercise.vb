@@ -403,8 +403,7 @@ Public MustInherit Class FractionExercise
 	End Function
 
 	Public Overrides Function AcquireAnswerLabelWidth() As Integer
-		Dim width As Integer
-		Return width
+		Return 0
 	End Function
 
 	Public Overrides Sub SetAnswerLineVisibility(ByVal visible As Boolean)

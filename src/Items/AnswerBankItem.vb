@@ -202,9 +202,7 @@ Namespace Items
 
         Public Overrides Function Edit() As Boolean
 
-            Dim changed As Boolean
-
-            Return changed
+            Return False
 
         End Function
 

@@ -339,8 +339,7 @@ Namespace Items
         End Sub
 
         Public Overrides Function Edit() As Boolean
-            Dim changed As Boolean
-            Return changed
+            Return False
         End Function
 
         Public Overrides Function WriteXml(ByVal writer As System.Xml.XmlTextWriter) As System.Xml.XmlTextWriter

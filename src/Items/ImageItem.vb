@@ -135,8 +135,7 @@ Namespace Items
         End Sub
 
         Public Overrides Function Edit() As Boolean
-            Dim changed As Boolean
-            Return changed
+            Return False
         End Function
 
         Public Overrides Function WriteXml(ByVal writer As Xml.XmlTextWriter) As Xml.XmlTextWriter
