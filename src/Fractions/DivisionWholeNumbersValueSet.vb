@@ -154,8 +154,7 @@ Namespace Fractions
             iterator.Current.MoveToNextAttribute()
             Dim denom As Integer = Math.Utilities.IntegerStringToInvariantInteger(iterator.Current.Value)
             iterator.Current.MoveToParent()
-            Dim f As New Fraction(num, denom, whole)
-            Return f
+            Return New Fraction(num, denom, whole)
 
         End Function
 

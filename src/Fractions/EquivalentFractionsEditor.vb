@@ -73,8 +73,7 @@ Public Class EquivalentFractionsEditor
     Public Function AcquireEditedValues() As Fraction
 
         ' The whole part is always 0.
-        Dim fraction As New Fraction(CInt(txtNum1.Text), CInt(txtDen1.Text), 0)
-        Return fraction
+        Return New Fraction(CInt(txtNum1.Text), CInt(txtDen1.Text), 0)
 
     End Function
 

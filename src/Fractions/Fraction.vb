@@ -188,9 +188,7 @@ Public Class Fraction
 
 		' create a new fraction object using the new top and denominator and
 		' return the improper fraction representation
-		Dim improperFraction As New Fraction(top, frac.Denominator, 0)
-
-		Return improperFraction
+		Return New Fraction(top, frac.Denominator, 0)
 	End Function
 
 	''' <summary>
@@ -274,11 +272,9 @@ Public Class Fraction
 
 		' if one of the denominators is 0 add the other
 		If fraction1.num = 0 Or fraction1.den = 0 Then
-			Dim fra3 As New Fraction(fraction2.num, fraction2.den, fraction1.whl + fraction2.whl)
-			Return fra3
+			Return New Fraction(fraction2.num, fraction2.den, fraction1.whl + fraction2.whl)
 		ElseIf fraction2.num = 0 Or fraction2.den = 0 Then
-			Dim fra4 As New Fraction(fraction1.num, fraction1.den, fraction1.whl + fraction2.whl)
-			Return fra4
+			Return New Fraction(fraction1.num, fraction1.den, fraction1.whl + fraction2.whl)
 		End If
 
 		' The result is not reduced, and whole numbers are summed apart from the fraction. For
@@ -286,8 +282,7 @@ Public Class Fraction
 		top = (fraction1.num * fraction2.den) + (fraction2.num * fraction1.den)
 		bottom = fraction1.den * fraction2.den
 
-		Dim fraOut As New Fraction(top, bottom, fraction1.whl + fraction2.whl)
-		Return fraOut
+		Return New Fraction(top, bottom, fraction1.whl + fraction2.whl)
 	End Operator
 
 	Public Overloads Shared Function Add(ByVal fraction1 As Fraction, ByVal fraction2 As Fraction) As Fraction
@@ -301,18 +296,15 @@ Public Class Fraction
 
 		' if one of the denominators is 0 add the other
 		If fraction1.num = 0 Or fraction1.den = 0 Then
-			Dim fra3 As New Fraction(fraction2.num, fraction2.den, fraction1.whl + fraction2.whl)
-			Return fra3
+			Return New Fraction(fraction2.num, fraction2.den, fraction1.whl + fraction2.whl)
 		ElseIf fraction2.num = 0 Or fraction2.den = 0 Then
-			Dim fra4 As New Fraction(fraction1.num, fraction1.den, fraction1.whl + fraction2.whl)
-			Return fra4
+			Return New Fraction(fraction1.num, fraction1.den, fraction1.whl + fraction2.whl)
 		End If
 
 		top = (fraction1.num * fraction2.den) + (fraction2.num * fraction1.den)
 		bottom = fraction1.den * fraction2.den
 
-		Dim fraOut As New Fraction(top, bottom, fraction1.whl + fraction2.whl)
-		Return fraOut
+		Return New Fraction(top, bottom, fraction1.whl + fraction2.whl)
 	End Function
 
 	''' <summary>
@@ -340,8 +332,7 @@ Public Class Fraction
 		Dim LeftHand As Int32 = (denom \ Number1.Denominator) * Number1.Numerator
 		Dim RightHand As Int32 = (denom \ Number2.Denominator) * Number2.Numerator
 
-		Dim diffr As New Fraction(LeftHand - RightHand, denom, 0)
-		Return diffr
+		Return New Fraction(LeftHand - RightHand, denom, 0)
 	End Operator
 
 	Public Overloads Shared Function Subtract(ByVal fraction1 As Fraction, ByVal fraction2 As Fraction) As Fraction
@@ -359,8 +350,7 @@ Public Class Fraction
 		Dim LeftNumerator As Int32 = (denom \ Number1.Denominator) * Number1.Numerator
 		Dim RightNumerator As Int32 = (denom \ Number2.Denominator) * Number2.Numerator
 
-		Dim diffr As New Fraction(LeftNumerator - RightNumerator, denom, 0)
-		Return diffr
+		Return New Fraction(LeftNumerator - RightNumerator, denom, 0)
 	End Function
 
 	''' <summary>
@@ -390,8 +380,7 @@ Public Class Fraction
 		top1 = fraction1.whl * den1 + fraction1.num
 		top2 = fraction2.whl * den2 + fraction2.num
 
-		Dim product As New Fraction(top1 * top2, den1 * den2, 0)
-		Return product
+		Return New Fraction(top1 * top2, den1 * den2, 0)
 	End Operator
 
 	Public Overloads Shared Function Multiply(ByVal fraction1 As Fraction, ByVal fraction2 As Fraction) As Fraction
@@ -413,8 +402,7 @@ Public Class Fraction
 		top1 = fraction1.whl * den1 + fraction1.num
 		top2 = fraction2.whl * den2 + fraction2.num
 
-		Dim product As New Fraction(top1 * top2, den1 * den2, 0)
-		Return product
+		Return New Fraction(top1 * top2, den1 * den2, 0)
 	End Function
 
 	''' <summary>
@@ -443,8 +431,7 @@ Public Class Fraction
 
 		' Multiplies by the reciprocal, so 1/2 divided by 3/4 gives 4/6. A divisor whose value is
 		' zero yields denominator 0 without throwing.
-		Dim product As New Fraction(top1 * den2, den1 * top2, 0)
-		Return product
+		Return New Fraction(top1 * den2, den1 * top2, 0)
 	End Operator
 
 	Public Overloads Shared Function Divide(ByVal fraction1 As Fraction, ByVal fraction2 As Fraction) As Fraction
@@ -466,8 +453,7 @@ Public Class Fraction
 		top1 = fraction1.whl * den1 + fraction1.num
 		top2 = fraction2.whl * den2 + fraction2.num
 
-		Dim product As New Fraction(top1 * den2, den1 * top2, 0)
-		Return product
+		Return New Fraction(top1 * den2, den1 * top2, 0)
 	End Function
 
 	''' <summary>

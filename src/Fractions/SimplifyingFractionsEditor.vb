@@ -81,9 +81,7 @@ Public Class SimplifyingFractionsEditor
 
 		If txtWhl1.Text = String.Empty Then txtWhl1.Text = CStr(0)
 
-		Dim NewFraction As New Fraction(CInt(txtNum1.Text), CInt(txtDen1.Text), CInt(txtWhl1.Text))
-
-		Return NewFraction
+		Return New Fraction(CInt(txtNum1.Text), CInt(txtDen1.Text), CInt(txtWhl1.Text))
 
 	End Function
 
