@@ -202,10 +202,10 @@ Public Class Fraction
 				  CultureInfo.InvariantCulture, "{0}", NumberToCurrentCultureFormat(whl))
 			End If
 
-			' if there is no denominator, the fraction is an integer
+			' if there is no denominator, the fraction is an integer; over 1 the numerator is added to it
 			If den = 0 Or den = 1 Then
 				Return String.Format(
-				  CultureInfo.InvariantCulture, "{0}", NumberToCurrentCultureFormat(whl))
+				  CultureInfo.InvariantCulture, "{0}", NumberToCurrentCultureFormat(If(den = 1, whl + num, whl)))
 			End If
 
 			' if the there is no whole number component, return only the fraction
