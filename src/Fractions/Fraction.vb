@@ -683,8 +683,8 @@ Public Class Fraction
 			writer.WriteAttributeString("wholeNumber", Me.WholeNumber.ToString(CultureInfo.InvariantCulture))
 			writer.WriteAttributeString("numerator", Me.Numerator.ToString(CultureInfo.InvariantCulture))
 			writer.WriteAttributeString("denominator", Me.Denominator.ToString(CultureInfo.InvariantCulture))
-			writer.WriteAttributeString("hiddenDenominator", Me.HiddenNumerator)
-			writer.WriteAttributeString("hiddenNumerator", Me.HiddenDenominator)
+			writer.WriteAttributeString("hiddenNumerator", Me.HiddenNumerator)
+			writer.WriteAttributeString("hiddenDenominator", Me.HiddenDenominator)
 			writer.WriteEndElement()
 		End If
 		Return writer

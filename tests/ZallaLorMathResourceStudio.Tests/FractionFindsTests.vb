@@ -14,4 +14,25 @@ Public Class FractionFindsTests
         Assert.Equal("3", valueSet.AcquireFormattedSolution())
     End Sub
 
+    <Fact>
+    Public Sub WriteXml_SavesEachHiddenFlagUnderItsOwnName_AndReadsBack()
+        Dim valueSet As New EquivalentFractionsValueSet With {.BaseFraction = New Fraction(1, 2, 0)}
+        valueSet.Fractions.Add(New Fraction(2, 4, 0) With {.HiddenNumerator = True})
+        Dim text As New StringWriter()
+        valueSet.WriteXml(New XmlTextWriter(text)).Flush()
+
+        Dim xml As New XmlDocument()
+        xml.LoadXml(text.ToString())
+        Dim saved As XmlElement = CType(xml.DocumentElement.ChildNodes(1), XmlElement)
+        Assert.Equal("True", saved.GetAttribute("hiddenNumerator"))
+        Assert.Equal("False", saved.GetAttribute("hiddenDenominator"))
+
+        Dim iterator As XPathNodeIterator = xml.CreateNavigator().Select("valueSet")
+        iterator.MoveNext()
+        Dim reloaded As New EquivalentFractionsValueSet()
+        reloaded.ReadXml(iterator)
+        Assert.True(reloaded.Fractions(0).HiddenNumerator)
+        Assert.False(reloaded.Fractions(0).HiddenDenominator)
+    End Sub
+
 End Class
