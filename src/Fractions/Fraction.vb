@@ -180,7 +180,7 @@ Public Class Fraction
 		Dim top As Int32
 
 		' if there is a whole number component to the fraction
-		If frac.WholeNumber > 0 Then
+		If frac.WholeNumber <> 0 Then
 			top = frac.WholeNumber * frac.Denominator + frac.Numerator
 		Else
 			top = frac.Numerator

@@ -35,4 +35,11 @@ Public Class FractionFindsTests
         Assert.False(reloaded.Fractions(0).HiddenDenominator)
     End Sub
 
+    <Fact>
+    Public Sub Subtraction_WithANegativeWholeNumber_CountsTheWholeNumber()
+        ' Whole -1 with 1/2 is -1 + 1/2 = -1/2, as ToDecimal and * read it, so 1/2 minus it is 1.
+        Assert.Equal(1D, (New Fraction(1, 2, 0) - New Fraction(1, 2, -1)).ToDecimal())
+        Assert.Equal(1D, Fraction.Subtract(New Fraction(1, 2, 0), New Fraction(1, 2, -1)).ToDecimal())
+    End Sub
+
 End Class
