@@ -238,11 +238,9 @@ Public Class Fraction
 		Try
 			Dim d As Decimal
 
-			' The / operator divides as Double, so a zero denominator gives Infinity or NaN here
-			' rather than a DivideByZeroException. Converting that to Decimal throws
-			' OverflowException, which the ArithmeticException handler turns into 0. For whole 2
-			' with 3/4 the result is 0.75 + 2 = 2.75.
-			d = num / den
+			' A zero denominator marks a whole number alone, as in ToString and Add, so only the
+			' whole number is counted then. For whole 2 with 3/4 the result is 0.75 + 2 = 2.75.
+			If den <> 0 Then d = num / den
 			d = d + whl
 			Return d
 

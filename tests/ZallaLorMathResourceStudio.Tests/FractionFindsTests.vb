@@ -36,6 +36,12 @@ Public Class FractionFindsTests
     End Sub
 
     <Fact>
+    Public Sub ToDecimal_OfAWholeNumberAlone_IsTheWholeNumber()
+        ' Adding two whole numbers keeps the zero denominator that marks a whole number alone.
+        Assert.Equal(5D, (New Fraction(0, 0, 2) + New Fraction(0, 0, 3)).ToDecimal())
+    End Sub
+
+    <Fact>
     Public Sub Subtraction_WithANegativeWholeNumber_CountsTheWholeNumber()
         ' Whole -1 with 1/2 is -1 + 1/2 = -1/2, as ToDecimal and * read it, so 1/2 minus it is 1.
         Assert.Equal(1D, (New Fraction(1, 2, 0) - New Fraction(1, 2, -1)).ToDecimal())
