@@ -329,7 +329,7 @@ Public Class AnalogClock
             ' The clone gets its own metafile so disposing one clock leaves the other intact. If
             ' the copy throws OutOfMemoryException, the clone keeps the original's image
             ' reference.
-            instance.ClockFaceImage = CType(Me.ClockFaceImage.Clone(), System.Drawing.Imaging.Metafile)
+            instance.ClockFaceImage = CType(Me.ClockFaceImage?.Clone(), System.Drawing.Imaging.Metafile)
 
         Catch ex As OutOfMemoryException
             'ignore
@@ -346,7 +346,7 @@ Public Class AnalogClock
         If Not disposedValue Then      ' Do not dispose of object more than once.
             If disposing Then
                 ' Free your own state (managed objects).
-                Me._clockFaceImage.Dispose()
+                Me._clockFaceImage?.Dispose()
             End If
             ' Free shared unmanaged resources.
         End If
