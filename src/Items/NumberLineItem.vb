@@ -225,7 +225,10 @@ Public Class NumberLineItem
     End Sub
 
     Public Overrides Function Clone() As Object
-        Return Me.MemberwiseClone()
+        Dim copy As NumberLineItem = MemberwiseClone()
+        copy.UnitLines = CType(UnitLines.Clone, Components.XLineCollection)
+        copy.UnitLabels = CType(UnitLabels.Clone, Components.XLabelCollection)
+        Return copy
     End Function
 
     Public Overrides Sub Draw(ByVal graphics As drawing.Graphics, ByVal offsetLeft As Integer, ByVal offsetTop As Integer, ByVal zoom As Single, ByVal stringFormat As Drawing.StringFormat, ByVal drawKey As Boolean)
