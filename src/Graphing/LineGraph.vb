@@ -736,9 +736,7 @@ Namespace Graphing
         ''' <summary>
         ''' MemberwiseClone copies references, so columns, rows and cells are replaced with copies.
         ''' Each list is copied separately, so a cell in the clone's _cells is not the same object
-        ''' as the matching cell in its row or column. The four label strips are not copied and stay
-        ''' shared with the original, so setting label text or positions on either graph changes
-        ''' both.
+        ''' as the matching cell in its row or column. The four label strips are copied as well.
         ''' </summary>
         Public Function Clone() As Object Implements System.ICloneable.Clone
             Dim ret As LineGraph
@@ -772,6 +770,12 @@ Namespace Graphing
                 tCells.Add(CType(cell.Clone(), Cell))
             Next
             ret._cells = tCells
+
+            'clone label strips
+            ret._leftCoordinates = CType(_leftCoordinates.Clone(), Column)
+            ret._rightCoordinates = CType(_rightCoordinates.Clone(), Column)
+            ret._topCoordinates = CType(_topCoordinates.Clone(), Row)
+            ret._bottomCoordinates = CType(_bottomCoordinates.Clone(), Row)
 
             Return ret
         End Function

@@ -1,4 +1,5 @@
 Imports ZallaLor.MathResourceStudio
+Imports ZallaLor.MathResourceStudio.Graphing
 
 Public Class CloneAndDisposeFindsTests
 
@@ -31,6 +32,27 @@ Public Class CloneAndDisposeFindsTests
         copy.AdjustLocationTop(40)
 
         Assert.Equal(before, Pixels(Sub(g) numberLine.Draw(g, 0, 0, 1, New StringFormat(), False)))
+    End Sub
+
+    ''' <summary>
+    ''' Moving a copied line graph must leave the original's four label strips where they were.
+    ''' </summary>
+    <Fact>
+    Public Sub MovingAClonedLineGraphLeavesTheOriginalLabelsInPlace()
+        Dim graph As New LineGraph()
+        graph.Build(3, 3)
+        graph.Refresh(New Font(FontFamily.GenericSansSerif, 10), Color.Black, Color.Red, True, 200,
+                      True, GraphingCoordinateStyleEnumeration.Numbers, GraphingOrderEnumeration.Ascending, 1, 1,
+                      True, GraphingCoordinateStyleEnumeration.Numbers, GraphingOrderEnumeration.Ascending, 1, 1)
+        graph.SetLocationLeft(10)
+        graph.SetLocationTop(10)
+        Dim before As Integer() = Pixels(Sub(g) graph.Draw(g, 0, 0, 1, New StringFormat(), False))
+
+        Dim copy As LineGraph = CType(graph.Clone(), LineGraph)
+        copy.AdjustLocationLeft(40)
+        copy.AdjustLocationTop(40)
+
+        Assert.Equal(before, Pixels(Sub(g) graph.Draw(g, 0, 0, 1, New StringFormat(), False)))
     End Sub
 
     Private Shared Function Pixels(ByVal draw As Action(Of Graphics)) As Integer()
