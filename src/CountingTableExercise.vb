@@ -83,10 +83,11 @@ Public Class CountingTableExercise
     End Function
 
     Public Overrides Function Clone() As Object
-        ' MemberwiseClone copies references. The flex table, hints and number label are then
-        ' cloned so the copy does not share them.
+        ' MemberwiseClone copies references. The values table, flex table, hints and number label
+        ' are then cloned so the copy does not share them.
         Dim clonedExercise As CountingTableExercise = DirectCast(MemberwiseClone(), CountingTableExercise)
 
+        clonedExercise.MyValuesTable = DirectCast(MyValuesTable.Clone, Math.ValuesTable)
         clonedExercise.MyFlexTable = DirectCast(MyFlexTable.Clone, FlexTable)
         clonedExercise.MyHintsCollection = DirectCast(MyHintsCollection.Clone, Hints)
         clonedExercise.ExerciseNumber = DirectCast(ExerciseNumber.Clone, XLabel)

@@ -116,9 +116,11 @@ Public Class TableDrillAdditionExercise
     Public Overrides Function Clone() As Object
         Dim exercise As TableDrillAdditionExercise
 
-        ' Only the flex table, hints and label are replaced, so the clone shares MyValuesTable
-        ' with this exercise.
+        ' The values table, flex table, hints and label are replaced, so the clone shares none of
+        ' them with this exercise.
         exercise = CType(Me.MemberwiseClone(), TableDrillAdditionExercise)
+
+        exercise.MyValuesTable = CType(Me.MyValuesTable.Clone, ValuesTable)
 
         exercise.MyFlexTable = CType(Me.MyFlexTable.Clone, ZallaLor.MathResourceStudio.Components.FlexTable)
 

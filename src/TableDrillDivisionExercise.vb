@@ -83,8 +83,9 @@ Public Class TableDrillDivisionExercise
 
   Public Overrides Function Clone() As Object
     Dim newTableDrillDivisionExercise As TableDrillDivisionExercise = DirectCast(Me.MemberwiseClone(), TableDrillDivisionExercise)
-    ' The flex table, hints and exercise label each get their own copy. Other members stay as
-    ' MemberwiseClone left them.
+    ' The values table, flex table, hints and exercise label each get their own copy. Other
+    ' members stay as MemberwiseClone left them.
+    newTableDrillDivisionExercise.MyValuesTable = DirectCast(Me.MyValuesTable.Clone(), ValuesTable)
     newTableDrillDivisionExercise.MyFlexTable = DirectCast(Me.MyFlexTable.Clone(), Components.FlexTable)
     newTableDrillDivisionExercise.MyHintsCollection = DirectCast(Me.MyHintsCollection.Clone(), MySystem.Hints)
     newTableDrillDivisionExercise.ExerciseNumber = DirectCast(Me.ExerciseNumber.Clone(), Components.XLabel)

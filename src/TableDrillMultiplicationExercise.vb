@@ -101,6 +101,8 @@ Public Class TableDrillMultiplicationExercise
     Public Overrides Function Clone() As Object
         Dim myClone As TableDrillMultiplicationExercise = CType(MemberwiseClone(), TableDrillMultiplicationExercise)
 
+        myClone.MyValuesTable = CType(MyValuesTable.Clone(), Math.ValuesTable)
+
         myClone.MyFlexTable = CType(MyFlexTable.Clone(), Components.FlexTable)
 
         myClone.MyHintsCollection = CType(MyHintsCollection.Clone, MySystem.Hints)

@@ -128,10 +128,10 @@ Public Class TableDrillSubtractionExercise
     Public Overrides Function Clone() As Object
 
         Dim copy As TableDrillSubtractionExercise
-        ' The values table is not cloned, so the copy and the original share it.
         copy = DirectCast(MemberwiseClone(), TableDrillSubtractionExercise)
 
         'Take care of referenced objects. Clone if the object implements ICloneable, otherwise new & copy.
+        copy.MyValuesTable = DirectCast(Me.MyValuesTable.Clone(), ValuesTable)
         copy.MyFlexTable = DirectCast(Me.MyFlexTable.Clone(), Components.FlexTable)
         copy.MyHintsCollection = DirectCast(Me.MyHintsCollection.Clone(), MySystem.Hints)
         copy.ExerciseNumber = DirectCast(Me.ExerciseNumber.Clone(), Components.XLabel)
