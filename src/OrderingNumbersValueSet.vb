@@ -217,11 +217,16 @@ Public Class OrderingNumbersValueSet
 #Region "Clone"
 
     ''' <summary>
-    ''' This is a shallow copy: the clone shares the Numbers and OrderedNumbers collections with
-    ''' this instance.
+    ''' The clone gets its own Numbers and OrderedNumbers collections, filled with the same values,
+    ''' so editing the numbers of one leaves the other unchanged.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Return DirectCast(MemberwiseClone(), OrderingNumbersValueSet)
+        Dim clonedSet As OrderingNumbersValueSet = DirectCast(MemberwiseClone(), OrderingNumbersValueSet)
+        clonedSet._numbers = New TCollection(Of Decimal)
+        clonedSet._orderedNumbers = New TCollection(Of Decimal)
+        clonedSet.Copy(_numbers)
+        clonedSet.CalculateSolution()
+        Return clonedSet
     End Function
 
 #End Region

@@ -29,4 +29,15 @@ Public Class ExerciseCloneFindsTests
         Assert.Equal(before, DirectCast(original.Items(0), TableExercise).MyValuesTable.Cells(1).Value)
     End Sub
 
+    <Fact>
+    Public Sub OrderingNumbers_EditingThePastedCopyLeavesTheOriginalNumbers()
+        Dim original As OrderingNumbers = DirectCast(AddSet("Ordering Numbers"), OrderingNumbers)
+        Dim copy As OrderingNumbers = DirectCast(original.Clone(), OrderingNumbers)
+        Dim before As Integer = original.ValueSets(0).Numbers.Count
+        copy.ValueSets(0).Numbers.Clear()
+        copy.ValueSets(0).CalculateSolution()
+        Assert.Equal(before, original.ValueSets(0).Numbers.Count)
+        Assert.Equal(before, original.ValueSets(0).OrderedNumbers.Count)
+    End Sub
+
 End Class
