@@ -613,6 +613,11 @@ Public Class OrderingNumbers
         os._valueSets = CType(Me.ValueSets.Clone(), TCollection(Of OrderingNumbersValueSet))
 
         os = CType(Me.Clone(os), OrderingNumbers)
+        ' The copy's exercises are rebuilt on its own value sets, as Shuffle does, so an edit of a
+        ' copied exercise is the one that the copy saves.
+        os.CreateExercises()
+        os.CreateStructure()
+        os.RefreshStructure()
 
         Return os
 

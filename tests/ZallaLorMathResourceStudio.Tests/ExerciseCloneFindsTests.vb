@@ -30,14 +30,28 @@ Public Class ExerciseCloneFindsTests
     End Sub
 
     <Fact>
-    Public Sub OrderingNumbers_EditingThePastedCopyLeavesTheOriginalNumbers()
+    Public Sub OrderingNumbers_EditingThePastedCopyChangesOnlyTheCopysSavedNumbers()
         Dim original As OrderingNumbers = DirectCast(AddSet("Ordering Numbers"), OrderingNumbers)
         Dim copy As OrderingNumbers = DirectCast(original.Clone(), OrderingNumbers)
-        Dim before As Integer = original.ValueSets(0).Numbers.Count
-        copy.ValueSets(0).Numbers.Clear()
-        copy.ValueSets(0).CalculateSolution()
-        Assert.Equal(before, original.ValueSets(0).Numbers.Count)
-        Assert.Equal(before, original.ValueSets(0).OrderedNumbers.Count)
+        Dim before As List(Of Decimal) = original.ValueSets(0).Numbers.ToList()
+        ' The user types 7 in every box and presses OK.
+        Dim okWithSeven As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler okWithSeven.Tick, Sub()
+                                         For Each editor As OrderingNumbersEditor In Application.OpenForms.OfType(Of OrderingNumbersEditor)().Where(Function(f) f.Visible).ToList()
+                                             For Each box As TextBox In {editor.TextBox1, editor.TextBox2, editor.TextBox3, editor.TextBox4, editor.TextBox5, editor.TextBox6}.Where(Function(b) b.Enabled)
+                                                 box.Text = "7"
+                                             Next
+                                             editor.DialogResult = DialogResult.OK
+                                         Next
+                                     End Sub
+        okWithSeven.Start()
+        Try
+            Assert.True(copy.EditItem(copy.Items(0)))
+        Finally
+            okWithSeven.Stop()
+        End Try
+        Assert.Equal(Enumerable.Repeat(7D, before.Count), copy.ValueSets(0).Numbers.ToList())
+        Assert.Equal(before, original.ValueSets(0).Numbers.ToList())
     End Sub
 
 End Class
