@@ -5,6 +5,7 @@ Imports ZallaLor.MathResourceStudio.MyCollections
 ''' One unit with its display text, tick state and value.
 ''' </summary>
 Public Class MeasuresUnit
+    Implements ICloneable
 
     Private _name As String
     Public Property Name() As String
@@ -105,4 +106,8 @@ Public Class MeasuresUnit
             iterator.Current.MoveToParent()
         End If
     End Sub
+
+    Public Function Clone() As Object Implements ICloneable.Clone
+        Return MemberwiseClone()
+    End Function
 End Class

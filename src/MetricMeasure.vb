@@ -759,6 +759,10 @@ Public Class MetricMeasure
         For Each item As Exercise In newItems
             Me.Items.Add(CType(item.Clone, Exercise))
         Next
+        ' Rebuild the exercises so each one wraps its entry in ValueSets, which the set saves.
+        CreateExercises()
+        CreateStructure()
+        RefreshStructure()
     End Sub
 
     Public Overrides Function WriteElement(ByVal writer As XmlTextWriter) As XmlTextWriter
@@ -929,6 +933,11 @@ Public Class MetricMeasure
             Next
         Next
         setTemp = CType(MyBase.Clone(setTemp), MetricMeasure)
+        ' The copy's exercises are rebuilt on its own value sets, so an edit of a copied exercise
+        ' is the one that the copy saves.
+        setTemp.CreateExercises()
+        setTemp.CreateStructure()
+        setTemp.RefreshStructure()
         Return setTemp
     End Function
 

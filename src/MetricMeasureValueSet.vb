@@ -145,9 +145,12 @@ Public Class MetricMeasureValueSet
 
     Public Function Clone() As Object _
       Implements ICloneable.Clone
-        ' MemberwiseClone is shallow, so the copy shares the same unit objects. CalculateSolution
-        ' on the copy also changes this instance's ConvertedUnit.Value.
-        Return CType(MemberwiseClone(), MetricMeasureValueSet)
+        ' The copy gets its own units, so editing or calculating the copy leaves this instance's
+        ' values unchanged.
+        Dim clonedSet As MetricMeasureValueSet = CType(MemberwiseClone(), MetricMeasureValueSet)
+        clonedSet.OriginalUnit = CType(OriginalUnit.Clone, MetricMeasuresUnit)
+        clonedSet.ConvertedUnit = CType(ConvertedUnit.Clone, MetricMeasuresUnit)
+        Return clonedSet
     End Function
 
 End Class

@@ -5,6 +5,8 @@ Imports System.Xml.XPath
 ''' any regional setting.
 ''' </summary>
 Public Class MetricMeasuresUnit
+    Implements ICloneable
+
     Public Property Name() As String
     Public Property Category() As String
     Public Property Abbreviation() As String
@@ -64,5 +66,9 @@ Public Class MetricMeasuresUnit
             iterator.Current.MoveToParent() 'Move back to element
         End If
     End Sub
+
+    Public Function Clone() As Object Implements ICloneable.Clone
+        Return MemberwiseClone()
+    End Function
 
 End Class

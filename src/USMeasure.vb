@@ -1408,6 +1408,11 @@ Public Class USMeasure
         For Each tempItem As Exercise In tempItems
             Me.Items.Add(CType(tempItem.Clone(), Exercise))
         Next
+
+        ' Rebuild the exercises so each one wraps its entry in ValueSets, which the set saves.
+        Me.CreateExercises()
+        Me.CreateStructure()
+        Me.RefreshStructure()
     End Sub
 #End Region
 
@@ -1613,6 +1618,11 @@ Public Class USMeasure
         ' ValueSets.Clone before the base class completes the copy. _measures and MyRandom still
         ' refer to the same objects as the original.
         clonedMeasure = DirectCast(MyBase.Clone(clonedMeasure), USMeasure)
+        ' The copy's exercises are rebuilt on its own value sets, so an edit of a copied exercise
+        ' is the one that the copy saves.
+        clonedMeasure.CreateExercises()
+        clonedMeasure.CreateStructure()
+        clonedMeasure.RefreshStructure()
         ' Return deep copy
         Return clonedMeasure
     End Function

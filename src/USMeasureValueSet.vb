@@ -1321,10 +1321,12 @@ Public Class USMeasureValueSet
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
 
-        ' MemberwiseClone is shallow. The copy shares the same OriginalUnit and ConvertedUnit
-        ' objects with the source. Running CalculateSolution on either one writes a
-        ' ConvertedUnit.Value that both see. The formatted strings, RemainderOptions and Remainder
-        ' are copied as values.
-        Return CType(MemberwiseClone(), USMeasureValueSet)
+        ' The copy gets its own OriginalUnit and ConvertedUnit, so editing or running
+        ' CalculateSolution on either one leaves the other's values unchanged. The formatted
+        ' strings, RemainderOptions and Remainder are copied as values.
+        Dim clonedSet As USMeasureValueSet = CType(MemberwiseClone(), USMeasureValueSet)
+        clonedSet.OriginalUnit = CType(OriginalUnit.Clone, MeasuresUnit)
+        clonedSet.ConvertedUnit = CType(ConvertedUnit.Clone, MeasuresUnit)
+        Return clonedSet
     End Function
 End Class

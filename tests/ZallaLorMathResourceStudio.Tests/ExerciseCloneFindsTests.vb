@@ -54,4 +54,30 @@ Public Class ExerciseCloneFindsTests
         Assert.Equal(before, original.ValueSets(0).Numbers.ToList())
     End Sub
 
+    <Theory>
+    <InlineData("Metric Weights and Measures")>
+    <InlineData("US Weights and Measures")>
+    Public Sub Measure_EditingThePastedCopyChangesOnlyTheCopysSavedValue(ByVal listName As String)
+        Dim original As ExerciseSet = AddSet(listName)
+        Dim copy As ExerciseSet = DirectCast(original.Clone(), ExerciseSet)
+        Dim savedValue = Function(measureSet As Object) CDec(measureSet.ValueSets(0).OriginalUnit.Value)
+        Dim before As Decimal = savedValue(original)
+        ' The user types 12345 in the editor and presses OK.
+        Dim okWith12345 As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler okWith12345.Tick, Sub()
+                                         For Each editor As Form In Application.OpenForms.OfType(Of Form)().Where(Function(f) f.Visible AndAlso (TypeOf f Is MetricMeasureEditor OrElse TypeOf f Is USMeasureEditor)).ToList()
+                                             editor.Controls.Find("TextBox1", True)(0).Text = "12345"
+                                             editor.DialogResult = DialogResult.OK
+                                         Next
+                                     End Sub
+        okWith12345.Start()
+        Try
+            Assert.True(copy.EditItem(copy.Items(0)))
+        Finally
+            okWith12345.Stop()
+        End Try
+        Assert.Equal(12345D, savedValue(copy))
+        Assert.Equal(before, savedValue(original))
+    End Sub
+
 End Class
